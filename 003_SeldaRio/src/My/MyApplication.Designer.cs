@@ -1,0 +1,13 @@
+#pragma warning disable 1591
+
+namespace SeldaRio.My
+{
+    /// <remarks/>
+    [System.CodeDom.Compiler.GeneratedCodeAttribute("MyTemplate", "11.0.0.0")]
+    [System.ComponentModel.EditorBrowsableAttribute(System.ComponentModel.EditorBrowsableState.Never)]
+    internal class MyApplication : global::Microsoft.VisualBasic.ApplicationServices.ApplicationBase
+    {
+    }
+}
+
+#pragma warning restore 1591

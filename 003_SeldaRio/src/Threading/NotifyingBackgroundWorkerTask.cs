@@ -1,0 +1,128 @@
+using System;
+
+namespace SeldaRio.Threading
+{
+    /// <summary>
+    /// Base for background work that reports progress and can be cancelled and waited on through a
+    /// manual-reset handle.
+    /// </summary>
+    [Obsolete("Will be superseded by .Net internal functions like TPL and Async/Await")]
+    public abstract class NotifyingBackgroundWorkerTask :
+        NotifyingBackgroundWorker.IBackgroundRunable,
+        NotifyingBackgroundWorker.ICancelable,
+        NotifyingBackgroundWorker.IProgressReportable
+    {
+        protected NotifyingBackgroundWorkerTask()
+            : base()
+        {
+            _progress = 0;
+            _progressTotal = 100;
+            // Starts signalled so EndCancel does not block when no work is running.
+            _CancelHandle = new System.Threading.EventWaitHandle(true, System.Threading.EventResetMode.ManualReset);
+            _Canceling = false;
+        }
+
+        #region "IProgressReportable"
+        public event EventHandler ProgressChanged;
+        public event EventHandler ProgressTotalChanged;
+        private int _progress;
+        private int _progressTotal;
+
+        public int Progress
+        {
+            get
+            {
+                return _progress;
+            }
+            set
+            {
+                _progress = value;
+                EventHandler handler = ProgressChanged;
+                if (handler != null) handler(this, EventArgs.Empty);
+            }
+        }
+        public int ProgressTotal
+        {
+            get
+            {
+                return _progressTotal;
+            }
+            set
+            {
+                _progressTotal = value;
+                EventHandler handler = ProgressTotalChanged;
+                if (handler != null) handler(this, EventArgs.Empty);
+            }
+        }
+        #endregion
+
+        #region "ICanselable"
+        private System.Threading.EventWaitHandle _CancelHandle;
+        private bool _Canceling;
+
+        public bool Canceling
+        {
+            get
+            {
+                return _Canceling;
+            }
+        }
+
+        public void BeginCancel()
+        {
+            // Resetting before raising the flag means a later EndCancel blocks until DoWork
+            // signals the handle again.
+            _CancelHandle.Reset();
+            _Canceling = true;
+        }
+
+        /// <summary>
+        /// Requests cancel and then blocks the caller until the running work returns.
+        /// </summary>
+        public void Cancel()
+        {
+            BeginCancel();
+            EndCancel();
+        }
+
+        public void EndCancel()
+        {
+            // Blocks until DoWork finishes; with no run in progress the handle is set and this
+            // returns at once.
+            _CancelHandle.WaitOne();
+        }
+
+        #endregion
+
+        #region "IBackgroundRunable"
+        public void DoWork(System.ComponentModel.DoWorkEventArgs e)
+        {
+            // Clears any earlier cancel request so a new run starts fresh, then signals again on
+            // exit to release waiters.
+            _Canceling = false;
+            _CancelHandle.Set();
+            OnDoWork(e);
+            _Canceling = false;
+            _CancelHandle.Set();
+        }
+
+        public abstract void OnDoWork(System.ComponentModel.DoWorkEventArgs e);
+        #endregion
+
+        protected void SetProgress(int Value)
+        {
+            _progress = Value;
+            EventHandler handler = ProgressChanged;
+            if (handler != null) handler(this, EventArgs.Empty);
+        }
+        /// <summary>
+        /// Raises ProgressChanged, not ProgressTotalChanged, unlike the ProgressTotal setter.
+        /// </summary>
+        protected void SetProgressTotal(int Value)
+        {
+            _progressTotal = Value;
+            EventHandler handler = ProgressChanged;
+            if (handler != null) handler(this, EventArgs.Empty);
+        }
+    }
+}

@@ -1,0 +1,58 @@
+Imports SeldaRio.BatchXpert.Backup
+Imports SeldaRio.BatchXpert.Backup.Core
+Imports SeldaRio.Security
+Imports SeldaRio.Forms
+
+Public Class RestoreConfirmation
+
+    Public Sub New()
+
+        ' This call is required by the designer.
+        InitializeComponent()
+
+    End Sub
+
+    Friend Overrides Sub WizzardPageShown()
+        MyBase.WizzardPageShown()
+
+        ' Restoring to the original place needs administrator rights, so Next stays disabled until
+        ' the process is elevated.
+        NextButtonEnabled = UAC.IsElevatedProcess
+
+        PrivilegeElevationButton1.Visible = Not UAC.IsElevatedProcess
+    End Sub
+
+    Protected Overrides Sub OnNextButtonClicked()
+
+        BackupWorker.RunWorkerAsync()
+
+        Dim dialog As New UI.ProjectBackupStatusDialog
+
+        dialog.Show(RestoreProject)
+
+        FindForm.Hide()
+    End Sub
+
+    Private Sub BackupWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackupWorker.DoWork
+        Try
+            ' ReplaceExisting overwrites files already present at the original location.
+            RestoreProject.RestoreToOriginalLocation(BackupBase.RestoreAction.ReplaceExisting)
+        Catch ex As Exception
+            Log.Error(ex)
+
+            Dim exceptionDialog = New ExceptionDialog(ex)
+            exceptionDialog.ShowDialog()
+        End Try
+    End Sub
+
+    Private Sub BackupWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupWorker.RunWorkerCompleted
+
+        FindForm.Show()
+
+        ' Reloaded from its file because the selection page replaced BackupElements, so a later
+        ' pass starts again from the full backup.
+        RestoreProject = ProjectBackupFile.Load(Globals.RestoreProject.Filename)
+
+        WizzardPageManager.GoToInitialPage()
+    End Sub
+End Class

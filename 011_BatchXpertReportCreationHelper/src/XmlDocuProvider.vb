@@ -1,0 +1,32 @@
+Imports System.Xml
+Imports System.Reflection
+
+Public Class XmlDocuProvider
+
+    ''' <summary>
+    ''' The resource is parsed once, before the first use of this class.
+    ''' </summary>
+    Shared Sub New()
+        DocuXml = SetupXmlDocument()
+    End Sub
+
+    Private Shared Property DocuXml As Object
+    Public Shared Function GetMethodSummary(mi As MethodInfo) As String
+        If mi Is Nothing Then Return ""
+        ' Matching by prefix also catches overloads and parameter lists, so "M:Ns.Report.Sum"
+        ' returns the first Sum member found.
+        Dim uid = "M:" & mi.DeclaringType.FullName & "." & mi.Name
+
+        Dim xn As XmlNode = DocuXml.SelectSingleNode("//member[starts-with(@name, '" & uid & "')]")
+        If xn Is Nothing Then Return ""
+        Return xn.InnerText.Trim
+    End Function
+
+    Private Shared Function SetupXmlDocument() As XmlDocument
+        Dim Result As New XmlDocument
+        Result.LoadXml(My.Resources.XmlDocuFile)
+        Return Result
+    End Function
+
+
+End Class

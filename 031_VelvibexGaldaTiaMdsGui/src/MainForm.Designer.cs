@@ -1,0 +1,392 @@
+namespace Velvibex.GaldaTia.Mds.Gui
+{
+  partial class MainForm
+  {
+    private System.ComponentModel.IContainer components = null;
+
+    protected override void Dispose(bool disposing)
+    {
+      if (disposing && (components != null))
+      {
+        components.Dispose();
+      }
+      base.Dispose(disposing);
+    }
+
+    private void InitializeComponent()
+    {
+      this.components = new System.ComponentModel.Container();
+      System.ComponentModel.ComponentResourceManager resources = new System.ComponentModel.ComponentResourceManager(typeof(MainForm));
+      this.contextMenuStrip = new System.Windows.Forms.ContextMenuStrip(this.components);
+      this.addChartToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.chartToolStripMenuItem1 = new System.Windows.Forms.ToolStripMenuItem();
+      this.gaugeToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.splitHToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.horizontallyToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.verticallyToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.eraseToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.menuStrip = new System.Windows.Forms.MenuStrip();
+      this.fileToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.newToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.openToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.saveToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.saveAsToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.toolStripSeparator1 = new System.Windows.Forms.ToolStripSeparator();
+      this.logInToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.logOutToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.toolStripSeparator2 = new System.Windows.Forms.ToolStripSeparator();
+      this.closeToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.languageToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.englishToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.deutschToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.chartToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.navigateToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.zoomToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.dateTimeToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.timeSpanToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.settingsToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.toolStripSeparator3 = new System.Windows.Forms.ToolStripSeparator();
+      this.selectChannelToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.settingsToolStripMenuItem1 = new System.Windows.Forms.ToolStripMenuItem();
+      this.deleteToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.helpToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.changeToModuleToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.helpToolStripMenuItem1 = new System.Windows.Forms.ToolStripMenuItem();
+      this.showHelpToolStripMenuItem = new System.Windows.Forms.ToolStripMenuItem();
+      this.uiCultureChanger = new Velvibex.GaldaTia.Ms.Common.UICultureChanger();
+      this.rightClickLabel = new System.Windows.Forms.Label();
+      this.contextMenuStrip.SuspendLayout();
+      this.menuStrip.SuspendLayout();
+      this.SuspendLayout();
+      // 
+      // contextMenuStrip
+      // 
+      resources.ApplyResources(this.contextMenuStrip, "contextMenuStrip");
+      this.contextMenuStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.addChartToolStripMenuItem,
+            this.splitHToolStripMenuItem,
+            this.eraseToolStripMenuItem});
+      this.contextMenuStrip.Name = "contextMenuStrip1";
+      // 
+      // addChartToolStripMenuItem
+      // 
+      resources.ApplyResources(this.addChartToolStripMenuItem, "addChartToolStripMenuItem");
+      this.addChartToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.chartToolStripMenuItem1,
+            this.gaugeToolStripMenuItem});
+      this.addChartToolStripMenuItem.Name = "addChartToolStripMenuItem";
+      // 
+      // chartToolStripMenuItem1
+      // 
+      resources.ApplyResources(this.chartToolStripMenuItem1, "chartToolStripMenuItem1");
+      this.chartToolStripMenuItem1.Name = "chartToolStripMenuItem1";
+      this.chartToolStripMenuItem1.Click += new System.EventHandler(this.addChartToolStripMenuItem_Click);
+      // 
+      // gaugeToolStripMenuItem
+      // 
+      resources.ApplyResources(this.gaugeToolStripMenuItem, "gaugeToolStripMenuItem");
+      this.gaugeToolStripMenuItem.Name = "gaugeToolStripMenuItem";
+      this.gaugeToolStripMenuItem.Click += new System.EventHandler(this.addGaugeToolStripMenuItem_Click);
+      // 
+      // splitHToolStripMenuItem
+      // 
+      resources.ApplyResources(this.splitHToolStripMenuItem, "splitHToolStripMenuItem");
+      this.splitHToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.horizontallyToolStripMenuItem,
+            this.verticallyToolStripMenuItem});
+      this.splitHToolStripMenuItem.Name = "splitHToolStripMenuItem";
+      // 
+      // horizontallyToolStripMenuItem
+      // 
+      resources.ApplyResources(this.horizontallyToolStripMenuItem, "horizontallyToolStripMenuItem");
+      this.horizontallyToolStripMenuItem.Name = "horizontallyToolStripMenuItem";
+      this.horizontallyToolStripMenuItem.Click += new System.EventHandler(this.splitHToolStripMenuItem_Click);
+      // 
+      // verticallyToolStripMenuItem
+      // 
+      resources.ApplyResources(this.verticallyToolStripMenuItem, "verticallyToolStripMenuItem");
+      this.verticallyToolStripMenuItem.Name = "verticallyToolStripMenuItem";
+      this.verticallyToolStripMenuItem.Click += new System.EventHandler(this.splitVToolStripMenuItem_Click);
+      // 
+      // eraseToolStripMenuItem
+      // 
+      resources.ApplyResources(this.eraseToolStripMenuItem, "eraseToolStripMenuItem");
+      this.eraseToolStripMenuItem.Name = "eraseToolStripMenuItem";
+      this.eraseToolStripMenuItem.Click += new System.EventHandler(this.eraseToolStripMenuItem_Click);
+      // 
+      // menuStrip
+      // 
+      resources.ApplyResources(this.menuStrip, "menuStrip");
+      this.menuStrip.Items.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.fileToolStripMenuItem,
+            this.languageToolStripMenuItem,
+            this.chartToolStripMenuItem,
+            this.helpToolStripMenuItem,
+            this.changeToModuleToolStripMenuItem,
+            this.helpToolStripMenuItem1});
+      this.menuStrip.Name = "menuStrip";
+      // 
+      // fileToolStripMenuItem
+      // 
+      resources.ApplyResources(this.fileToolStripMenuItem, "fileToolStripMenuItem");
+      this.fileToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.newToolStripMenuItem,
+            this.openToolStripMenuItem,
+            this.saveToolStripMenuItem,
+            this.saveAsToolStripMenuItem,
+            this.toolStripSeparator1,
+            this.logInToolStripMenuItem,
+            this.logOutToolStripMenuItem,
+            this.toolStripSeparator2,
+            this.closeToolStripMenuItem});
+      this.fileToolStripMenuItem.Name = "fileToolStripMenuItem";
+      // 
+      // newToolStripMenuItem
+      // 
+      resources.ApplyResources(this.newToolStripMenuItem, "newToolStripMenuItem");
+      this.newToolStripMenuItem.Name = "newToolStripMenuItem";
+      this.newToolStripMenuItem.Click += new System.EventHandler(this.newToolStripMenuItem_Click);
+      // 
+      // openToolStripMenuItem
+      // 
+      resources.ApplyResources(this.openToolStripMenuItem, "openToolStripMenuItem");
+      this.openToolStripMenuItem.Name = "openToolStripMenuItem";
+      this.openToolStripMenuItem.Click += new System.EventHandler(this.openToolStripMenuItem_Click);
+      // 
+      // saveToolStripMenuItem
+      // 
+      resources.ApplyResources(this.saveToolStripMenuItem, "saveToolStripMenuItem");
+      this.saveToolStripMenuItem.Name = "saveToolStripMenuItem";
+      this.saveToolStripMenuItem.Click += new System.EventHandler(this.saveToolStripMenuItem_Click);
+      // 
+      // saveAsToolStripMenuItem
+      // 
+      resources.ApplyResources(this.saveAsToolStripMenuItem, "saveAsToolStripMenuItem");
+      this.saveAsToolStripMenuItem.Name = "saveAsToolStripMenuItem";
+      this.saveAsToolStripMenuItem.Click += new System.EventHandler(this.saveAsToolStripMenuItem_Click);
+      // 
+      // toolStripSeparator1
+      // 
+      resources.ApplyResources(this.toolStripSeparator1, "toolStripSeparator1");
+      this.toolStripSeparator1.Name = "toolStripSeparator1";
+      // 
+      // logInToolStripMenuItem
+      // 
+      resources.ApplyResources(this.logInToolStripMenuItem, "logInToolStripMenuItem");
+      this.logInToolStripMenuItem.Name = "logInToolStripMenuItem";
+      this.logInToolStripMenuItem.Click += new System.EventHandler(this.logInToolStripMenuItem_Click);
+      // 
+      // logOutToolStripMenuItem
+      // 
+      resources.ApplyResources(this.logOutToolStripMenuItem, "logOutToolStripMenuItem");
+      this.logOutToolStripMenuItem.Name = "logOutToolStripMenuItem";
+      this.logOutToolStripMenuItem.Click += new System.EventHandler(this.logOutToolStripMenuItem_Click);
+      // 
+      // toolStripSeparator2
+      // 
+      resources.ApplyResources(this.toolStripSeparator2, "toolStripSeparator2");
+      this.toolStripSeparator2.Name = "toolStripSeparator2";
+      // 
+      // closeToolStripMenuItem
+      // 
+      resources.ApplyResources(this.closeToolStripMenuItem, "closeToolStripMenuItem");
+      this.closeToolStripMenuItem.Name = "closeToolStripMenuItem";
+      this.closeToolStripMenuItem.Click += new System.EventHandler(this.closeToolStripMenuItem_Click);
+      // 
+      // languageToolStripMenuItem
+      // 
+      resources.ApplyResources(this.languageToolStripMenuItem, "languageToolStripMenuItem");
+      this.languageToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.englishToolStripMenuItem,
+            this.deutschToolStripMenuItem});
+      this.languageToolStripMenuItem.Name = "languageToolStripMenuItem";
+      // 
+      // englishToolStripMenuItem
+      // 
+      resources.ApplyResources(this.englishToolStripMenuItem, "englishToolStripMenuItem");
+      this.englishToolStripMenuItem.Name = "englishToolStripMenuItem";
+      this.englishToolStripMenuItem.Click += new System.EventHandler(this.englishToolStripMenuItem_Click);
+      // 
+      // deutschToolStripMenuItem
+      // 
+      resources.ApplyResources(this.deutschToolStripMenuItem, "deutschToolStripMenuItem");
+      this.deutschToolStripMenuItem.Name = "deutschToolStripMenuItem";
+      this.deutschToolStripMenuItem.Click += new System.EventHandler(this.deutschToolStripMenuItem_Click);
+      // 
+      // chartToolStripMenuItem
+      // 
+      resources.ApplyResources(this.chartToolStripMenuItem, "chartToolStripMenuItem");
+      this.chartToolStripMenuItem.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.navigateToolStripMenuItem,
+            this.zoomToolStripMenuItem,
+            this.dateTimeToolStripMenuItem,
+            this.timeSpanToolStripMenuItem,
+            this.settingsToolStripMenuItem,
+            this.toolStripSeparator3,
+            this.selectChannelToolStripMenuItem,
+            this.settingsToolStripMenuItem1,
+            this.deleteToolStripMenuItem});
+      this.chartToolStripMenuItem.Name = "chartToolStripMenuItem";
+      this.chartToolStripMenuItem.DropDownOpening += new System.EventHandler(this.chartToolStripMenuItem_DropDownOpening);
+      // 
+      // navigateToolStripMenuItem
+      // 
+      resources.ApplyResources(this.navigateToolStripMenuItem, "navigateToolStripMenuItem");
+      this.navigateToolStripMenuItem.Checked = true;
+      this.navigateToolStripMenuItem.CheckOnClick = true;
+      this.navigateToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
+      this.navigateToolStripMenuItem.Name = "navigateToolStripMenuItem";
+      this.navigateToolStripMenuItem.Click += new System.EventHandler(this.navigateToolStripMenuItem_Click);
+      // 
+      // zoomToolStripMenuItem
+      // 
+      resources.ApplyResources(this.zoomToolStripMenuItem, "zoomToolStripMenuItem");
+      this.zoomToolStripMenuItem.Checked = true;
+      this.zoomToolStripMenuItem.CheckOnClick = true;
+      this.zoomToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
+      this.zoomToolStripMenuItem.Name = "zoomToolStripMenuItem";
+      this.zoomToolStripMenuItem.Click += new System.EventHandler(this.zoomToolStripMenuItem_Click);
+      // 
+      // dateTimeToolStripMenuItem
+      // 
+      resources.ApplyResources(this.dateTimeToolStripMenuItem, "dateTimeToolStripMenuItem");
+      this.dateTimeToolStripMenuItem.Checked = true;
+      this.dateTimeToolStripMenuItem.CheckOnClick = true;
+      this.dateTimeToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
+      this.dateTimeToolStripMenuItem.Name = "dateTimeToolStripMenuItem";
+      this.dateTimeToolStripMenuItem.Click += new System.EventHandler(this.dateTimeToolStripMenuItem_Click);
+      // 
+      // timeSpanToolStripMenuItem
+      // 
+      resources.ApplyResources(this.timeSpanToolStripMenuItem, "timeSpanToolStripMenuItem");
+      this.timeSpanToolStripMenuItem.Checked = true;
+      this.timeSpanToolStripMenuItem.CheckOnClick = true;
+      this.timeSpanToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
+      this.timeSpanToolStripMenuItem.Name = "timeSpanToolStripMenuItem";
+      this.timeSpanToolStripMenuItem.Click += new System.EventHandler(this.timeSpanToolStripMenuItem_Click);
+      // 
+      // settingsToolStripMenuItem
+      // 
+      resources.ApplyResources(this.settingsToolStripMenuItem, "settingsToolStripMenuItem");
+      this.settingsToolStripMenuItem.Checked = true;
+      this.settingsToolStripMenuItem.CheckOnClick = true;
+      this.settingsToolStripMenuItem.CheckState = System.Windows.Forms.CheckState.Checked;
+      this.settingsToolStripMenuItem.Name = "settingsToolStripMenuItem";
+      this.settingsToolStripMenuItem.Click += new System.EventHandler(this.settingsToolStripMenuItem_Click);
+      // 
+      // toolStripSeparator3
+      // 
+      resources.ApplyResources(this.toolStripSeparator3, "toolStripSeparator3");
+      this.toolStripSeparator3.Name = "toolStripSeparator3";
+      // 
+      // selectChannelToolStripMenuItem
+      // 
+      resources.ApplyResources(this.selectChannelToolStripMenuItem, "selectChannelToolStripMenuItem");
+      this.selectChannelToolStripMenuItem.Name = "selectChannelToolStripMenuItem";
+      this.selectChannelToolStripMenuItem.Click += new System.EventHandler(this.selectChannelToolStripMenuItem_Click);
+      // 
+      // settingsToolStripMenuItem1
+      // 
+      resources.ApplyResources(this.settingsToolStripMenuItem1, "settingsToolStripMenuItem1");
+      this.settingsToolStripMenuItem1.Name = "settingsToolStripMenuItem1";
+      this.settingsToolStripMenuItem1.Click += new System.EventHandler(this.settingsToolStripMenuItem1_Click);
+      // 
+      // deleteToolStripMenuItem
+      // 
+      resources.ApplyResources(this.deleteToolStripMenuItem, "deleteToolStripMenuItem");
+      this.deleteToolStripMenuItem.Name = "deleteToolStripMenuItem";
+      this.deleteToolStripMenuItem.Click += new System.EventHandler(this.deleteToolStripMenuItem_Click);
+      // 
+      // helpToolStripMenuItem
+      // 
+      resources.ApplyResources(this.helpToolStripMenuItem, "helpToolStripMenuItem");
+      this.helpToolStripMenuItem.Name = "helpToolStripMenuItem";
+      // 
+      // changeToModuleToolStripMenuItem
+      // 
+      resources.ApplyResources(this.changeToModuleToolStripMenuItem, "changeToModuleToolStripMenuItem");
+      this.changeToModuleToolStripMenuItem.Name = "changeToModuleToolStripMenuItem";
+      this.changeToModuleToolStripMenuItem.Click += new System.EventHandler(this.changeToModuleToolStripMenuItem_Click);
+      // 
+      // helpToolStripMenuItem1
+      // 
+      resources.ApplyResources(this.helpToolStripMenuItem1, "helpToolStripMenuItem1");
+      this.helpToolStripMenuItem1.DropDownItems.AddRange(new System.Windows.Forms.ToolStripItem[] {
+            this.showHelpToolStripMenuItem});
+      this.helpToolStripMenuItem1.Name = "helpToolStripMenuItem1";
+      // 
+      // showHelpToolStripMenuItem
+      // 
+      resources.ApplyResources(this.showHelpToolStripMenuItem, "showHelpToolStripMenuItem");
+      this.showHelpToolStripMenuItem.Name = "showHelpToolStripMenuItem";
+      this.showHelpToolStripMenuItem.Click += new System.EventHandler(this.showHelpToolStripMenuItem_Click);
+      // 
+      // uiCultureChanger
+      // 
+      this.uiCultureChanger.ApplyToolTip = true;
+      this.uiCultureChanger.AddForm(this);
+      // 
+      // rightClickLabel
+      // 
+      resources.ApplyResources(this.rightClickLabel, "rightClickLabel");
+      this.rightClickLabel.Name = "rightClickLabel";
+      this.rightClickLabel.MouseClick += new System.Windows.Forms.MouseEventHandler(this.Form1_MouseClick);
+      // 
+      // MainForm
+      // 
+      resources.ApplyResources(this, "$this");
+      this.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font;
+      this.Controls.Add(this.menuStrip);
+      this.Controls.Add(this.rightClickLabel);
+      this.MainMenuStrip = this.menuStrip;
+      this.Name = "MainForm";
+      this.Shown += new System.EventHandler(this.MainForm_Shown);
+      this.Layout += new System.Windows.Forms.LayoutEventHandler(this.MainForm_Layout);
+      this.MouseClick += new System.Windows.Forms.MouseEventHandler(this.Form1_MouseClick);
+      this.contextMenuStrip.ResumeLayout(false);
+      this.menuStrip.ResumeLayout(false);
+      this.menuStrip.PerformLayout();
+      this.ResumeLayout(false);
+      this.PerformLayout();
+    }
+
+    private System.Windows.Forms.ContextMenuStrip contextMenuStrip;
+    private System.Windows.Forms.ToolStripMenuItem eraseToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem splitHToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem addChartToolStripMenuItem;
+    private System.Windows.Forms.MenuStrip menuStrip;
+    private System.Windows.Forms.ToolStripMenuItem fileToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem chartToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem helpToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem saveToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem closeToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem chartToolStripMenuItem1;
+    private System.Windows.Forms.ToolStripMenuItem gaugeToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem horizontallyToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem verticallyToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem newToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem saveAsToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem openToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem changeToModuleToolStripMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator1;
+    private System.Windows.Forms.ToolStripMenuItem logInToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem logOutToolStripMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator2;
+    private Velvibex.GaldaTia.Ms.Common.UICultureChanger uiCultureChanger;
+    private System.Windows.Forms.ToolStripMenuItem languageToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem englishToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem deutschToolStripMenuItem;
+    private System.Windows.Forms.Label rightClickLabel;
+    private System.Windows.Forms.ToolStripMenuItem navigateToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem zoomToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem dateTimeToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem timeSpanToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem settingsToolStripMenuItem;
+    private System.Windows.Forms.ToolStripSeparator toolStripSeparator3;
+    private System.Windows.Forms.ToolStripMenuItem selectChannelToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem settingsToolStripMenuItem1;
+    private System.Windows.Forms.ToolStripMenuItem deleteToolStripMenuItem;
+    private System.Windows.Forms.ToolStripMenuItem helpToolStripMenuItem1;
+    private System.Windows.Forms.ToolStripMenuItem showHelpToolStripMenuItem;
+  }
+}

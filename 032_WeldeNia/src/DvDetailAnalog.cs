@@ -1,0 +1,47 @@
+using System.Drawing.Printing;
+using System.Windows.Forms;
+using SeldaRio.Forms.Printing;
+using SeldaRio.BatchXpert;
+using SeldaRio.Commons.TreeInterfaces;
+
+namespace WeldeNia
+{
+  public partial class DvDetailAnalog : DvDetailDigital
+  {
+    public DvDetailAnalog()
+    {
+      InitializeComponent();
+    }
+
+    public override bool CanPrint
+    {
+      get { return true; }
+    }
+
+    public override PrintDocument PrintDocument
+    {
+      get
+      {
+        Text = Node.Text;
+        return PrintHelper.PrintControl( this );
+      }
+    }
+
+    protected override void Dispose( bool disposing )
+    {
+      if ( disposing && ( components != null ) )
+      {
+        components.Dispose();
+      }
+      base.Dispose( disposing );
+    }
+
+    public override void Init( CustomTreeNode node )
+    {
+      base.Init( node );
+      // Replaces the designer's whole BC_AIN table with this node's row, so unit and format edit
+      // only this input.
+      bc_BindingSource.DataSource = node.Row;
+    }
+  }
+}

@@ -1,0 +1,23 @@
+using System.Linq;
+using SeldaRio.BatchXpert.DataBase;
+
+namespace WeldeNia
+{
+    public class HwActTreeNode : CustomTreeNode
+    {
+        protected override void CreateSubNodes()
+        {
+            base.CreateSubNodes();
+            BatchConfigDataSet.BC_PLCSRow PlcRow = (BatchConfigDataSet.BC_PLCSRow)Row;
+            // Only this controller's ACT modules are listed, ordered by NO, and each becomes a
+            // control-module child node.
+            TableToNodes(Data.BC_ACT.Select("BC_PLC_NO = " + PlcRow.NO.ToString(), "NO"), typeof(HwControlModuleTreeNode));
+        }
+
+        public override void Init(string Text, System.Data.DataRow Row)
+        {
+            base.Init(Text, Row);
+            DetailViewType = typeof(DvAct);
+        }
+    }
+}

@@ -1,0 +1,11 @@
+namespace Velvibex.GaldaTia.Mds
+{
+    /// <summary>
+    /// Chooses whether samples are taken synchronously or asynchronously.
+    /// </summary>
+    enum SampleMode
+    {
+        Synchronous,
+        Asynchronous,
+    }
+}
