@@ -211,7 +211,7 @@ namespace SeldaRio
         {
             // Enter arrives as a carriage return. Marking it handled stops the text box from
             // processing that key itself.
-            if (Operators.CompareString(Conversions.ToString(e.KeyChar), Constants.vbCr, false) == 0)
+            if (Operators.CompareString(Conversions.ToString(e.KeyChar), Microsoft.VisualBasic.Constants.vbCr, false) == 0)
             {
                 FindNext();
                 e.Handled = true;

@@ -514,6 +514,7 @@ namespace Velvibex.GaldaTia.Mds
 
     internal class Data
     {
+        internal const int RecordLength = 19;
         internal short id;
         internal DateTime timeStamp;
         internal double value;

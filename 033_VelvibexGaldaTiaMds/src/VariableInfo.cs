@@ -6,7 +6,7 @@ namespace Velvibex.GaldaTia.Mds {
 	/// <summary>
 	/// Informationsklasse der Variable.
 	/// </summary>
-	internal class VariableInfo {
+	internal partial class VariableInfo {
 		#region Properties
 		
 		/// <summary>

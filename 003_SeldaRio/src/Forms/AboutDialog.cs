@@ -55,12 +55,12 @@ namespace SeldaRio.Forms
 		public void RefreshGeneral()
 		{
 			Text = String.Format("Info {0}",
-				My.h.Application.Info.Title != "" ? My.h.Application.Info.Title : System.IO.Path.GetFileNameWithoutExtension(My.h.Application.Info.AssemblyName));
-			LabelProductName.Text =  My.h.Application.Info.ProductName;
-			LabelVersion.Text =  String.Format("Version {0}", My.h.Application.Info.Version.ToString());
-			LabelCopyright.Text =  My.h.Application.Info.Copyright;
-			LabelCompanyName.Text =  My.h.Application.Info.CompanyName;
-			TextBoxDescription.Text = My.h.Application.Info.Description;
+				My.MyProject.Application.Info.Title != "" ? My.MyProject.Application.Info.Title : System.IO.Path.GetFileNameWithoutExtension(My.MyProject.Application.Info.AssemblyName));
+			LabelProductName.Text =  My.MyProject.Application.Info.ProductName;
+			LabelVersion.Text =  String.Format("Version {0}", My.MyProject.Application.Info.Version.ToString());
+			LabelCopyright.Text =  My.MyProject.Application.Info.Copyright;
+			LabelCompanyName.Text =  My.MyProject.Application.Info.CompanyName;
+			TextBoxDescription.Text = My.MyProject.Application.Info.Description;
 #if (DEBUG)
 			Text += " (Debug)";
 #endif
@@ -78,11 +78,11 @@ namespace SeldaRio.Forms
 
 			ListViewItem item;
 			item = ListViewHostInfo.Items.Add("Host Name");
-			item.SubItems.Add("" + My.h.Computer.Name);
+			item.SubItems.Add("" + My.MyProject.Computer.Name);
 			item.Group = grpGeneral;
 
 			item = ListViewHostInfo.Items.Add("User Name");
-			item.SubItems.Add("" + My.h.User.Name);
+			item.SubItems.Add("" + My.MyProject.User.Name);
 			item.Group = grpGeneral;
 
 			item = ListViewHostInfo.Items.Add("CLR Version");
@@ -96,22 +96,22 @@ namespace SeldaRio.Forms
 			item.Group = grpMemory;
 
 			item = ListViewHostInfo.Items.Add("Available Memory");
-      sizeConverter.FromBytes(checked((long) My.h.Computer.Info.AvailablePhysicalMemory));
+      sizeConverter.FromBytes(checked((long) My.MyProject.Computer.Info.AvailablePhysicalMemory));
       item.SubItems.Add("" + sizeConverter.toStringDezimal());
 			item.Group = grpMemory;
 
 			item = ListViewHostInfo.Items.Add("Total Memory");
-      sizeConverter.FromBytes(checked((long)My.h.Computer.Info.TotalPhysicalMemory));
+      sizeConverter.FromBytes(checked((long)My.MyProject.Computer.Info.TotalPhysicalMemory));
       item.SubItems.Add("" + sizeConverter.toStringDezimal());
 			item.Group = grpMemory;
 
 
 			item = ListViewHostInfo.Items.Add("OS Name");
-			item.SubItems.Add("" + My.h.Computer.Info.OSFullName);
+			item.SubItems.Add("" + My.MyProject.Computer.Info.OSFullName);
 			item.Group = grpOSInfo;
 
 			item = ListViewHostInfo.Items.Add("OS Platform");
-			item.SubItems.Add("" + My.h.Computer.Info.OSPlatform);
+			item.SubItems.Add("" + My.MyProject.Computer.Info.OSPlatform);
 			item.Group = grpOSInfo;
 
 			item = ListViewHostInfo.Items.Add("OS Version");

@@ -6,13 +6,13 @@ using System.Resources;
 
 namespace SeldaRio.Localization
 {
-	public sealed class EnumExtensions
+	public static class EnumExtensions
 	{
 		/// <summary>
 		/// A DescriptionAttribute on the member wins. Otherwise the text comes from resources named
 		/// after the enum type, and last from the member name.
 		/// </summary>
-		public static string GetDescription(System.Enum e)
+		public static string GetDescription(this System.Enum e)
 		{
 			var fi = e.GetType().GetField(e.ToString());
 
@@ -38,7 +38,7 @@ namespace SeldaRio.Localization
 			}
 		}
 
-		public static string GetDisplayName(System.Enum e)
+		public static string GetDisplayName(this System.Enum e)
 		{
 			var fi = e.GetType().GetField(e.ToString());
 

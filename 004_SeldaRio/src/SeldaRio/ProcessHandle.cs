@@ -25,7 +25,7 @@ namespace SeldaRio
         [ReliabilityContract(Consistency.WillNotCorruptState, Cer.MayFail)]
         protected override bool ReleaseHandle()
         {
-            if (!NativeMethods.CloseHandle(handle))
+            if (!Tools.ProcessTools.NativeMethods.CloseHandle(handle))
                 throw new Win32Exception(Marshal.GetLastWin32Error());
             return true;
         }

@@ -49,7 +49,7 @@ namespace SeldaRio.Logging
         /// Holds/Returns the depth of the calling stack required to determine the 
         /// calling method. 
         /// </summary>
-        internal int CallerMethodNameDepth
+        public int CallerMethodNameDepth
         {
             get { return _CallerMethodNameDepth; }
             set { _CallerMethodNameDepth = value; }

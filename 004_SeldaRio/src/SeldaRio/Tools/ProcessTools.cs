@@ -77,7 +77,7 @@ namespace SeldaRio.Tools
         /// Futureproofed security access mechanism
         /// </summary>
         /// <remarks></remarks>
-        private static class NativeMethods
+        internal static class NativeMethods
         {
             // Fields
             public const int TOKEN_DUPLICATE = 2;
