@@ -42,7 +42,7 @@ namespace Velvibex.GaldaTia.Mds.Gui
             AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
             // Relative paths, including the dump file name, resolve against this directory from
             // here on.
-            Environment.CurrentDirectory = @"C:\";
+            Environment.CurrentDirectory = Path.GetPathRoot(Path.GetTempPath());
             Application.ThreadException += new System.Threading.ThreadExceptionEventHandler(Application_ThreadException);
             Application.EnableVisualStyles();
             Application.SetCompatibleTextRenderingDefault(false);

@@ -929,7 +929,7 @@ namespace Velvibex.GaldaTia.Mds.Gui
 			{
 				// oldConfig is reread from the written file so later HasChanges calls compare
 				// against what is on disk.
-				config.WriteXml(Path.Combine(gp.ConfigPath, currentConfigUri));
+				this.config.WriteXml(Path.Combine(gp.ConfigPath, currentConfigUri));
 				oldConfig.Clear();
 				oldConfig.ReadXml(Path.Combine(gp.ConfigPath, currentConfigUri));
 				this.Text = "MeasurementView - " + currentConfigUri;

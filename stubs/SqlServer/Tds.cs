@@ -114,9 +114,10 @@ namespace SqlServerStandIn
             {
                 case TdsConst.INTN: case TdsConst.BITN: case TdsConst.FLTN: case TdsConst.MONEYN: case TdsConst.DATETIMN: case TdsConst.GUID:
                     {
-                        Byte();
+                        int max = Byte();
                         int len = Byte();
-                        typeName = t == TdsConst.BITN ? "bit" : t == TdsConst.FLTN ? "float" : t == TdsConst.DATETIMN ? "datetime" : t == TdsConst.GUID ? "uniqueidentifier" : t == TdsConst.MONEYN ? "money" : "int";
+                        typeName = t == TdsConst.BITN ? "bit" : t == TdsConst.FLTN ? (max == 4 ? "real" : "float") : t == TdsConst.DATETIMN ? "datetime" : t == TdsConst.GUID ? "uniqueidentifier" : t == TdsConst.MONEYN ? "money"
+                            : max == 1 ? "tinyint" : max == 2 ? "smallint" : max == 8 ? "bigint" : "int";
                         return len == 0 ? null : Fixed(t, len);
                     }
                 case TdsConst.INT1: case TdsConst.BIT: case TdsConst.INT2: case TdsConst.INT4: case TdsConst.INT8: case TdsConst.FLT4: case TdsConst.FLT8: case TdsConst.DATETIME: case TdsConst.DATETIM4: case TdsConst.MONEY: case TdsConst.MONEY4:
@@ -128,8 +129,8 @@ namespace SqlServerStandIn
                     }
                 case TdsConst.DECIMALN: case TdsConst.NUMERICN:
                     {
-                        Byte(); Byte(); int scale = Byte();
-                        typeName = "decimal";
+                        Byte(); int prec = Byte(); int scale = Byte();
+                        typeName = "decimal(" + prec + "," + scale + ")";
                         int len = Byte();
                         if (len == 0) return null;
                         bool pos = Byte() == 1;
@@ -264,9 +265,24 @@ namespace SqlServerStandIn
             BVarChar(prog); Bytes(new byte[] { 13, 0, 0x06, 0x40 });
         }
 
+        public int LastDone = -1;
+
         public void Done(byte token, int status, int curCmd, long count)
         {
+            LastDone = Length;
             Byte(token); UShort(status); UShort(curCmd); Long(count);
+        }
+
+        /// <summary>Clears DONE_MORE on the last DONE token written.</summary>
+        public void ClearMore()
+        {
+            if (LastDone < 0) return;
+            long at = _m.Position;
+            _m.Position = LastDone + 1;
+            int b = _m.ReadByte();
+            _m.Position = LastDone + 1;
+            _m.WriteByte((byte)(b & ~1));
+            _m.Position = at;
         }
 
         public void Error(int number, int cls, string message, string server, string proc)

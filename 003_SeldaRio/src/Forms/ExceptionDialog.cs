@@ -97,7 +97,7 @@ namespace SeldaRio.Forms
 
             // The collapsed form shows only the fixed Panel1; a 120-pixel panel gives a 158-pixel
             // form. Overflow throws instead of wrapping.
-            Height = checked(SplitContainer1.Panel1.Height + 38);
+            Height = checked(SplitContainer1.SplitterDistance + 38);
             ButtonOK.Select();
             // Without an exception there are no details to show, so the detail button is hidden.
             if (_ex is null)

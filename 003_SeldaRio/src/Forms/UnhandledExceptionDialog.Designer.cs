@@ -377,7 +377,7 @@ namespace SeldaRio.Forms
                 labelMessage.Text = Message;
             }
 
-            var minLab1Height = SplitContainer1.Panel1.Height;
+            var minLab1Height = SplitContainer1.SplitterDistance;
             Height = checked(minLab1Height + 38);
             //Use the OK button to close
             ButtonOK.Select();

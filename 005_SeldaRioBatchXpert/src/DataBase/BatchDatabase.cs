@@ -51,7 +51,8 @@ namespace SeldaRio.BatchXpert.DataBase
         [LocalizedDisplayName("Unit.DisplayName", typeof(EnumControlModules))] Unit = 11,
         [LocalizedDisplayName("Silo.DisplayName", typeof(EnumControlModules))] Silo = 15,
         [LocalizedDisplayName("ModuleX.DisplayName", typeof(EnumControlModules))] ModuleX = 19,
-        [LocalizedDisplayName("Material.DisplayName", typeof(EnumControlModules))] Material = 20
+        [LocalizedDisplayName("Material.DisplayName", typeof(EnumControlModules))] Material = 20,
+        [LocalizedDisplayName("MixingTime.DisplayName", typeof(EnumControlModules))] MixingTime = 21
     }
     #endregion
     #region "enum EnumParameterType"

@@ -15,21 +15,21 @@ namespace SeldaRio.BatchXpert.DataBase
             switch (moduleType)
             {
 
-                case EnumControlModules.Act:
+                case EnumControlModules.Actuator:
                     return "Act";
-                case EnumControlModules.DIn:
+                case EnumControlModules.DigitalInput:
                     return "DIn";
-                case EnumControlModules.AIn:
+                case EnumControlModules.AnalogInput:
                     return "AIn";
-                case EnumControlModules.Cnt:
+                case EnumControlModules.Counter:
                     return "Cnt";
-                case EnumControlModules.PID:
+                case EnumControlModules.Regulator:
                     return "PID";
-                case EnumControlModules.Msg:
+                case EnumControlModules.Message:
                     return "Msg";
                 case EnumControlModules.Switch:
                     return "Switch";
-                case EnumControlModules.ValX:
+                case EnumControlModules.ValueX:
                     return "ValX";
                 case EnumControlModules.Frequencyconverter:
                     return "FC";
@@ -56,9 +56,9 @@ namespace SeldaRio.BatchXpert.DataBase
 
             foreach (EnumControlModules i in Enum.GetValues(typeof(EnumControlModules)))
             {
-                // Material has no case in GetShortModuleNameOf and would throw there, so it is
+                // Material and Unknown have no case in GetShortModuleNameOf and would throw there; Material is
                 // added separately below.
-                if (i == EnumControlModules.Material) continue;
+                if (i == EnumControlModules.Material || i == EnumControlModules.Unknown) continue;
                 tmpDictionary.Add(GetShortModuleNameOf(i).ToLower(), i);
             }
             tmpDictionary.Add("material", EnumControlModules.Material);

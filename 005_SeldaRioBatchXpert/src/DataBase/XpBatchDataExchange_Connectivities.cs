@@ -7,9 +7,7 @@ namespace SeldaRio.BatchXpert.DataBase
     using System.Runtime.InteropServices;
     using System.Windows.Forms;
     using Microsoft.VisualBasic.CompilerServices;
-    using SeldaRio.Utils;
     using SeldaRio;
-    using SeldaRio.Utils.Logger;
     using BatchConfiguration;
     using SeldaRio.Forms.Printing;
 

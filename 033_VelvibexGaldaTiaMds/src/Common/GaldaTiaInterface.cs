@@ -16,7 +16,7 @@ namespace Velvibex.GaldaTia.Mds.Common
         /// <summary>"File Name = ...\GP.UDL", or null when the project has no SQL connection.</summary>
         public static string DbConnectionString { get; set; }
 
-        public static readonly string[] ArchiveColumns = { "Guid", "Name", "Description", "StorageMode", "DataUri", "SampleInterval", "Size", "ArchivingPath", "LastArchived" };
+        public static readonly string[] ArchiveColumns = { "Guid", "Name", "Description", "StorageMode", "DataUri", "SampleInterval", "Size", "SplitInterval", "ArchivingPath", "LastArchived" };
         public static readonly string[] VariableColumns = { "Guid", "ArchiveGuid", "IdInArchive", "Name", "VarName", "Type", "Unit", "MinDisplayValue", "MaxDisplayValue",
             "DisplayColor", "SampleMode", "SampleInterval", "Record", "Hysteresis", "HysteresisMode", "Optimize", "PreprocessingExpression" };
 

@@ -73,11 +73,11 @@ namespace Velvibex.GaldaTia.Mds.Common
 
         public class ChartControlDataTable : TypedTable<ChartControlRow>
         {
-            public ChartControlDataTable() : base("ChartControl", "Guid", typeof(Guid), "Title", typeof(string), "RefreshInterval", typeof(int), "IsPaused", typeof(bool),
+            public ChartControlDataTable() : base("ChartControl", "Guid", typeof(Guid), "Title", typeof(string), "RefreshInterval", typeof(double), "IsPaused", typeof(bool),
                 "MinTimeAxis", typeof(DateTime), "MaxTimeAxis", typeof(DateTime), "DrawPointsImmediatly", typeof(bool), "LegendWidth", typeof(int),
                 "HasLegendCheckBoxes", typeof(bool), "HasAnnotation", typeof(bool), "DefaultAxesPosition", typeof(int), "DefaultAxesGrid", typeof(bool)) { PrimaryKey = new[] { Columns["Guid"] }; }
             public ChartControlRow FindByGuid(Guid guid) { return FindByKey(guid); }
-            public ChartControlRow AddChartControlRow(Guid guid, string title, int refreshInterval, bool isPaused, DateTime minTimeAxis, DateTime maxTimeAxis,
+            public ChartControlRow AddChartControlRow(Guid guid, string title, double refreshInterval, bool isPaused, DateTime minTimeAxis, DateTime maxTimeAxis,
                 bool drawPointsImmediatly, int legendWidth, bool hasLegendCheckBoxes, bool hasAnnotation, AxesPosition defaultAxesPosition, bool defaultAxesGrid)
             {
                 return (ChartControlRow)Rows.Add(guid, title, refreshInterval, isPaused, minTimeAxis, maxTimeAxis, drawPointsImmediatly, legendWidth, hasLegendCheckBoxes, hasAnnotation, (int)defaultAxesPosition, defaultAxesGrid);
@@ -89,7 +89,7 @@ namespace Velvibex.GaldaTia.Mds.Common
             internal ChartControlRow(DataRowBuilder b) : base(b) { }
             public Guid Guid { get { return Get<Guid>("Guid"); } set { Set("Guid", value); } }
             public string Title { get { return Get<string>("Title"); } set { Set("Title", value); } }
-            public int RefreshInterval { get { return Get<int>("RefreshInterval"); } set { Set("RefreshInterval", value); } }
+            public double RefreshInterval { get { return Get<double>("RefreshInterval"); } set { Set("RefreshInterval", value); } }
             public bool IsPaused { get { return Get<bool>("IsPaused"); } set { Set("IsPaused", value); } }
             public DateTime MinTimeAxis { get { return Get<DateTime>("MinTimeAxis"); } set { Set("MinTimeAxis", value); } }
             public DateTime MaxTimeAxis { get { return Get<DateTime>("MaxTimeAxis"); } set { Set("MaxTimeAxis", value); } }

@@ -46,9 +46,16 @@ namespace Velvibex.GaldaTia.Runtime
                 Console.Error.WriteLine("Usage: Gp8Komm.exe <project.gpp> [/S] [/AV] [/PORT=n] | /AN  (project file not found: " + project + ")");
                 return 2;
             }
-            var runtime = new Runtime(Path.GetFullPath(project));
-            runtime.Run(port);
-            return 0;
+            try
+            {
+                new Runtime(Path.GetFullPath(project)).Run(port);
+                return 0;
+            }
+            catch (SocketException ex)
+            {
+                Console.Error.WriteLine("Cannot serve on 127.0.0.1:" + port + " (a runtime already running?): " + ex.Message);
+                return 3;
+            }
         }
     }
 }

@@ -1,7 +1,7 @@
 // Stand-in for the SCADA runtime's client API: the host's enums, under every spelling that the built modules use
-// (010, 017, 023, 033, 034, 036). The stand-in acts on these bits: ItemMode.SubOnChange (1) subscribes an item
-// to its variable's changes; any other non-zero mode registers it for writing. ItemState tells what the runtime
-// reported for the item.
+// (010, 017, 023, 030, 033, 034, 035, 036; the unbuilt copies 029 and 031 spell some differently). The stand-in
+// acts on one ItemMode bit: SubOnChange (1) subscribes an item to its variable's changes; any other non-zero mode
+// only registers it. ItemState tells what the runtime reported for the item.
 using System;
 
 namespace Velvibex.GaldaTia.Types
@@ -11,6 +11,7 @@ namespace Velvibex.GaldaTia.Types
     {
         None = 0,
         NosubOnChange = 0,
+        Off = 0,
         SubOnChange = 1,
         OnChange = 1,
         Write = 2,

@@ -289,7 +289,7 @@ namespace SeldaRio.BatchXpert.Configuration
 
             // The log level defaults to the current global logging threshold at construction time.
             LogLevel = SeldaRio.Logging.LogManager.LoggingThreshold;
-            LogFilePath = @"C:\Daten\Logs\";
+            LogFilePath = BxInstallation.GetLogfilePath();
         }
 
         public void Load()

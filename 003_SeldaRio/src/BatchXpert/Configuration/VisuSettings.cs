@@ -7,7 +7,7 @@ using System.IO;
 
 namespace SeldaRio.BatchXpert.Configuration {
 /// <summary>
-/// Settings kept in an INI file, by default C:\Daten\BX.ini. Connection strings are held without
+/// Settings kept in an INI file, by default BX.ini in the installation's data folder. Connection strings are held without
 /// the OLE DB provider part and get it added back only when written to the file.
 /// </summary>
 public class VisuSettings
@@ -109,7 +109,7 @@ public class VisuSettings
     /// <summary>
     /// Default location of the INI file; the other constructor takes any path.
     /// </summary>
-    public VisuSettings() : this(new FileInfo(@"C:\Daten\BX.ini"))
+    public VisuSettings() : this(new FileInfo(BxInstallation.GetDataPath() + "BX.ini"))
     {
     }
 

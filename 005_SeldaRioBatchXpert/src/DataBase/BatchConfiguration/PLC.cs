@@ -51,7 +51,8 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
         /// </summary>
         public enum EnumPlcType
         {
-            S7300
+            S7300,
+            S7 = S7300
         }
         public EnumPlcType PlcType
         {

@@ -1,6 +1,5 @@
 using System.Runtime.InteropServices;
 using SeldaRio.BatchXpert.DataBase.BatchConfiguration;
-using SeldaRio.Eval;
 
 
 namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration

@@ -126,8 +126,72 @@ namespace SeldaRio.BatchXpert.DataBase
     }
 
     /// <summary>
-    /// Base of the table adapters: reads one table through a SqlDataAdapter and writes it back with INSERT, UPDATE and
-    /// DELETE commands made from the typed table's columns and key, all values as parameters.
+    /// The SqlDataAdapter of one typed table: SELECT * of the table, and INSERT, UPDATE and DELETE made from the typed
+    /// table's columns and key, all values as parameters.
+    /// </summary>
+    internal static class TableCommands
+    {
+        public static SqlDataAdapter CreateAdapter(DataTable table, SqlConnection connection)
+        {
+            var columns = new List<string>();
+            var values = new List<string>();
+            var sets = new List<string>();
+            var keys = new List<string>();
+            var insert = new SqlCommand("", connection);
+            var update = new SqlCommand("", connection);
+            var delete = new SqlCommand("", connection);
+            foreach (DataColumn column in table.Columns)
+            {
+                string name = column.ColumnName;
+                columns.Add("[" + name + "]");
+                values.Add("@" + name);
+                sets.Add("[" + name + "] = @" + name);
+                insert.Parameters.Add(Parameter("@" + name, column, DataRowVersion.Current));
+                update.Parameters.Add(Parameter("@" + name, column, DataRowVersion.Current));
+            }
+            foreach (DataColumn column in table.PrimaryKey)
+            {
+                keys.Add("[" + column.ColumnName + "] = @Original_" + column.ColumnName);
+                update.Parameters.Add(Parameter("@Original_" + column.ColumnName, column, DataRowVersion.Original));
+                delete.Parameters.Add(Parameter("@Original_" + column.ColumnName, column, DataRowVersion.Original));
+            }
+            string where = string.Join(" AND ", keys);
+            insert.CommandText = string.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", table.TableName, string.Join(", ", columns), string.Join(", ", values));
+            update.CommandText = string.Format("UPDATE [{0}] SET {1} WHERE {2}", table.TableName, string.Join(", ", sets), where);
+            delete.CommandText = string.Format("DELETE FROM [{0}] WHERE {1}", table.TableName, where);
+
+            var adapter = new SqlDataAdapter(new SqlCommand("SELECT * FROM [" + table.TableName + "]", connection));
+            adapter.InsertCommand = insert;
+            adapter.UpdateCommand = update;
+            adapter.DeleteCommand = delete;
+            adapter.TableMappings.Add("Table", table.TableName);
+            return adapter;
+        }
+
+        private static SqlParameter Parameter(string name, DataColumn column, DataRowVersion version)
+        {
+            var parameter = new SqlParameter(name, SqlType(column.DataType));
+            parameter.SourceColumn = column.ColumnName;
+            parameter.SourceVersion = version;
+            return parameter;
+        }
+
+        private static SqlDbType SqlType(Type type)
+        {
+            if (type == typeof(int)) return SqlDbType.Int;
+            if (type == typeof(short)) return SqlDbType.SmallInt;
+            if (type == typeof(double)) return SqlDbType.Float;
+            if (type == typeof(float)) return SqlDbType.Real;
+            if (type == typeof(bool)) return SqlDbType.Bit;
+            if (type == typeof(DateTime)) return SqlDbType.DateTime;
+            if (type == typeof(byte[])) return SqlDbType.VarBinary;
+            return SqlDbType.NVarChar;
+        }
+    }
+
+    /// <summary>
+    /// Base of the table adapters: reads one table, or the rows of a query, and writes it back through the table's
+    /// TableCommands adapter.
     /// </summary>
     [DesignerCategory("code")]
     public abstract class TableAdapterBase<TTable> : Component where TTable : DataTable, new()
@@ -177,60 +241,7 @@ namespace SeldaRio.BatchXpert.DataBase
 
         private void InitAdapter()
         {
-            var table = new TTable();
-            var columns = new List<string>();
-            var values = new List<string>();
-            var sets = new List<string>();
-            var keys = new List<string>();
-            var insert = new SqlCommand();
-            var update = new SqlCommand();
-            var delete = new SqlCommand();
-            foreach (DataColumn column in table.Columns)
-            {
-                string name = column.ColumnName;
-                columns.Add("[" + name + "]");
-                values.Add("@" + name);
-                sets.Add("[" + name + "] = @" + name);
-                insert.Parameters.Add(Parameter("@" + name, column, DataRowVersion.Current));
-                update.Parameters.Add(Parameter("@" + name, column, DataRowVersion.Current));
-            }
-            foreach (DataColumn column in table.PrimaryKey)
-            {
-                keys.Add("[" + column.ColumnName + "] = @Original_" + column.ColumnName);
-                update.Parameters.Add(Parameter("@Original_" + column.ColumnName, column, DataRowVersion.Original));
-                delete.Parameters.Add(Parameter("@Original_" + column.ColumnName, column, DataRowVersion.Original));
-            }
-            string where = string.Join(" AND ", keys);
-            insert.CommandText = string.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", table.TableName, string.Join(", ", columns), string.Join(", ", values));
-            update.CommandText = string.Format("UPDATE [{0}] SET {1} WHERE {2}", table.TableName, string.Join(", ", sets), where);
-            delete.CommandText = string.Format("DELETE FROM [{0}] WHERE {1}", table.TableName, where);
-
-            _adapter = new SqlDataAdapter(new SqlCommand("SELECT * FROM [" + table.TableName + "]", Connection));
-            _adapter.InsertCommand = insert;
-            _adapter.UpdateCommand = update;
-            _adapter.DeleteCommand = delete;
-            insert.Connection = update.Connection = delete.Connection = Connection;
-            _adapter.TableMappings.Add("Table", table.TableName);
-        }
-
-        private static SqlParameter Parameter(string name, DataColumn column, DataRowVersion version)
-        {
-            var parameter = new SqlParameter(name, SqlType(column.DataType));
-            parameter.SourceColumn = column.ColumnName;
-            parameter.SourceVersion = version;
-            return parameter;
-        }
-
-        private static SqlDbType SqlType(Type type)
-        {
-            if (type == typeof(int)) return SqlDbType.Int;
-            if (type == typeof(short)) return SqlDbType.SmallInt;
-            if (type == typeof(double)) return SqlDbType.Float;
-            if (type == typeof(float)) return SqlDbType.Real;
-            if (type == typeof(bool)) return SqlDbType.Bit;
-            if (type == typeof(DateTime)) return SqlDbType.DateTime;
-            if (type == typeof(byte[])) return SqlDbType.VarBinary;
-            return SqlDbType.NVarChar;
+            _adapter = TableCommands.CreateAdapter(new TTable(), Connection);
         }
 
         public virtual int Fill(TTable dataTable)

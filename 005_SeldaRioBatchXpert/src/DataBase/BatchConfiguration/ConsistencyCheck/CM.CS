@@ -3,7 +3,6 @@ using System.Collections.Generic;
 using System.Collections.Specialized;
 using System.Linq;
 using System.Data;
-using PLC;
 using System.ComponentModel;
 using System.Collections;
 using System.Runtime.InteropServices;

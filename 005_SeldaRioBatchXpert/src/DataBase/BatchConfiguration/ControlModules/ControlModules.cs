@@ -6,7 +6,6 @@ using System.Data.SqlClient;
 using System.Linq;
 using System.ComponentModel;
 using System.Runtime.InteropServices;
-using SeldaRio.BatchXpert.DataBase.Helpers;
 using Microsoft.VisualBasic.CompilerServices;
 
 

@@ -1,0 +1,303 @@
+// SQL Server stand-in: one client connection. Handles PRELOGIN, LOGIN7, SQL batches, RPC calls
+// (sp_executesql, stored procedures by name), transaction requests and the reset flag; runs each
+// statement on the SQLite file of the current database.
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.Globalization;
+using System.IO;
+using System.Linq;
+using System.Net.Sockets;
+using System.Text;
+using Mono.Data.Sqlite;
+
+namespace SqlServerStandIn
+{
+    /// <summary>Variables, output and procedure state of one running batch or procedure.</summary>
+    class ExecContext
+    {
+        public Dictionary<string, object> Vars = new Dictionary<string, object>(StringComparer.OrdinalIgnoreCase);
+        public TdsWriter W;
+        public bool InProc;
+        public int? Return;
+    }
+
+    partial class Session
+    {
+        [ThreadStatic] public static Session Current;
+        static int _nextSpid = 51;
+
+        public int Spid;
+        public string HostName = "", AppName = "", LoginName = "", HostProcess = "";
+        public DateTime LoginTime = DateTime.Now;
+        public DatabaseEntry Db;
+        public bool InTransaction;
+        string _initialDb = "master";
+        SqliteConnection _conn;
+        readonly HashSet<string> _attached = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+        readonly TcpClient _client;
+        TdsStream _tds;
+
+        public Session(TcpClient client) { _client = client; }
+
+        public static SqliteConnection OpenFile(string path)
+        {
+            var c = new SqliteConnection("Data Source=" + (path ?? ":memory:") + ";Version=3;");
+            c.Open();
+            using (var cmd = new SqliteCommand("PRAGMA foreign_keys = ON; PRAGMA busy_timeout = 10000;", c)) cmd.ExecuteNonQuery();
+            return c;
+        }
+
+        public bool Uses(DatabaseEntry db) => Db == db || _attached.Contains(db.Name);
+        public void Kill() { try { _client.Close(); } catch { } }
+
+        /// <summary>Lets go of a database that is detached, dropped or restored.</summary>
+        public void Release(DatabaseEntry db)
+        {
+            if (Db == db) SwitchTo(Catalog.Get("master"));
+            else if (_attached.Remove(db.Name)) Exec("DETACH DATABASE [" + db.Name + "]");
+        }
+
+        void SwitchTo(DatabaseEntry db)
+        {
+            if (InTransaction) throw new SqlError(3902, "USE of another database inside a transaction is not supported by this server.");
+            if (db.SingleUser != null && db.SingleUser != this)
+                throw new SqlError(924, $"Database '{db.Name}' is already open and can only have one user at a time.", 14);
+            _conn?.Dispose();
+            _attached.Clear();
+            _conn = OpenFile(db.Path);
+            Db = db;
+        }
+
+        void Exec(string sql) { using (var c = new SqliteCommand(sql, _conn)) c.ExecuteNonQuery(); }
+
+        public void Run()
+        {
+            Current = this;
+            lock (Catalog.Lock) { Spid = _nextSpid++; Catalog.Sessions.Add(this); }
+            try
+            {
+                _tds = new TdsStream(_client.GetStream());
+                TdsMessage m;
+                while ((m = _tds.Read()) != null)
+                {
+                    var w = new TdsWriter();
+                    if (m.ResetConnection) Reset(w);
+                    switch (m.Type)
+                    {
+                        case TdsConst.PreLogin: _tds.Write(TdsConst.Reply, PreLoginReply()); continue;
+                        case TdsConst.Login7: if (!Login(m.Data, w)) { _tds.Write(TdsConst.Reply, w.ToArray()); return; } break;
+                        case TdsConst.SqlBatch: Batch(m.Data, w); break;
+                        case TdsConst.Rpc: Rpc(m.Data, w); break;
+                        case TdsConst.TransactionManager: Transaction(m.Data, w); break;
+                        case TdsConst.Attention: w.Done(0xFD, 0x20, 0, 0); break;
+                        default: w.Error(50000, 16, "unsupported request", Environment.MachineName, null); w.Done(0xFD, 0x02, 0, 0); break;
+                    }
+                    _tds.Write(TdsConst.Reply, w.ToArray());
+                }
+            }
+            catch (IOException) { }
+            catch (ObjectDisposedException) { }
+            catch (SocketException) { }
+            finally
+            {
+                lock (Catalog.Lock)
+                {
+                    Catalog.Sessions.Remove(this);
+                    foreach (var d in Catalog.Databases.Where(d => d.SingleUser == this)) d.SingleUser = null;
+                }
+                _conn?.Dispose();
+                _client.Close();
+            }
+        }
+
+        static byte[] PreLoginReply()
+        {
+            // VERSION, ENCRYPTION (2 = not supported), INSTOPT, THREADID, MARS, terminator
+            var w = new TdsWriter();
+            int off = 5 * 5 + 1;
+            void Opt(int token, int len) { w.Byte(token); w.Byte(off >> 8); w.Byte(off); w.Byte(len >> 8); w.Byte(len); off += len; }
+            Opt(0, 6); Opt(1, 1); Opt(2, 1); Opt(3, 0); Opt(4, 1);
+            w.Byte(0xFF);
+            w.Bytes(new byte[] { 13, 0, 0x06, 0x40, 0, 0 });
+            w.Byte(2); w.Byte(0); w.Byte(0);
+            return w.ToArray();
+        }
+
+        bool Login(byte[] d, TdsWriter w)
+        {
+            var r = new TdsReader(d);
+            int packetSize = BitConverter.ToInt32(d, 8);
+            HostProcess = BitConverter.ToInt32(d, 16).ToString(CultureInfo.InvariantCulture);
+            bool featureExt = (d[27] & 0x10) != 0;
+            string Field(int at) { int o = BitConverter.ToUInt16(d, at), n = BitConverter.ToUInt16(d, at + 2); return Encoding.Unicode.GetString(d, o, n * 2); }
+            HostName = Field(36); LoginName = Field(40); AppName = Field(48);
+            var dbName = Field(68);
+            if (dbName.Length == 0) dbName = "master";
+            var db = Catalog.Find(dbName);
+            try
+            {
+                if (db == null) throw new SqlError(4060, $"Cannot open database \"{dbName}\" requested by the login. The login failed.", 11);
+                SwitchTo(db);
+            }
+            catch (SqlError e)
+            {
+                w.Error(e.Number, e.Class, e.Message, Environment.MachineName, null);
+                w.Error(18456, 14, $"Login failed for user '{LoginName}'.", Environment.MachineName, null);
+                w.Done(0xFD, 0x02, 0, 0);
+                return false;
+            }
+            _initialDb = db.Name;
+            w.EnvChange(1, db.Name, "master");
+            w.EnvChangeBinary(7, TdsConst.Collation, new byte[0]);
+            w.EnvChange(2, "us_english", "");
+            w.LoginAck();
+            if (packetSize >= 512 && packetSize <= 32767) { _tds.PacketSize = packetSize; w.EnvChange(4, packetSize.ToString(CultureInfo.InvariantCulture), "4096"); }
+            if (featureExt) { w.Byte(0xAE); w.Byte(0xFF); }
+            w.Done(0xFD, 0, 0, 0);
+            return true;
+        }
+
+        void Reset(TdsWriter w)
+        {
+            if (InTransaction) { try { Exec("ROLLBACK"); } catch { } InTransaction = false; }
+            if (!Db.Name.Equals(_initialDb, StringComparison.OrdinalIgnoreCase)) SwitchTo(Catalog.Get(_initialDb));
+            w.EnvChangeBinary(18, new byte[0], new byte[0]);
+        }
+
+        static int SkipAllHeaders(byte[] d) => d.Length >= 4 ? BitConverter.ToInt32(d, 0) : 0;
+
+        void Batch(byte[] d, TdsWriter w)
+        {
+            int start = SkipAllHeaders(d);
+            var text = Encoding.Unicode.GetString(d, start, d.Length - start);
+            var ctx = new ExecContext { W = w };
+            Run(text, ctx);
+            FinishDone(w, 0xFD);
+        }
+
+        /// <summary>Clears DONE_MORE on the last DONE so that the client knows the reply ends there.</summary>
+        static void FinishDone(TdsWriter w, byte token)
+        {
+            if (w.LastDone < 0) w.Done(token, 0, 0, 0);
+            else w.ClearMore();
+        }
+
+        /// <summary>Runs a batch; stops at the first error, which goes to the client as an ERROR token.</summary>
+        public bool Run(string text, ExecContext ctx)
+        {
+            try
+            {
+                foreach (var st in Sql.Split(Sql.Tokenize(text)))
+                {
+                    Statement(st, ctx);
+                    if (ctx.Return.HasValue) break;
+                }
+                return true;
+            }
+            catch (AlreadyReported) { return false; }
+            catch (Exception e)
+            {
+                var err = Translate(e);
+                ctx.W.Error(err.Number, err.Class, err.Message, Environment.MachineName, null);
+                ctx.W.Done(ctx.InProc ? (byte)0xFF : (byte)0xFD, 0x02 | 0x01, 0, 0);
+                return false;
+            }
+        }
+
+        static SqlError Translate(Exception e)
+        {
+            if (e is SqlError s) return s;
+            var m = e.Message;
+            int n = m.Contains("no such table") ? 208 : m.Contains("no such column") ? 207 : m.Contains("UNIQUE constraint") ? 2627
+                : m.Contains("FOREIGN KEY constraint") ? 547 : m.Contains("NOT NULL constraint") ? 515 : m.Contains("syntax error") ? 102 : 50000;
+            return new SqlError(n, m);
+        }
+
+        void Transaction(byte[] d, TdsWriter w)
+        {
+            var r = new TdsReader(d, SkipAllHeaders(d));
+            int request = r.UShort();
+            var descriptor = BitConverter.GetBytes((long)Spid);
+            try
+            {
+                switch (request)
+                {
+                    case 5: Exec("BEGIN"); InTransaction = true; w.EnvChangeBinary(8, descriptor, new byte[0]); break;
+                    case 7: Exec("COMMIT"); InTransaction = false; w.EnvChangeBinary(9, new byte[0], descriptor); break;
+                    case 8: if (InTransaction) Exec("ROLLBACK"); InTransaction = false; w.EnvChangeBinary(10, new byte[0], descriptor); break;
+                    case 0: break;
+                    default: throw new SqlError(50000, "distributed transactions are not supported");
+                }
+                w.Done(0xFD, 0, 0, 0);
+            }
+            catch (Exception e)
+            {
+                var err = Translate(e);
+                w.Error(err.Number, err.Class, err.Message, Environment.MachineName, null);
+                w.Done(0xFD, 0x02, 0, 0);
+            }
+        }
+
+        class RpcParam { public string Name; public bool Output; public object Value; public string Type; }
+
+        void Rpc(byte[] d, TdsWriter w)
+        {
+            var r = new TdsReader(d, SkipAllHeaders(d));
+            while (!r.AtEnd)
+            {
+                int nameLen = r.UShort();
+                string proc = nameLen == 0xFFFF ? (r.UShort() == 10 ? "sp_executesql" : "sp_unknown") : r.UStr(nameLen);
+                r.UShort();
+                var ps = new List<RpcParam>();
+                while (!r.AtEnd && d[r.Pos] != 0x80 && d[r.Pos] != 0xFF)
+                {
+                    var p = new RpcParam { Name = r.BVarChar() };
+                    p.Output = (r.Byte() & 0x01) != 0;
+                    p.Value = r.TypedValue(out p.Type);
+                    ps.Add(p);
+                }
+                CallRpc(proc, ps, w);
+                if (!r.AtEnd) r.Byte();
+            }
+            w.ClearMore();
+        }
+
+        void CallRpc(string proc, List<RpcParam> ps, TdsWriter w)
+        {
+            var ctx = new ExecContext { W = w, InProc = true };
+            bool ok;
+            List<RpcParam> outs;
+            if (proc.Equals("sp_executesql", StringComparison.OrdinalIgnoreCase))
+            {
+                foreach (var p in ps.Skip(2)) ctx.Vars[p.Name] = p.Value;
+                ok = ps.Count == 0 || Run(Convert.ToString(ps[0].Value), ctx);
+                outs = ps.Skip(2).Where(p => p.Output).ToList();
+            }
+            else
+            {
+                var args = ps.Select(p => new ProcArg { Name = p.Name.Length > 0 ? p.Name : null, Value = p.Value, Output = p.Output }).ToList();
+                try { ctx.Return = CallProcedure(proc, args, ctx); ok = true; }
+                catch (AlreadyReported) { ok = false; }
+                catch (Exception e)
+                {
+                    var err = Translate(e);
+                    w.Error(err.Number, err.Class, err.Message, Environment.MachineName, proc);
+                    ok = false;
+                }
+                for (int i = 0; i < ps.Count; i++) if (ps[i].Output) ctx.Vars[ps[i].Name] = args[i].Value;
+                outs = ps.Where(p => p.Output).ToList();
+            }
+            w.ReturnStatus(ctx.Return ?? (ok ? 0 : -6));
+            foreach (var p in outs)
+            {
+                object v = ctx.Vars.TryGetValue(p.Name, out var x) ? x : null;
+                var col = Columns.ForDecl(p.Type) ?? Columns.ForValues(new[] { v });
+                w.Byte(0xAC); w.UShort(ps.IndexOf(p)); w.BVarChar(p.Name); w.Byte(1); w.Int(0); w.UShort(0x0001);
+                w.TypeInfo(col);
+                w.Value(col, Columns.Coerce(col, v));
+            }
+            w.Done(0xFE, ok ? 0x01 : 0x03, 0, 0);
+        }
+    }
+}

@@ -1,0 +1,170 @@
+using System;
+using System.Collections.Generic;
+using System.Data;
+using System.IO;
+using System.Linq;
+using SeldaRio.BatchXpert.Configuration;
+using SeldaRio.BatchXpert.Environment;
+using SeldaRio.CommandLine;
+using SeldaRio.Logging;
+using SeldaRio.Settings;
+using SeldaRio.Strings;
+using Xunit;
+
+namespace SeldaRio.Tests
+{
+    /// <summary>Settings class stored through ApplicationXMLSettingsBase (XML by the serializer).</summary>
+    public class SampleSettings : ApplicationXMLSettingsBase
+    {
+        public SampleSettings() { }
+        public SampleSettings(string name, string filename) : base(name, filename) { }
+        public string Server { get; set; }
+        public int Port { get; set; }
+        public LogManager.LoggingLevel Level { get; set; }
+        public List<string> Hosts { get; set; } = new List<string>();
+    }
+
+    public class LibraryTests : IDisposable
+    {
+        private readonly string _Dir = Path.Combine(Path.GetTempPath(), "SeldaRioTests-" + Guid.NewGuid().ToString("N"));
+
+        public LibraryTests()
+        {
+            Directory.CreateDirectory(_Dir);
+        }
+
+        public void Dispose()
+        {
+            Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", null);
+            Environment.SetEnvironmentVariable("BX_DATA_PATH", null);
+            try { Directory.Delete(_Dir, true); } catch (IOException) { }
+        }
+
+        [Fact]
+        public void LogManager_writes_entries_at_or_above_threshold_to_the_log_file()
+        {
+            LogManager.LoggingLevel before = LogManager.LoggingThreshold;
+            try
+            {
+                LogManager.SetUpDefaultListeners(_Dir);
+                LogManager.LoggingThreshold = LogManager.LoggingLevel.Warning;
+                var log = new Logger("Test");
+                log.Info("below threshold");
+                log.Error("above threshold");
+                LogManager.DefLogger.Warning("default logger at threshold");
+
+                string file = Directory.GetFiles(_Dir, "*.log").Single();
+                string text;
+                using (var stream = new FileStream(file, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                    text = new StreamReader(stream).ReadToEnd();
+                Assert.Contains("\tError\t", text);
+                Assert.Contains("above threshold", text);
+                Assert.Contains("default logger at threshold", text);
+                Assert.DoesNotContain("below threshold", text);
+            }
+            finally
+            {
+                LogManager.LoggingThreshold = before;
+            }
+        }
+
+        [Fact]
+        public void BxInstallation_paths_follow_the_settings_and_default_to_the_program_folder()
+        {
+            string sep = Path.DirectorySeparatorChar.ToString();
+            Assert.Equal(AppDomain.CurrentDomain.BaseDirectory.TrimEnd('/', '\\') + sep, BxInstallation.GetBatchXpertPath());
+
+            Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", _Dir);
+            Environment.SetEnvironmentVariable("BX_DATA_PATH", Path.Combine(_Dir, "data"));
+            Assert.Equal(_Dir + sep, BxInstallation.GetBatchXpertPath());
+            Assert.Equal(_Dir, BxInstallation.GetVelvibexBinPath());
+            Assert.Equal(Path.Combine(_Dir, "data", "Log") + sep, BxInstallation.GetLogfilePath());
+            // Without its "Tools/Commandline Tools" folder the tools lie in the installation folder itself.
+            Assert.Equal(_Dir + sep, BxInstallation.GetBatchXpertCommandLineToolsPath());
+            Directory.CreateDirectory(Path.Combine(_Dir, "Tools", "Commandline Tools"));
+            Assert.Equal(Path.Combine(_Dir, "Tools", "Commandline Tools") + sep, BxInstallation.GetBatchXpertCommandLineToolsPath());
+        }
+
+        [Fact]
+        public void ApplicationXMLSettingsBase_saves_and_loads_properties_through_the_serializer()
+        {
+            string file = Path.Combine(_Dir, "app.settings");
+            var first = new SampleSettings("First", file) { Server = "127.0.0.1", Port = 1433, Level = LogManager.LoggingLevel.Error };
+            first.Hosts.AddRange(new[] { "a", "b" });
+            first.Save();
+            new SampleSettings("Second", file) { Server = "other" }.Save();
+
+            var loaded = (SampleSettings)new SampleSettings("First", file).Load();
+            Assert.Equal("127.0.0.1", loaded.Server);
+            Assert.Equal(1433, loaded.Port);
+            Assert.Equal(LogManager.LoggingLevel.Error, loaded.Level);
+            Assert.Equal(new[] { "a", "b" }, loaded.Hosts);
+            Assert.Equal("other", ((SampleSettings)new SampleSettings("Second", file).Load()).Server);
+        }
+
+        [Fact]
+        public void GeneralBatchXpertSettings_round_trip_through_the_installation_config()
+        {
+            Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", _Dir);
+            var settings = new GeneralBatchXpertSettings();
+            settings.BdeConnection = "Data Source=127.0.0.1;Initial Catalog=BDE";
+            settings.LogLevel = LogManager.LoggingLevel.Debug;
+            settings.Save();
+
+            Assert.True(File.Exists(Path.Combine(_Dir, "BatchXpert.config")));
+            var loaded = new GeneralBatchXpertSettings();
+            loaded.Load();
+            Assert.Equal("Data Source=127.0.0.1;Initial Catalog=BDE", loaded.BdeConnection);
+            Assert.Equal(LogManager.LoggingLevel.Debug, loaded.LogLevel);
+        }
+
+        [Fact]
+        public void VisuSettings_round_trip_through_the_ini_file()
+        {
+            var file = new FileInfo(Path.Combine(_Dir, "BX.ini"));
+            var settings = new VisuSettings(file) { StationNo = 3, BDEConnectionString = "Integrated Security=SSPI;Initial Catalog=BDE;Data Source=127.0.0.1" };
+            settings.Save();
+
+            var loaded = new VisuSettings(new FileInfo(file.FullName)).Load();
+            Assert.Equal(3, loaded.StationNo);
+            Assert.Equal(settings.BDEConnectionString, loaded.BDEConnectionString);
+            Assert.Contains("[Database]", File.ReadAllText(file.FullName));
+        }
+
+        [Fact]
+        public void CommandLineParser_reads_values_and_rejects_a_missing_required_argument()
+        {
+            var age = new IntegerCmdArguement("age") { isOptional = false };
+            var conn = new StringCmdArgument("c", "") { isOptional = true };
+            var parser = new SeldaRio.CommandLine.CommandLineParser();
+            parser.Arguments.Add(age);
+            parser.Arguments.Add(conn);
+
+            parser.Parse("prog.exe -age=30 -c='Data Source=127.0.0.1'");
+            Assert.Equal(30, age.Value);
+            Assert.Contains("Data Source=127.0.0.1", conn.Value);
+
+            Assert.Throws<ArgumentNullException>(() => { parser.Parse("prog.exe -c=x"); });
+        }
+
+        [Fact]
+        public void CSV_written_from_a_table_reads_back_and_reports_surplus_fields()
+        {
+            var table = new DataTable();
+            table.Columns.Add("Name");
+            table.Columns.Add("Value");
+            table.Rows.Add("a", "1");
+            table.Rows.Add("b", "2");
+            string csv = new CSVStringWriter().toString(table);
+
+            var reader = new CSVStringReader();
+            DataTable read = reader.fromString(csv);
+            Assert.Equal(new[] { "Name", "Value" }, read.Columns.Cast<DataColumn>().Select(c => c.ColumnName));
+            Assert.Equal("2", read.Rows[1]["Value"]);
+
+            reader.BlockMoreColoumsThanHeaders = true;
+            reader.fromString(csv + "c;3;extra\r\n");
+            Assert.Single(reader.Exceptions);
+        }
+    }
+}
