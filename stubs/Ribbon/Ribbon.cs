@@ -133,7 +133,7 @@ namespace System.Windows.Forms
                 RibbonTab first = null;
                 foreach (var t in Tabs) if (t.Visible) { first = t; break; }
                 if (_activeTab != null && first != null) ActiveTab = first;  // the active tab was removed
-                else if (_activeTab == null) _activeTab = first;             // first tab of an empty ribbon
+                else _activeTab = first;                                     // first tab of an empty ribbon, or none
             }
             ScheduleBuild();
         }

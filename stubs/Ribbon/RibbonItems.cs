@@ -273,11 +273,7 @@ namespace System.Windows.Forms
 
         internal override Control CreateHost() => _hostedControl;
 
-        internal override void UpdateHost()
-        {
-            base.UpdateHost();
-            Host.Height = Math.Min(Host.Height, Ribbon.ContentHeight);
-        }
+        internal override void UpdateHost() { Host.Height = Math.Min(Host.Height, Ribbon.ContentHeight); }
 
         internal override void Detach()
         {

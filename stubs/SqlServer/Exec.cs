@@ -262,6 +262,22 @@ namespace SqlServerStandIn
                 }
         }
 
+        public object ObjectId(string name)
+        {
+            using (var c = new SqliteCommand("SELECT rowid FROM sqlite_master WHERE name = @n COLLATE NOCASE", _conn))
+            {
+                c.Parameters.Add(new SqliteParameter("@n", name));
+                var r = c.ExecuteScalar();
+                if (r != null) return r;
+            }
+            if (!HasProcedureTable()) return DBNull.Value;
+            using (var c = new SqliteCommand("SELECT 1000000 + rowid FROM __procedures WHERE name = @n", _conn))
+            {
+                c.Parameters.Add(new SqliteParameter("@n", name));
+                return c.ExecuteScalar() ?? DBNull.Value;
+            }
+        }
+
         bool HasProcedureTable()
         {
             using (var c = new SqliteCommand("SELECT count(*) FROM sqlite_master WHERE name = '__procedures'", _conn)) return Convert.ToInt64(c.ExecuteScalar()) > 0;

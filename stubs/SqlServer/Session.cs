@@ -208,7 +208,9 @@ namespace SqlServerStandIn
         static SqlError Translate(Exception e)
         {
             if (e is SqlError s) return s;
-            var m = e.Message;
+            var m = e.Message.Split('\n').Last().Trim();
+            if (m.StartsWith("no such table: ")) return new SqlError(208, $"Invalid object name '{m.Substring(15)}'.");
+            if (m.StartsWith("no such column: ")) return new SqlError(207, $"Invalid column name '{m.Substring(16)}'.");
             int n = m.Contains("no such table") ? 208 : m.Contains("no such column") ? 207 : m.Contains("UNIQUE constraint") ? 2627
                 : m.Contains("FOREIGN KEY constraint") ? 547 : m.Contains("NOT NULL constraint") ? 515 : m.Contains("syntax error") ? 102 : 50000;
             return new SqlError(n, m);
@@ -295,7 +297,7 @@ namespace SqlServerStandIn
                 var col = Columns.ForDecl(p.Type) ?? Columns.ForValues(new[] { v });
                 w.Byte(0xAC); w.UShort(ps.IndexOf(p)); w.BVarChar(p.Name); w.Byte(1); w.Int(0); w.UShort(0x0001);
                 w.TypeInfo(col);
-                w.Value(col, Columns.Coerce(col, v));
+                w.Value(col, v);
             }
             w.Done(0xFE, ok ? 0x01 : 0x03, 0, 0);
         }

@@ -54,7 +54,7 @@ Public Class GroupAlarmTests
             Assert.Equal(&HC01, WaitForValue(groupStatus, &HC01))
 
             module1.Value = 0            ' module 1's alarm goes
-            Assert.Equal(&HC01, WaitForValue(groupStatus, &HC01))
+            Assert.Equal(&HC00, WaitForValue(groupStatus, &HC00))
         End Using
         scada.DisconnectFromGp()
     End Sub

@@ -187,7 +187,7 @@ namespace SeldaRio.BatchXpert.DataBase
         };
 
         private BatchConfigDataSet _DataSet;
-        private string _UserName = Environment.UserName;
+        private string _UserName = System.Environment.UserName;
 
         public event EventHandler isDirtyChanged;
 

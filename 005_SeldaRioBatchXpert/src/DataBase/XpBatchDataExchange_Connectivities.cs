@@ -9,7 +9,6 @@ namespace SeldaRio.BatchXpert.DataBase
     using Microsoft.VisualBasic.CompilerServices;
     using SeldaRio;
     using BatchConfiguration;
-    using SeldaRio.Forms.Printing;
 
     #region "Readers"
 

@@ -479,9 +479,9 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
         /// The list is grouped by kind in the order below, and each group is ordered by NO. Units
         /// are not included. Each call runs eleven separate queries, one per kind.
         /// </summary>
-        private IList<DatabaseIOControlModuleBase> GetControlModules()
+        private IList<DatabaseControlModuleBase> GetControlModules()
         {
-            List<DatabaseIOControlModuleBase> list = new List<DatabaseIOControlModuleBase>();
+            List<DatabaseControlModuleBase> list = new List<DatabaseControlModuleBase>();
             list.AddRange(GetActuators());
             list.AddRange(GetDigitalInputs());
             list.AddRange(GetAnalogInputs());

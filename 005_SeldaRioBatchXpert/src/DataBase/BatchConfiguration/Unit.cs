@@ -146,7 +146,7 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
         /// </summary>
         public EnumControlModules ModuleType
         {
-            get { return SeldaRio.BatchXpert.DataBase.BatchConfiguration.EnumControlModules.Unit; }
+            get { return SeldaRio.BatchXpert.DataBase.EnumControlModules.Unit; }
         }
 
         /// <summary>

@@ -219,6 +219,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_AINRow NewBC_AINRow() { return (BC_AINRow)NewRow(); }
             public void AddBC_AINRow(BC_AINRow row) { Rows.Add(row); }
             public void RemoveBC_AINRow(BC_AINRow row) { Rows.Remove(row); }
+            public BC_AINRow AddBC_AINRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_AINRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -248,6 +249,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_AREASRow NewBC_AREASRow() { return (BC_AREASRow)NewRow(); }
             public void AddBC_AREASRow(BC_AREASRow row) { Rows.Add(row); }
             public void RemoveBC_AREASRow(BC_AREASRow row) { Rows.Remove(row); }
+            public BC_AREASRow AddBC_AREASRow(int NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2); }
             public BC_AREASRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -270,6 +272,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_CLASSESRow NewBC_CLASSESRow() { return (BC_CLASSESRow)NewRow(); }
             public void AddBC_CLASSESRow(BC_CLASSESRow row) { Rows.Add(row); }
             public void RemoveBC_CLASSESRow(BC_CLASSESRow row) { Rows.Remove(row); }
+            public BC_CLASSESRow AddBC_CLASSESRow(int NO, int BC_AREA_NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(NO, BC_AREA_NO, TEXT_0, TEXT_1, TEXT_2); }
             public BC_CLASSESRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -296,6 +299,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_COUNTERRow NewBC_COUNTERRow() { return (BC_COUNTERRow)NewRow(); }
             public void AddBC_COUNTERRow(BC_COUNTERRow row) { Rows.Add(row); }
             public void RemoveBC_COUNTERRow(BC_COUNTERRow row) { Rows.Remove(row); }
+            public BC_COUNTERRow AddBC_COUNTERRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_COUNTERRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -326,6 +330,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_DINRow NewBC_DINRow() { return (BC_DINRow)NewRow(); }
             public void AddBC_DINRow(BC_DINRow row) { Rows.Add(row); }
             public void RemoveBC_DINRow(BC_DINRow row) { Rows.Remove(row); }
+            public BC_DINRow AddBC_DINRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_DINRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -355,6 +360,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_ENG_UNITSRow NewBC_ENG_UNITSRow() { return (BC_ENG_UNITSRow)NewRow(); }
             public void AddBC_ENG_UNITSRow(BC_ENG_UNITSRow row) { Rows.Add(row); }
             public void RemoveBC_ENG_UNITSRow(BC_ENG_UNITSRow row) { Rows.Remove(row); }
+            public BC_ENG_UNITSRow AddBC_ENG_UNITSRow(string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(TEXT_0, TEXT_1, TEXT_2); }
             public BC_ENG_UNITSRow FindByTEXT_0(string TEXT_0) { return FindRow(TEXT_0); }
         }
 
@@ -378,6 +384,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_ENUM_VALSRow NewBC_ENUM_VALSRow() { return (BC_ENUM_VALSRow)NewRow(); }
             public void AddBC_ENUM_VALSRow(BC_ENUM_VALSRow row) { Rows.Add(row); }
             public void RemoveBC_ENUM_VALSRow(BC_ENUM_VALSRow row) { Rows.Remove(row); }
+            public BC_ENUM_VALSRow AddBC_ENUM_VALSRow(int BC_ENUM_NO, int NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(BC_ENUM_NO, NO, TEXT_0, TEXT_1, TEXT_2); }
             public BC_ENUM_VALSRow FindByBC_ENUM_NONO(int BC_ENUM_NO, int NO) { return FindRow(BC_ENUM_NO, NO); }
         }
 
@@ -400,6 +407,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_ENUMSRow NewBC_ENUMSRow() { return (BC_ENUMSRow)NewRow(); }
             public void AddBC_ENUMSRow(BC_ENUMSRow row) { Rows.Add(row); }
             public void RemoveBC_ENUMSRow(BC_ENUMSRow row) { Rows.Remove(row); }
+            public BC_ENUMSRow AddBC_ENUMSRow(int NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2); }
             public BC_ENUMSRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -423,6 +431,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_LIMITSRow NewBC_LIMITSRow() { return (BC_LIMITSRow)NewRow(); }
             public void AddBC_LIMITSRow(BC_LIMITSRow row) { Rows.Add(row); }
             public void RemoveBC_LIMITSRow(BC_LIMITSRow row) { Rows.Remove(row); }
+            public BC_LIMITSRow AddBC_LIMITSRow(int NO, string DESCRIPTION, int LIMIT) { return AddRowValues(NO, DESCRIPTION, LIMIT); }
             public BC_LIMITSRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -442,6 +451,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_MSGRow NewBC_MSGRow() { return (BC_MSGRow)NewRow(); }
             public void AddBC_MSGRow(BC_MSGRow row) { Rows.Add(row); }
             public void RemoveBC_MSGRow(BC_MSGRow row) { Rows.Remove(row); }
+            public BC_MSGRow AddBC_MSGRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_MSGRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -471,6 +481,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PARAM_TYPESRow NewBC_PARAM_TYPESRow() { return (BC_PARAM_TYPESRow)NewRow(); }
             public void AddBC_PARAM_TYPESRow(BC_PARAM_TYPESRow row) { Rows.Add(row); }
             public void RemoveBC_PARAM_TYPESRow(BC_PARAM_TYPESRow row) { Rows.Remove(row); }
+            public BC_PARAM_TYPESRow AddBC_PARAM_TYPESRow(int NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2); }
             public BC_PARAM_TYPESRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -492,6 +503,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PARAM_VISURow NewBC_PARAM_VISURow() { return (BC_PARAM_VISURow)NewRow(); }
             public void AddBC_PARAM_VISURow(BC_PARAM_VISURow row) { Rows.Add(row); }
             public void RemoveBC_PARAM_VISURow(BC_PARAM_VISURow row) { Rows.Remove(row); }
+            public BC_PARAM_VISURow AddBC_PARAM_VISURow(int NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2); }
             public BC_PARAM_VISURow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -513,6 +525,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PARAMSRow NewBC_PARAMSRow() { return (BC_PARAMSRow)NewRow(); }
             public void AddBC_PARAMSRow(BC_PARAMSRow row) { Rows.Add(row); }
             public void RemoveBC_PARAMSRow(BC_PARAMSRow row) { Rows.Remove(row); }
+            public BC_PARAMSRow AddBC_PARAMSRow(int ID, int NO, int BC_PHASE_ID, string TEXT_0, string TEXT_1, string TEXT_2, double VAL, double MIN_VAL, double MAX_VAL, string FORMAT, int BC_PARAM_TYPE, int BC_PARAM_VISU, string BC_ENG_UNIT_TEXT, int BC_ENUM_NO, int M_MATERIAL_BASIC, int M_MATERIAL_TYPE, string COMMENT) { return AddRowValues(ID, NO, BC_PHASE_ID, TEXT_0, TEXT_1, TEXT_2, VAL, MIN_VAL, MAX_VAL, FORMAT, BC_PARAM_TYPE, BC_PARAM_VISU, BC_ENG_UNIT_TEXT, BC_ENUM_NO, M_MATERIAL_BASIC, M_MATERIAL_TYPE, COMMENT); }
             public BC_PARAMSRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -552,6 +565,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PHASESRow NewBC_PHASESRow() { return (BC_PHASESRow)NewRow(); }
             public void AddBC_PHASESRow(BC_PHASESRow row) { Rows.Add(row); }
             public void RemoveBC_PHASESRow(BC_PHASESRow row) { Rows.Remove(row); }
+            public BC_PHASESRow AddBC_PHASESRow(int ID, int NO, int BC_CLASS_NO, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT) { return AddRowValues(ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, COMMENT); }
             public BC_PHASESRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -578,6 +592,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PIDRow NewBC_PIDRow() { return (BC_PIDRow)NewRow(); }
             public void AddBC_PIDRow(BC_PIDRow row) { Rows.Add(row); }
             public void RemoveBC_PIDRow(BC_PIDRow row) { Rows.Remove(row); }
+            public BC_PIDRow AddBC_PIDRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_PIDRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -607,6 +622,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PLCSRow NewBC_PLCSRow() { return (BC_PLCSRow)NewRow(); }
             public void AddBC_PLCSRow(BC_PLCSRow row) { Rows.Add(row); }
             public void RemoveBC_PLCSRow(BC_PLCSRow row) { Rows.Remove(row); }
+            public BC_PLCSRow AddBC_PLCSRow(int NO, string TEXT_0, string TEXT_1, string TEXT_2, string PLC_ADDRESS, string PLC_TYPE, string PLC_CONN_PARAMS) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2, PLC_ADDRESS, PLC_TYPE, PLC_CONN_PARAMS); }
             public BC_PLCSRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -643,6 +659,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_PROPERTIESRow NewBC_PROPERTIESRow() { return (BC_PROPERTIESRow)NewRow(); }
             public void AddBC_PROPERTIESRow(BC_PROPERTIESRow row) { Rows.Add(row); }
             public void RemoveBC_PROPERTIESRow(BC_PROPERTIESRow row) { Rows.Remove(row); }
+            public BC_PROPERTIESRow AddBC_PROPERTIESRow(int ID, int NO, int BC_CLASS_NO, string TEXT_0, string TEXT_1, string TEXT_2, double VAL, string BC_ENG_UNIT_TEXT, int BC_ENUM_NO) { return AddRowValues(ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, VAL, BC_ENG_UNIT_TEXT, BC_ENUM_NO); }
             public BC_PROPERTIESRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -671,6 +688,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_RECIPE_TEXTRow NewBC_RECIPE_TEXTRow() { return (BC_RECIPE_TEXTRow)NewRow(); }
             public void AddBC_RECIPE_TEXTRow(BC_RECIPE_TEXTRow row) { Rows.Add(row); }
             public void RemoveBC_RECIPE_TEXTRow(BC_RECIPE_TEXTRow row) { Rows.Remove(row); }
+            public BC_RECIPE_TEXTRow AddBC_RECIPE_TEXTRow(int ID, int NO, int BC_AREA_NO, string TEXT_0, string TEXT_1, string TEXT_2, string VERSION, int STATUS, int TYPE, string RECIPE_GROUP, string CREATOR, DateTime CREATED_DATE, string CHANGED_BY, DateTime CHANGED_DATE) { return AddRowValues(ID, NO, BC_AREA_NO, TEXT_0, TEXT_1, TEXT_2, VERSION, STATUS, TYPE, RECIPE_GROUP, CREATOR, CREATED_DATE, CHANGED_BY, CHANGED_DATE); }
             public BC_RECIPE_TEXTRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -697,11 +715,12 @@ namespace SeldaRio.BatchXpert.DataBase
         [Serializable]
         public partial class BC_RECIPESDataTable : TypedDataTable<BC_RECIPESRow>
         {
-            public BC_RECIPESDataTable() : base("BC_RECIPES", "ID int*, BC_RECIPE_NO int, BC_CLASS_NO int, VERSION string, CHANGED_BY string") { }
+            public BC_RECIPESDataTable() : base("BC_RECIPES", "ID int*, BC_RECIPE_NO int, BC_CLASS_NO int, VERSION string, CHANGED_BY string, COMMENT string") { }
             protected BC_RECIPESDataTable(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context) { }
             public BC_RECIPESRow NewBC_RECIPESRow() { return (BC_RECIPESRow)NewRow(); }
             public void AddBC_RECIPESRow(BC_RECIPESRow row) { Rows.Add(row); }
             public void RemoveBC_RECIPESRow(BC_RECIPESRow row) { Rows.Remove(row); }
+            public BC_RECIPESRow AddBC_RECIPESRow(int ID, int BC_RECIPE_NO, int BC_CLASS_NO, string VERSION, string CHANGED_BY, string COMMENT) { return AddRowValues(ID, BC_RECIPE_NO, BC_CLASS_NO, VERSION, CHANGED_BY, COMMENT); }
             public BC_RECIPESRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -713,6 +732,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public int BC_CLASS_NO { get { return this.Field<int>("BC_CLASS_NO"); } set { this["BC_CLASS_NO"] = value; } }
             public string VERSION { get { return this.Field<string>("VERSION"); } set { this["VERSION"] = value; } }
             public string CHANGED_BY { get { return this.Field<string>("CHANGED_BY"); } set { this["CHANGED_BY"] = value; } }
+            public string COMMENT { get { return this.Field<string>("COMMENT"); } set { this["COMMENT"] = value; } }
             public BC_CLASSESRow BC_CLASSESRow { get { return (BC_CLASSESRow)GetParentRow(Table.ParentRelations["FK_BC_RECIPES_BC_CLASSES"]); } set { SetParentRow(value, Table.ParentRelations["FK_BC_RECIPES_BC_CLASSES"]); } }
             public BC_STEP_PHASESRow[] GetBC_STEP_PHASESRows() { return (BC_STEP_PHASESRow[])GetChildRows(Table.ChildRelations["FK_BC_STEP_PHASES_BC_RECIPES"]); }
         }
@@ -725,6 +745,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_STEP_PHASESRow NewBC_STEP_PHASESRow() { return (BC_STEP_PHASESRow)NewRow(); }
             public void AddBC_STEP_PHASESRow(BC_STEP_PHASESRow row) { Rows.Add(row); }
             public void RemoveBC_STEP_PHASESRow(BC_STEP_PHASESRow row) { Rows.Remove(row); }
+            public BC_STEP_PHASESRow AddBC_STEP_PHASESRow(int ID, int NO, int BC_RECIPE_ID, int BC_PHASE_ID) { return AddRowValues(ID, NO, BC_RECIPE_ID, BC_PHASE_ID); }
             public BC_STEP_PHASESRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -748,6 +769,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_STEP_SETPOINTSRow NewBC_STEP_SETPOINTSRow() { return (BC_STEP_SETPOINTSRow)NewRow(); }
             public void AddBC_STEP_SETPOINTSRow(BC_STEP_SETPOINTSRow row) { Rows.Add(row); }
             public void RemoveBC_STEP_SETPOINTSRow(BC_STEP_SETPOINTSRow row) { Rows.Remove(row); }
+            public BC_STEP_SETPOINTSRow AddBC_STEP_SETPOINTSRow(int ID, int BC_STEP_PHASE_ID, int BC_PARAM_ID, double VAL) { return AddRowValues(ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL); }
             public BC_STEP_SETPOINTSRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -770,6 +792,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_SWITCHRow NewBC_SWITCHRow() { return (BC_SWITCHRow)NewRow(); }
             public void AddBC_SWITCHRow(BC_SWITCHRow row) { Rows.Add(row); }
             public void RemoveBC_SWITCHRow(BC_SWITCHRow row) { Rows.Remove(row); }
+            public BC_SWITCHRow AddBC_SWITCHRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_SWITCHRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -799,6 +822,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_UNITSRow NewBC_UNITSRow() { return (BC_UNITSRow)NewRow(); }
             public void AddBC_UNITSRow(BC_UNITSRow row) { Rows.Add(row); }
             public void RemoveBC_UNITSRow(BC_UNITSRow row) { Rows.Remove(row); }
+            public BC_UNITSRow AddBC_UNITSRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, int TYPE, int BC_CLASS_NO) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO); }
             public BC_UNITSRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -826,6 +850,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_FCRow NewBC_FCRow() { return (BC_FCRow)NewRow(); }
             public void AddBC_FCRow(BC_FCRow row) { Rows.Add(row); }
             public void RemoveBC_FCRow(BC_FCRow row) { Rows.Remove(row); }
+            public BC_FCRow AddBC_FCRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_FCRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -855,6 +880,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_MODULXRow NewBC_MODULXRow() { return (BC_MODULXRow)NewRow(); }
             public void AddBC_MODULXRow(BC_MODULXRow row) { Rows.Add(row); }
             public void RemoveBC_MODULXRow(BC_MODULXRow row) { Rows.Remove(row); }
+            public BC_MODULXRow AddBC_MODULXRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_MODULXRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -884,6 +910,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_VALUESRow NewBC_VALUESRow() { return (BC_VALUESRow)NewRow(); }
             public void AddBC_VALUESRow(BC_VALUESRow row) { Rows.Add(row); }
             public void RemoveBC_VALUESRow(BC_VALUESRow row) { Rows.Remove(row); }
+            public BC_VALUESRow AddBC_VALUESRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_VALUESRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -914,6 +941,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public PROJECT_INFORMATIONRow NewPROJECT_INFORMATIONRow() { return (PROJECT_INFORMATIONRow)NewRow(); }
             public void AddPROJECT_INFORMATIONRow(PROJECT_INFORMATIONRow row) { Rows.Add(row); }
             public void RemovePROJECT_INFORMATIONRow(PROJECT_INFORMATIONRow row) { Rows.Remove(row); }
+            public PROJECT_INFORMATIONRow AddPROJECT_INFORMATIONRow(int ID, string NAME, string VAL) { return AddRowValues(ID, NAME, VAL); }
             public PROJECT_INFORMATIONRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -933,6 +961,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_MMRow NewBC_MMRow() { return (BC_MMRow)NewRow(); }
             public void AddBC_MMRow(BC_MMRow row) { Rows.Add(row); }
             public void RemoveBC_MMRow(BC_MMRow row) { Rows.Remove(row); }
+            public BC_MMRow AddBC_MMRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_MMRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -962,6 +991,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_STATIONSRow NewBC_STATIONSRow() { return (BC_STATIONSRow)NewRow(); }
             public void AddBC_STATIONSRow(BC_STATIONSRow row) { Rows.Add(row); }
             public void RemoveBC_STATIONSRow(BC_STATIONSRow row) { Rows.Remove(row); }
+            public BC_STATIONSRow AddBC_STATIONSRow(int NO, string TEXT_0, string TEXT_1, string TEXT_2, string STATION_ADRESS) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2, STATION_ADRESS); }
             public BC_STATIONSRow FindByNO(int NO) { return FindRow(NO); }
         }
 
@@ -983,6 +1013,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_VERSIONRow NewBC_VERSIONRow() { return (BC_VERSIONRow)NewRow(); }
             public void AddBC_VERSIONRow(BC_VERSIONRow row) { Rows.Add(row); }
             public void RemoveBC_VERSIONRow(BC_VERSIONRow row) { Rows.Remove(row); }
+            public BC_VERSIONRow AddBC_VERSIONRow(string VERSION, DateTime DATE) { return AddRowValues(VERSION, DATE); }
             public BC_VERSIONRow FindByVERSION(string VERSION) { return FindRow(VERSION); }
         }
 
@@ -1001,6 +1032,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_POLYGONRow NewBC_POLYGONRow() { return (BC_POLYGONRow)NewRow(); }
             public void AddBC_POLYGONRow(BC_POLYGONRow row) { Rows.Add(row); }
             public void RemoveBC_POLYGONRow(BC_POLYGONRow row) { Rows.Remove(row); }
+            public BC_POLYGONRow AddBC_POLYGONRow(int BC_PLC_NO, int NO, string CODE, string TEXT_0, string TEXT_1, string TEXT_2, string COMMENT, string IO_ADRESS, string STATION_ADRESS, string STATION_NAME, string FORMAT, string BC_ENG_UNIT_TEXT) { return AddRowValues(BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT); }
             public BC_POLYGONRow FindByBC_PLC_NONO(int BC_PLC_NO, int NO) { return FindRow(BC_PLC_NO, NO); }
         }
 
@@ -1030,6 +1062,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public BC_UNIT_CMRow NewBC_UNIT_CMRow() { return (BC_UNIT_CMRow)NewRow(); }
             public void AddBC_UNIT_CMRow(BC_UNIT_CMRow row) { Rows.Add(row); }
             public void RemoveBC_UNIT_CMRow(BC_UNIT_CMRow row) { Rows.Remove(row); }
+            public BC_UNIT_CMRow AddBC_UNIT_CMRow(int UNIT_PLC_NO, int UNIT_NO, int MOD_PLC_NO, int MOD_NO, string MOD_TYPE) { return AddRowValues(UNIT_PLC_NO, UNIT_NO, MOD_PLC_NO, MOD_NO, MOD_TYPE); }
             public BC_UNIT_CMRow FindByUNIT_PLC_NOUNIT_NOMOD_PLC_NOMOD_NOMOD_TYPE(int UNIT_PLC_NO, int UNIT_NO, int MOD_PLC_NO, int MOD_NO, string MOD_TYPE) { return FindRow(UNIT_PLC_NO, UNIT_NO, MOD_PLC_NO, MOD_NO, MOD_TYPE); }
         }
 
