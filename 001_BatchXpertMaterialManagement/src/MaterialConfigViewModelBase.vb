@@ -26,9 +26,9 @@ Public MustInherit Class MaterialConfigViewModelBase(Of ModelType)
             ' German reads TEXT_1 and French reads TEXT_2. Every other language, including the
             ' default, reads TEXT_0.
             Select Case _MaterialConfig.LanguageID
-                Case EnumLanguageID.German
+                Case EnumLanguageID.Lang1
                     Return CStr(drModle("TEXT_1"))
-                Case EnumLanguageID.French
+                Case EnumLanguageID.Lang2
                     Return CStr(drModle("TEXT_2"))
                 Case Else
                     Return CStr(drModle("TEXT_0"))

@@ -162,8 +162,8 @@ Public Class SelectPhaseIDDialog
         ' Chooses the text column from the language: TEXT_1 for DE, TEXT_2 for FR, and TEXT_0 for
         ' any other language.
         Select Case _BC.LanguageID
-            Case BC.EnumLanguageID.DE : Return dr.Item("TEXT_1")
-            Case BC.EnumLanguageID.FR : Return dr.Item("TEXT_2")
+            Case BC.EnumLanguageID.Lang1 : Return dr.Item("TEXT_1")
+            Case BC.EnumLanguageID.Lang2 : Return dr.Item("TEXT_2")
             Case Else : Return dr.Item("TEXT_0")
         End Select
     End Function

@@ -155,9 +155,9 @@ Public Class SelectPhaseIDDialog
 	''' </summary>
 	Private Function GetRowText(dr As System.Data.DataRow) As String
 		Select Case _BC.LanguageID
-			Case SeldaRio.BatchXpert.DataBase.EnumLanguageID.German
+			Case SeldaRio.BatchXpert.DataBase.EnumLanguageID.Lang1
 				Return dr("TEXT_1")
-			Case SeldaRio.BatchXpert.DataBase.EnumLanguageID.French
+			Case SeldaRio.BatchXpert.DataBase.EnumLanguageID.Lang2
 				Return dr("TEXT_2")
 			Case Else
 				Return dr("TEXT_0")

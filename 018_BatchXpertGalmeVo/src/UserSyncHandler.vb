@@ -100,7 +100,7 @@ Public Class UserSyncHandler
             For Each role In roles
                 If role.UserIDs.Contains(CInt(user.UserID)) Then
                     user.Roles.Add(role)
-                    For Each right In role.Rights
+                    For Each right As KeyValuePair(Of Integer, Integer) In role.Rights
                         If user.Rights.ContainsKey(right.Key) Then
                             ' A user in several roles gets the bitwise OR of their flags for each
                             ' object, e.g. 0x1 from one role and 0x4 from another give 0x5.

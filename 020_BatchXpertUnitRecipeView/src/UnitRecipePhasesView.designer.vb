@@ -55,7 +55,7 @@ Partial Class UnitRecipePhasesView
         '
         Me._BatchConfig.ConnectionString = "Integrated Security=SSPI;Persist Security Info=False;Initial Catalog=BatchConfig;" & _
     "Data Source=.\GALDATIA"
-        Me._BatchConfig.LanguageID = SeldaRio.BatchXpert.DataBase.EnumLanguageID.E
+        Me._BatchConfig.LanguageID = SeldaRio.BatchXpert.DataBase.EnumLanguageID.LangID0
         '
         '_RecipeReader
         '

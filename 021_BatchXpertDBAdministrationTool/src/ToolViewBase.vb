@@ -31,7 +31,15 @@ Public Class ToolViewBase
 
 #Region "Public Properties"
 
-    
+    ''' <summary>
+    ''' The tab the host shows for this view; each view returns its own.
+    ''' </summary>
+    Friend Overridable ReadOnly Property RibbonToolTab As RibbonTab
+        Get
+            Return Nothing
+        End Get
+    End Property
+
 
     'by overwriting it is possible to open the sql connection properly
     Overridable Property SQLBDEConnection() As SqlConnection

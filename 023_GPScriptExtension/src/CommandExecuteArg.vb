@@ -1,5 +1,6 @@
 Imports System
 
+Partial Public Class GPScriptExtensionManager
 Public Class CommandExecuteArg
     Inherits EventArgs
 
@@ -12,4 +13,5 @@ Public Class CommandExecuteArg
             _Command = value
         End Set
     End Property
+End Class
 End Class

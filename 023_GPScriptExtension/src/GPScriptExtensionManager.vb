@@ -47,6 +47,7 @@ Public Class GPScriptExtensionManager
                 _GPIntf.ConnectToGp(Environment.CommandLine)
                 _Log.Debug("Setting up Evaluation Engine")
                 _Eval.AddEnvironmentFunctions(New BatchXpertExtensions(_GPIntf))
+                _Eval.AddEnvironmentFunctions(New CommonExtensions(_GPIntf))
                 _Log.Debug("Connecting to Execute Variable")
                 _ExecuteValueItem = GetOrCreateValueItem(_GPIntf, _GroupName, _ExecVarName)
                 AddHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged

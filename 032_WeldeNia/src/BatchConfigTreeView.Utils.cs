@@ -1,7 +1,6 @@
 using System;
 using System.Windows.Forms;
 using SeldaRio.BatchXpert.Utils;
-using Action = SeldaRio.Translation.Action;
 using WeldeNia.UI;
 using WeldeNia.Tree_View;
 

@@ -8,7 +8,6 @@ using SeldaRio.BatchXpert.DataBase;
 using SeldaRio.BatchXpert.Forms;
 using SeldaRio.Forms;
 using SeldaRio.Logging;
-using SeldaRio.Translation;
 
 namespace WeldeNia
 {

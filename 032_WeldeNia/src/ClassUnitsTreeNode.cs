@@ -1,6 +1,5 @@
 using System.Data;
 using SeldaRio.BatchXpert.DataBase;
-using SeldaRio.Translation;
 
 namespace WeldeNia 
 {

@@ -1,4 +1,3 @@
-using WeldeNia.batchConfigDataSetTableAdapters;
 using SeldaRio.BatchXpert;
 using SeldaRio.BatchXpert.Utils;
 using SeldaRio.Forms;

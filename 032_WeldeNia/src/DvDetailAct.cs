@@ -3,7 +3,6 @@ using System.Windows.Forms;
 
 using WeldeNia;
 using SeldaRio.Forms.Printing;
-using SeldaRio.Commons.TreeInterfaces;
 
 namespace WeldeNia
 {

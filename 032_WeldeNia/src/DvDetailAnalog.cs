@@ -2,7 +2,6 @@ using System.Drawing.Printing;
 using System.Windows.Forms;
 using SeldaRio.Forms.Printing;
 using SeldaRio.BatchXpert;
-using SeldaRio.Commons.TreeInterfaces;
 
 namespace WeldeNia
 {

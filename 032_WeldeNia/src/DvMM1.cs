@@ -2,7 +2,6 @@ using System.Data;
 using System.Drawing.Printing;
 using System.Windows.Forms;
 using SeldaRio.Forms.Printing;
-using SeldaRio.Commons.TreeInterfaces;
 
 namespace WeldeNia
 {

@@ -6,7 +6,7 @@ using System.Windows.Forms;
 using SeldaRio.Localization;
 using SeldaRio.BatchXpert.DataBase;
 using SeldaRio.BatchXpert.DataBase.BatchConfiguration;
-using SeldaRio.Tools.DataTableTools;
+using static SeldaRio.Tools.DataTableTools;
 using SeldaRio.Forms;
 
 namespace WeldeNia
@@ -71,21 +71,21 @@ namespace WeldeNia
                 case EnumParameterType.Material:
                     valueControl = new DvParam_Material(this.batchConfigDataSet, this.Node.Row);
                     break;
-                case EnumParameterType.Seconds:
+                case EnumParameterType.TimeInSeconds:
                     // The time-based types force a matching unit before the plain value editor is
                     // built, so the editor shows the new unit.
                     TrySetUomSeconds();
                     valueControl = new DvParam_Value(this.batchConfigDataSet, this.Node.Row);
                     break;
-                case EnumParameterType.Minutes:
+                case EnumParameterType.TimeInMinutes:
                     TrySetUomMinutes();
                     valueControl = new DvParam_Value(this.batchConfigDataSet, this.Node.Row);
                     break;
-                case EnumParameterType.Hours:
+                case EnumParameterType.TimeInHours:
                     TrySetUomHours();
                     valueControl = new DvParam_Value(this.batchConfigDataSet, this.Node.Row);
                     break;
-                case EnumParameterType.Days:
+                case EnumParameterType.TimeInDays:
                     TrySetUomDays();
                     valueControl = new DvParam_Value(this.batchConfigDataSet, this.Node.Row);
                     break;

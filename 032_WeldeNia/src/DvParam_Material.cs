@@ -42,7 +42,7 @@ namespace WeldeNia
                 if (matTreeSelDlg.SelectedMaterial == null) return;
                 // The type and base material numbers are taken from the chosen material's parent
                 // rows, so all three columns always describe the same catalogue entry.
-                this._Row["VAL"] = (float)matTreeSelDlg.SelectedMaterial.ID;
+                this._Row["VAL"] = (float)matTreeSelDlg.SelectedMaterial.NO;
                 this._Row["M_MATERIAL_TYPE"] = matTreeSelDlg.SelectedMaterial.M_MATERIAL_TYPERow.NO;
                 this._Row["M_MATERIAL_BASIC"] = matTreeSelDlg.SelectedMaterial.M_MATERIAL_TYPERow.M_MATERIAL_BASICRow.NO;
                 this.RefreshMaterialTexts();

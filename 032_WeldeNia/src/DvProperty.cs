@@ -4,7 +4,6 @@ using SeldaRio.Forms.Printing;
 using SeldaRio.BatchXpert.DataBase;
 using SeldaRio.BatchXpert.Forms;
 using SeldaRio.BatchXpert.Reporting;
-using SeldaRio.Commons;
 
 namespace WeldeNia
 {

@@ -151,19 +151,19 @@ namespace WeldeNia {
 
             ComponentResourceManager res = new ComponentResourceManager(typeof(DvRecipeBase));
             switch (currentStatus) {
-                case EnumRecipeStatus.OnHold:
+                case EnumRecipeStatus.Inactive:
                     this.ribbonButtonStatus.Image = (Image)res.GetObject("RecipeStatusOnHold");
                     break;
-                case EnumRecipeStatus.RemoveFromUse:
+                case EnumRecipeStatus.OutOfUse:
                     this.ribbonButtonStatus.Image = (Image)res.GetObject("RecipeStatusOutOfUse");
                     break;
-                case EnumRecipeStatus.HoldAndMonitor:
-                case EnumRecipeStatus.Draft:
+                case EnumRecipeStatus.WaitingForApproval:
+                case EnumRecipeStatus.Editing:
                     this.ribbonButtonStatus.Image = (Image)res.GetObject("RecipeStatusEditing");
                     break;
-                case EnumRecipeStatus.ReleasedForProductionPLC:
-                case EnumRecipeStatus.ReleasedForResearch:
-                case EnumRecipeStatus.Released:
+                case EnumRecipeStatus.ReleasedForProduction:
+                case EnumRecipeStatus.ReleasedForTesting:
+                case EnumRecipeStatus.ReleasedForApproval:
                 default:
                     this.ribbonButtonStatus.Image = (Image)res.GetObject("RecipeStatusReleased");
                     break;

@@ -1,5 +1,4 @@
 using System.Data;
-using SeldaRio.Translation;
 using SeldaRio.BatchXpert.DataBase;
 
 namespace WeldeNia

@@ -17,6 +17,12 @@ namespace WeldeNia
 		public static int DefaultLanguageID = 0;
 		public static List<TypeRightRel> TypeRights = new List<TypeRightRel>();
 
+		/// <summary>Right numbers (bits of BC_USERS.FLAGS) of the editor's user levels.</summary>
+		public static class EditorUserLevel
+		{
+			public const int BasicConfigEdit = 1, RecipeEdit = 2, ConfigRead = 3, PlantConfigEdit = 4, PlantConfigRead = 5;
+		}
+
 		
 		[DllImport("Guti20.dll")]
 		private static extern void MD5Str(string s, StringBuilder ret);

@@ -150,7 +150,7 @@ namespace WeldeNia
             resources.ApplyResources(this.tvMain, "tvMain");
             this.tvMain.Font = global::WeldeNia.Properties.Settings.Default.TreeViewFont;
             this.tvMain.HideSelection = false;
-            this.tvMain.iconSize = SeldaRio.BatchXpert.Forms.IconSizeType.KA_SMALL;
+            this.tvMain.iconSize = SeldaRio.BatchXpert.Forms.IconSizeType.Small;
             this.tvMain.InternalDragDropHandling = true;
             this.tvMain.Name = "tvMain";
             this.tvMain.BeginBulkUpdateEvent += new System.EventHandler(this.tvMain_BeginBulkUpdateEvent);

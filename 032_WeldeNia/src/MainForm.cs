@@ -159,8 +159,8 @@ namespace WeldeNia
 		private void ApplySettingsToForm()
 		{
             // The value 1 selects large icons. Any other value selects small ones.
-            if (Properties.Settings.Default.TreeViewImageSize == 1) { tvMain.iconSize = IconSizeType.KA_LARGE; }
-            else { tvMain.iconSize = IconSizeType.KA_SMALL; }
+            if (Properties.Settings.Default.TreeViewImageSize == 1) { tvMain.iconSize = IconSizeType.Medium; }
+            else { tvMain.iconSize = IconSizeType.Small; }
 			// This only ever maximizes the window. A false setting does not restore a maximized
 			// window.
 			if (Settings.Default.Maximized) this.WindowState = FormWindowState.Maximized;

@@ -75,12 +75,12 @@ namespace WeldeNia
 				var Type = (EnumBatchType)RecipeTextRow["TYPE"];
 				// Each of these types moves the icon one image further on. The selected image
 				// follows, so the icon stays the same on selection.
-				if (Type == EnumBatchType.AppendingPhase)
+				if (Type == EnumBatchType.CIP)
 				{
 					this.ImageIndex += 1;
 					this.SelectedImageIndex = this.ImageIndex;
 				}
-				if (Type == EnumBatchType.ImageSpecific)
+				if (Type == EnumBatchType.Sterilization)
 				{
 					this.ImageIndex += 1;
 					this.SelectedImageIndex = this.ImageIndex;

@@ -1,12 +1,7 @@
 using System;
-using SeldaRio.Forms.TreeOutline.CustomTreeNodes;
-using SeldaRio.Forms.TreeOutline.DetailViews;
-using SeldaRio.BatchXpert.Forms.Controls.BatchConfiguration.DetailViews;
-using SeldaRio.Forms.TreeOutline;
 using System.Data;
 using SeldaRio.BatchXpert.DataBase.BatchConfiguration;
 using SeldaRio.BatchXpert.DataBase;
-using SeldaRio.BatchXpert.DataBase.Managers;
 
 namespace WeldeNia
 {

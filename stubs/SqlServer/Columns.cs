@@ -16,7 +16,8 @@ namespace SqlServerStandIn
             string d = decl.Trim().ToLowerInvariant(), b = d.Split('(', ' ')[0];
             switch (b)
             {
-                case "integer": case "real": case "text": case "blob": case "numeric": return null;
+                case "integer": case "text": case "blob": case "numeric": return null;
+                case "real": return new TdsColumn { Type = TdsConst.FLTN, Size = 4 };
                 case "int": return new TdsColumn { Type = TdsConst.INTN, Size = 4 };
                 case "bigint": return new TdsColumn { Type = TdsConst.INTN, Size = 8 };
                 case "smallint": return new TdsColumn { Type = TdsConst.INTN, Size = 2 };

@@ -30,10 +30,10 @@ namespace SqlServerStandIn
             {
                 case "GO": case "END": return;
                 case "BEGIN":
-                    if (k2 == "TRAN" || k2 == "TRANSACTION") { Exec("BEGIN"); InTransaction = true; Done(ctx); }
+                    if (k2 == "TRAN" || k2 == "TRANSACTION") { InTransaction = true; Done(ctx); }
                     return;
                 case "COMMIT": case "ROLLBACK":
-                    if (InTransaction) Exec(k); InTransaction = false; Done(ctx); return;
+                    EndTransaction(k == "COMMIT"); Done(ctx); return;
                 case "USE":
                     {
                         var old = Db.Name;
@@ -48,12 +48,15 @@ namespace SqlServerStandIn
                 case "RETURN": ctx.Return = s.Count > 1 ? Convert.ToInt32(Evaluate(s.Skip(1).ToList(), ctx)) : 0; return;
                 case "CREATE": case "ALTER": case "DROP": Ddl(s, ctx); return;
                 case "EXEC": case "EXECUTE": ExecStatement(s, ctx); return;
-                case "BACKUP":
-                    if (k2 == "DATABASE") Catalog.Backup(s[2].Text, s.First(t => t.Kind == TokKind.String).Text);
+                case "BACKUP": case "RESTORE":
+                    if (k2 == "DATABASE")
+                    {
+                        int at = 2, fileAt = s.FindIndex(t => t.Is("DISK")) + 2;
+                        string db = Convert.ToString(Literal(s, ref at, ctx)), file = Convert.ToString(Literal(s, ref fileAt, ctx));
+                        if (k == "BACKUP") Catalog.Backup(db, file); else Catalog.Restore(db, file, this);
+                    }
                     Done(ctx); return;
-                case "RESTORE":
-                    if (k2 == "DATABASE") Catalog.Restore(s[2].Text, s.First(t => t.Kind == TokKind.String).Text, this);
-                    Done(ctx); return;
+                case "ELSE": return;
                 case "TRUNCATE":
                     Sqlite(new[] { new Tok(TokKind.Word, "DELETE"), new Tok(TokKind.Word, "FROM") }.Concat(s.Skip(2)).ToList(), ctx, 0); return;
                 case "SELECT":
@@ -71,6 +74,7 @@ namespace SqlServerStandIn
         SqliteCommand Command(List<Tok> s, ExecContext ctx)
         {
             var text = Sql.Translate(s, ResolveDb, FillSys, GlobalVar);
+            EnsureTransaction();
             var cmd = new SqliteCommand(text, _conn);
             foreach (var name in s.Where(t => t.Kind == TokKind.Param && !t.Text.StartsWith("@@")).Select(t => t.Text).Distinct(StringComparer.OrdinalIgnoreCase))
                 cmd.Parameters.Add(new SqliteParameter(name, Sql.ToSqlite(ctx.Vars.TryGetValue(name, out var v) ? v : null)));
@@ -342,6 +346,7 @@ namespace SqlServerStandIn
             int i = 2;
             if (k == "DROP" && Word(s, 2) == "IF") i = 4;
             string name = ObjectName(s, ref i);
+            EnsureTransaction();
             EnsureProcedureTable();
             if (k == "DROP") { Exec("DELETE FROM __procedures WHERE name = '" + name.Replace("'", "''") + "'"); return; }
             if (k == "CREATE" && ProcedureDefinition(name) != null) throw new SqlError(2714, $"There is already an object named '{name}' in the database.");
@@ -412,15 +417,15 @@ namespace SqlServerStandIn
         {
             var parts = Sql.Tokenize(fullName).Where(t => t.IsName).Select(t => t.Text).ToList();
             string name = parts.Last(), dbName = parts.Count >= 3 ? parts[0] : null;
-            object Arg(int n) => n < args.Count ? args[n].Value : null;
+            object Arg(int n, string argName) => (args.FirstOrDefault(a => string.Equals(a.Name, argName, StringComparison.OrdinalIgnoreCase)) ?? (n < args.Count && args[n].Name == null ? args[n] : null))?.Value;
             switch (name.ToLowerInvariant())
             {
                 case "sp_executesql":
                     foreach (var a in args.Skip(2)) ctx.Vars[a.Name] = a.Value;
-                    if (!Run(Convert.ToString(Arg(0)), ctx)) throw new AlreadyReported();
+                    if (!Run(Convert.ToString(Arg(0, "@stmt")), ctx)) throw new AlreadyReported();
                     return 0;
-                case "sp_attach_db": Catalog.Attach(Convert.ToString(Arg(0)), Convert.ToString(Arg(1))); return 0;
-                case "sp_detach_db": Catalog.Remove(Convert.ToString(Arg(0)), this, false); return 0;
+                case "sp_attach_db": Catalog.Attach(Convert.ToString(Arg(0, "@dbname")), Convert.ToString(Arg(1, "@filename1"))); return 0;
+                case "sp_detach_db": Catalog.Remove(Convert.ToString(Arg(0, "@dbname")), this, false); return 0;
                 case "sp_resetstatus": case "sp_addrolemember": case "sp_addlogin": case "sp_grantlogin": case "sp_grantdbaccess":
                 case "sp_adduser": case "sp_change_users_login": case "sp_dboption": case "sp_configure": case "sp_addsrvrolemember":
                     return 0;
@@ -465,7 +470,7 @@ namespace SqlServerStandIn
             }
             finally
             {
-                if (Db != previous && !InTransaction && Catalog.Find(previous.Name) != null) SwitchTo(previous);
+                if (Db != previous && !_txOpen && Catalog.Find(previous.Name) != null) SwitchTo(previous);
             }
         }
     }

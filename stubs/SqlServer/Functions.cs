@@ -1,6 +1,6 @@
 // SQL Server stand-in: the T-SQL functions the suite's SQL calls, registered as SQLite functions
 // (GETDATE, DATEADD, DATEDIFF, DATEPART, YEAR/MONTH/DAY, NEWID, DB_NAME, DB_ID, SERVERPROPERTY, DATABASEPROPERTYEX,
-// OBJECT_ID, HOST_NAME, APP_NAME, SUSER_SNAME). Dates are kept as 'yyyy-MM-dd HH:mm:ss.fff' text.
+// OBJECT_ID, CONVERT, CHARINDEX, CONCAT, HAS_DBACCESS, HOST_NAME, APP_NAME, SUSER_SNAME). Dates are kept as 'yyyy-MM-dd HH:mm:ss.fff' text.
 using System;
 using System.Globalization;
 using System.Linq;
@@ -194,6 +194,45 @@ namespace SqlServerStandIn
                 return Session.Current.ObjectId(parts.LastOrDefault() ?? "");
             }
         }
+
+        [SqliteFunction(Name = "CONVERT", Arguments = -1, FuncType = FunctionType.Scalar)]
+        public class ConvertTo : SqliteFunction
+        {
+            public override object Invoke(object[] a)
+            {
+                if (a[1] is DBNull) return DBNull.Value;
+                string type = Convert.ToString(a[0]);
+                if (type.Contains("date"))
+                {
+                    if (a[1] is string s && a.Length > 2 && Convert.ToInt32(a[2]) == 101) return Sql.FormatDate(DateTime.ParseExact(s, "MM/dd/yyyy", CultureInfo.InvariantCulture));
+                    return Sql.FormatDate(Date(a[1]));
+                }
+                if (type.Contains("char") || type.Contains("text")) return a[1] is string x ? x : Convert.ToString(a[1], CultureInfo.InvariantCulture);
+                if (type.Contains("int") || type == "bit") return Convert.ToInt64(Convert.ToDouble(a[1], CultureInfo.InvariantCulture));
+                return Convert.ToDouble(a[1], CultureInfo.InvariantCulture);
+            }
+        }
+
+        [SqliteFunction(Name = "CHARINDEX", Arguments = -1, FuncType = FunctionType.Scalar)]
+        public class CharIndex : SqliteFunction
+        {
+            public override object Invoke(object[] a)
+            {
+                if (a[0] is DBNull || a[1] is DBNull) return DBNull.Value;
+                int start = a.Length > 2 ? Math.Max(1, Convert.ToInt32(a[2])) : 1;
+                string s = Convert.ToString(a[1], CultureInfo.InvariantCulture);
+                return start > s.Length ? 0L : (long)(s.IndexOf(Convert.ToString(a[0], CultureInfo.InvariantCulture), start - 1, StringComparison.OrdinalIgnoreCase) + 1);
+            }
+        }
+
+        [SqliteFunction(Name = "CONCAT", Arguments = -1, FuncType = FunctionType.Scalar)]
+        public class Concat : SqliteFunction
+        {
+            public override object Invoke(object[] a) => string.Concat(a.Select(x => x is DBNull ? "" : Convert.ToString(x, CultureInfo.InvariantCulture)));
+        }
+
+        [SqliteFunction(Name = "HAS_DBACCESS", Arguments = 1, FuncType = FunctionType.Scalar)]
+        public class HasDbAccess : SqliteFunction { public override object Invoke(object[] a) => Catalog.Find(Convert.ToString(a[0])) != null ? 1L : (object)DBNull.Value; }
 
         [SqliteFunction(Name = "HOST_NAME", Arguments = 0, FuncType = FunctionType.Scalar)]
         public class HostName : SqliteFunction { public override object Invoke(object[] a) => Session.Current.HostName; }

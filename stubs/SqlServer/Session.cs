@@ -31,7 +31,8 @@ namespace SqlServerStandIn
         public string HostName = "", AppName = "", LoginName = "", HostProcess = "";
         public DateTime LoginTime = DateTime.Now;
         public DatabaseEntry Db;
-        public bool InTransaction;
+        public bool InTransaction;   // a transaction was begun by the client
+        bool _txOpen;                // ... and SQLite's transaction is open (from the first statement on)
         string _initialDb = "master";
         SqliteConnection _conn;
         readonly HashSet<string> _attached = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
@@ -60,13 +61,26 @@ namespace SqlServerStandIn
 
         void SwitchTo(DatabaseEntry db)
         {
-            if (InTransaction) throw new SqlError(3902, "USE of another database inside a transaction is not supported by this server.");
+            if (_txOpen) throw new SqlError(3902, "A change of database after the first statement of a transaction is not supported by this server.");
             if (db.SingleUser != null && db.SingleUser != this)
                 throw new SqlError(924, $"Database '{db.Name}' is already open and can only have one user at a time.", 14);
             _conn?.Dispose();
             _attached.Clear();
             _conn = OpenFile(db.Path);
             Db = db;
+        }
+
+        /// <summary>SQLite's transaction starts with the first statement after the client's BEGIN, so that a USE may come first.</summary>
+        void EnsureTransaction()
+        {
+            if (InTransaction && !_txOpen) { Exec("BEGIN"); _txOpen = true; }
+        }
+
+        void EndTransaction(bool commit)
+        {
+            bool open = _txOpen;
+            InTransaction = _txOpen = false;
+            if (open) Exec(commit ? "COMMIT" : "ROLLBACK");
         }
 
         void Exec(string sql) { using (var c = new SqliteCommand(sql, _conn)) c.ExecuteNonQuery(); }
@@ -160,7 +174,7 @@ namespace SqlServerStandIn
 
         void Reset(TdsWriter w)
         {
-            if (InTransaction) { try { Exec("ROLLBACK"); } catch { } InTransaction = false; }
+            try { EndTransaction(false); } catch { }
             if (!Db.Name.Equals(_initialDb, StringComparison.OrdinalIgnoreCase)) SwitchTo(Catalog.Get(_initialDb));
             w.EnvChangeBinary(18, new byte[0], new byte[0]);
         }
@@ -188,11 +202,7 @@ namespace SqlServerStandIn
         {
             try
             {
-                foreach (var st in Sql.Split(Sql.Tokenize(text)))
-                {
-                    Statement(st, ctx);
-                    if (ctx.Return.HasValue) break;
-                }
+                RunStatements(Sql.Split(Sql.Tokenize(text)), ctx);
                 return true;
             }
             catch (AlreadyReported) { return false; }
@@ -203,6 +213,44 @@ namespace SqlServerStandIn
                 ctx.W.Done(ctx.InProc ? (byte)0xFF : (byte)0xFD, 0x02 | 0x01, 0, 0);
                 return false;
             }
+        }
+
+        /// <summary>Runs statements in order; IF [ELSE] runs or skips the statement or BEGIN ... END block after it.</summary>
+        void RunStatements(List<List<Tok>> sts, ExecContext ctx)
+        {
+            for (int i = 0; i < sts.Count && !ctx.Return.HasValue; i++)
+            {
+                if (!sts[i][0].Is("IF")) { Statement(sts[i], ctx); continue; }
+                var cond = new List<Tok> { new Tok(TokKind.Word, "CASE"), new Tok(TokKind.Word, "WHEN") };
+                cond.AddRange(sts[i].Skip(1));
+                cond.AddRange(Sql.Tokenize("THEN 1 ELSE 0 END"));
+                bool yes = Convert.ToInt64(Evaluate(cond, ctx) ?? 0L) == 1;
+                int bodyEnd = BlockEnd(sts, i + 1);
+                bool hasElse = bodyEnd + 1 < sts.Count && sts[bodyEnd + 1][0].Is("ELSE");
+                int elseEnd = hasElse ? BlockEnd(sts, bodyEnd + 2) : bodyEnd;
+                if (yes) RunStatements(sts.GetRange(i + 1, bodyEnd - i), ctx);
+                else if (hasElse) RunStatements(sts.GetRange(bodyEnd + 2, elseEnd - bodyEnd - 1), ctx);
+                i = elseEnd;
+            }
+        }
+
+        /// <summary>The index of the last statement of the statement or block that starts at start.</summary>
+        static int BlockEnd(List<List<Tok>> sts, int start)
+        {
+            if (start >= sts.Count) throw new SqlError(102, "Incorrect syntax near the end of the batch.", 15);
+            if (sts[start][0].Is("IF"))
+            {
+                int body = BlockEnd(sts, start + 1);
+                return body + 1 < sts.Count && sts[body + 1][0].Is("ELSE") ? BlockEnd(sts, body + 2) : body;
+            }
+            if (!(sts[start].Count == 1 && sts[start][0].Is("BEGIN"))) return start;
+            int depth = 0;
+            for (int j = start; j < sts.Count; j++)
+            {
+                if (sts[j].Count == 1 && sts[j][0].Is("BEGIN")) depth++;
+                if (sts[j][0].Is("END") && --depth == 0) return j;
+            }
+            throw new SqlError(102, "Incorrect syntax: BEGIN without END.", 15);
         }
 
         static SqlError Translate(Exception e)
@@ -225,9 +273,9 @@ namespace SqlServerStandIn
             {
                 switch (request)
                 {
-                    case 5: Exec("BEGIN"); InTransaction = true; w.EnvChangeBinary(8, descriptor, new byte[0]); break;
-                    case 7: Exec("COMMIT"); InTransaction = false; w.EnvChangeBinary(9, new byte[0], descriptor); break;
-                    case 8: if (InTransaction) Exec("ROLLBACK"); InTransaction = false; w.EnvChangeBinary(10, new byte[0], descriptor); break;
+                    case 5: InTransaction = true; w.EnvChangeBinary(8, descriptor, new byte[0]); break;
+                    case 7: EndTransaction(true); w.EnvChangeBinary(9, new byte[0], descriptor); break;
+                    case 8: EndTransaction(false); w.EnvChangeBinary(10, new byte[0], descriptor); break;
                     case 0: break;
                     default: throw new SqlError(50000, "distributed transactions are not supported");
                 }

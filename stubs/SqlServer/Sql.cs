@@ -105,7 +105,7 @@ namespace SqlServerStandIn
         }
 
         static readonly HashSet<string> StatementStarts = new HashSet<string>(StringComparer.OrdinalIgnoreCase)
-        { "USE", "INSERT", "UPDATE", "DELETE", "CREATE", "DROP", "ALTER", "DECLARE", "EXEC", "EXECUTE", "BACKUP", "RESTORE", "PRINT", "RETURN", "SELECT", "SET", "GO", "TRUNCATE", "DBCC", "GRANT", "CHECKPOINT", "COMMIT", "ROLLBACK" };
+        { "USE", "INSERT", "UPDATE", "DELETE", "CREATE", "DROP", "ALTER", "DECLARE", "EXEC", "EXECUTE", "BACKUP", "RESTORE", "PRINT", "RETURN", "SELECT", "SET", "GO", "TRUNCATE", "DBCC", "GRANT", "CHECKPOINT", "COMMIT", "ROLLBACK", "IF" };
 
         /// <summary>Splits a batch into statements at ';', GO and where a new statement keyword starts at depth 0.
         /// A CREATE PROCEDURE/FUNCTION/TRIGGER takes the rest of the batch.</summary>
@@ -132,7 +132,7 @@ namespace SqlServerStandIn
                     if (caseDepth > 0) caseDepth--;
                     else { if (cur.Count > 0) all.Add(cur); all.Add(new List<Tok> { t }); cur = new List<Tok>(); continue; }
                 }
-                if (t.Is("BEGIN") && depth == 0 && !(i + 1 < toks.Count && (toks[i + 1].Is("TRAN") || toks[i + 1].Is("TRANSACTION"))))
+                if ((t.Is("BEGIN") || t.Is("ELSE") && caseDepth == 0) && depth == 0 && !(i + 1 < toks.Count && (toks[i + 1].Is("TRAN") || toks[i + 1].Is("TRANSACTION"))))
                 {
                     if (cur.Count > 0) all.Add(cur);
                     all.Add(new List<Tok> { t }); cur = new List<Tok>(); continue;
@@ -159,12 +159,18 @@ namespace SqlServerStandIn
             if (t.Is("SELECT") && (first == "INSERT" || first == "CREATE" && cur.Any(x => x.Is("VIEW")) || first == "DECLARE" && cur.Count <= 1)) return false;
             if (t.Is("SET") && (first == "UPDATE" || first == "ALTER")) return false;
             if (t.Is("DELETE") && first == "GRANT" || t.Is("UPDATE") && first == "GRANT" || t.Is("INSERT") && first == "GRANT" || t.Is("SELECT") && first == "GRANT" || t.Is("EXECUTE") && first == "GRANT") return false;
+            if (t.Is("IF") && (first == "DROP" || first == "CREATE" || first == "ALTER")) return false;
+            if (first == "WITH" && !t.Is("GO")) return false;
             if (t.Is("GO")) return true;
             if (first == "BEGIN" && cur.Count == 1) return true;
             return true;
         }
 
         public static string Join(IEnumerable<Tok> toks) => string.Join(" ", toks.Select(t => t.Sql()));
+
+        static readonly HashSet<string> SqlTypes = new HashSet<string> { "int", "bigint", "smallint", "tinyint", "bit", "float", "real", "decimal", "numeric", "money",
+            "smallmoney", "datetime", "datetime2", "smalldatetime", "date", "time", "uniqueidentifier", "char", "nchar", "varchar", "nvarchar", "text", "ntext",
+            "binary", "varbinary", "image", "xml", "sysname", "timestamp" };
 
         static readonly string[] TextTypes = { "char", "nchar", "varchar", "nvarchar", "text", "ntext", "sysname" };
 
@@ -174,10 +180,12 @@ namespace SqlServerStandIn
         {
             var o = new List<Tok>();
             string limit = null;
-            bool createTable = s.Count > 1 && s[0].Is("CREATE") && s[1].Is("TABLE");
+            bool createTable = s.Count > 1 && (s[0].Is("CREATE") || s[0].Is("ALTER")) && s[1].Is("TABLE");
             for (int i = 0; i < s.Count; i++)
             {
                 var t = s[i];
+                // [int], [nvarchar](50): a bracketed type name after a column name is a type
+                if (createTable && t.Kind == TokKind.Ident && i > 0 && s[i - 1].IsName && SqlTypes.Contains(t.Text.ToLowerInvariant())) t = new Tok(TokKind.Word, t.Text);
                 Tok Next(int k) => i + k < s.Count ? s[i + k] : new Tok(TokKind.Sym, "");
                 // three-part names: db.dbo.X, db..X
                 if (t.IsName && Next(1).Is(".") && (Next(2).IsName && Next(3).Is(".") && Next(4).IsName || Next(2).Is(".") && Next(3).IsName))
@@ -187,7 +195,7 @@ namespace SqlServerStandIn
                     var obj = dotdot ? Next(3) : Next(4);
                     var schema = dotdot ? "dbo" : Next(2).Text;
                     i += dotdot ? 3 : 4;
-                    if (schema.Equals("sys", StringComparison.OrdinalIgnoreCase)) { sysTable(obj.Text); o.Add(new Tok(TokKind.Ident, "sys_" + obj.Text.ToLowerInvariant())); continue; }
+                    if (schema.Equals("sys", StringComparison.OrdinalIgnoreCase) || t.Text.Equals("master", StringComparison.OrdinalIgnoreCase) && obj.Text.StartsWith("sys", StringComparison.OrdinalIgnoreCase)) { sysTable(obj.Text); o.Add(new Tok(TokKind.Ident, "sys_" + obj.Text.ToLowerInvariant())); continue; }
                     var db = resolveDb(t.Text);
                     if (db != null) { o.Add(new Tok(TokKind.Ident, db)); o.Add(new Tok(TokKind.Sym, ".")); }
                     o.Add(obj);
@@ -206,6 +214,16 @@ namespace SqlServerStandIn
                         o.Add(t); o.Add(Next(1)); o.Add(new Tok(TokKind.String, Next(2).Text.ToLowerInvariant())); i += 2; continue;
                     }
                     if (u == "ISNULL" && Next(1).Is("(")) { o.Add(new Tok(TokKind.Word, "IFNULL")); continue; }
+                    if (u == "CONVERT" && Next(1).Is("(") && Next(2).IsName)
+                    {
+                        o.Add(t); o.Add(Next(1)); o.Add(new Tok(TokKind.String, Next(2).Text.ToLowerInvariant())); i += 2;
+                        if (Next(1).Is("(")) { while (!s[i].Is(")")) i++; }
+                        continue;
+                    }
+                    if (u == "COLLATE" && Next(1).IsName)
+                    {
+                        o.Add(t); o.Add(new Tok(TokKind.Word, Next(1).Text.IndexOf("_CS_", StringComparison.OrdinalIgnoreCase) >= 0 ? "BINARY" : "NOCASE")); i++; continue;
+                    }
                     if (u == "LEN" && Next(1).Is("(")) { o.Add(new Tok(TokKind.Word, "LENGTH")); continue; }
                     if (u == "SCOPE_IDENTITY" && Next(1).Is("(")) { o.Add(new Tok(TokKind.Word, "last_insert_rowid")); continue; }
                     if (u == "TOP" && i > 0 && (s[i - 1].Is("SELECT") || s[i - 1].Is("DISTINCT")))
@@ -237,7 +255,7 @@ namespace SqlServerStandIn
                             continue;
                         }
                     }
-                    if (createTable && TextTypes.Contains(t.Text.ToLowerInvariant()) && i > 0 && s[i - 1].IsName)
+                    if (createTable && TextTypes.Contains(t.Text.ToLowerInvariant()) && i > 0 && s[i - 1].IsName && !s[i - 1].Is("TABLE"))
                     {
                         o.Add(t);
                         if (Next(1).Is("(")) { o.Add(Next(1)); o.Add(Next(2).Is("max") ? new Tok(TokKind.Number, "2147483647") : Next(2)); o.Add(Next(3)); i += 3; }

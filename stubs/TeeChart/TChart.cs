@@ -52,6 +52,8 @@ namespace Steema.TeeChart
             Printer = new ChartPrinter(this);
             AutoRepaint = true;
             SetStyle(ControlStyles.AllPaintingInWmPaint | ControlStyles.OptimizedDoubleBuffer | ControlStyles.UserPaint | ControlStyles.ResizeRedraw, true);
+            // the chart has its window from the start, so that callers may Invoke on it before it is shown
+            CreateHandle();
         }
 
         internal void RaiseUndoneZoom() { if (UndoneZoom != null) UndoneZoom(this, EventArgs.Empty); }

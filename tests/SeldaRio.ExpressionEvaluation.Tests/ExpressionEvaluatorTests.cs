@@ -28,18 +28,22 @@ namespace SeldaRio.ExpressionEvaluation.Tests
             Assert.Contains("Missing", unknown.Message);
         }
 
+        public class Setpoint { public double Value { get { return 64; } } }
+        public class Parameter
+        {
+            public double Value { get { return 60; } }
+            public string Name { get { return "Mash temperature"; } }
+        }
+
+        // A recipe setpoint row exposes the setpoint and then its parameter: the setpoint's value wins.
         [Fact]
-        public void EvaluatesAgainstTheLastAddedObjectFirst()
+        public void NameHeldByTwoObjectsResolvesToTheFirstAdded()
         {
             var ev = new ExpressionEvaluator();
-            ev.AddEnvironmentFunctions(new Reading());
-            var loopItem = (System.Collections.Generic.IDictionary<string, object>)new System.Dynamic.ExpandoObject();
-            loopItem.Add("Name", "Tank 2");
-            ev.AddEnvironmentFunctions(loopItem);
+            ev.AddEnvironmentFunctions(new Setpoint());
+            ev.AddEnvironmentFunctions(new Parameter());
 
-            Assert.Equal("Tank 2 / 3", ev.Parse("Name + \" / \" + Value(2)").value);
-            ev.RemoveEnvironmentFunctions(loopItem);
-            Assert.Equal("Tank 1", ev.Parse("Name").value);
+            Assert.Equal("Mash temperature: 64", ev.Parse("Name + \": \" + Value").value);
         }
     }
 }

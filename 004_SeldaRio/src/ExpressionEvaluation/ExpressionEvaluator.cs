@@ -5,7 +5,7 @@ namespace SeldaRio.ExpressionEvaluation
 {
     /// <summary>
     /// Evaluates expressions such as <c>Round(Value * 2, 1)</c> or <c>Name + " (" + No + ")"</c>.
-    /// A bare name is looked up on the environment objects, the last one added first: a public
+    /// A bare name is looked up on the environment objects in the order they were added: a public
     /// method, property or field of the object, or a key when the object is a dictionary
     /// (an ExpandoObject). The function groups EvalConvert, EvalDate, EvalMath and EvalStrings are
     /// always there.

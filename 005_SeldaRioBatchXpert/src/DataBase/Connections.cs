@@ -268,8 +268,18 @@ namespace SeldaRio.BatchXpert.DataBase
             lock (SQLConnection)
             {
                 ds.Clear();
-                foreach (string name in TableOrder)
-                    TableCommands.CreateAdapter(ds.Tables[name], SQLConnection).Fill(ds.Tables[name]);
+                // rows read from the database are complete: no setpoints are added for the steps and parameters read
+                bool cascading = ds.CascadingAddingDeletingDisabled;
+                ds.CascadingAddingDeletingDisabled = true;
+                try
+                {
+                    foreach (string name in TableOrder)
+                        TableCommands.CreateAdapter(ds.Tables[name], SQLConnection).Fill(ds.Tables[name]);
+                }
+                finally
+                {
+                    ds.CascadingAddingDeletingDisabled = cascading;
+                }
             }
             ds.AcceptChanges();
             ds.EnableRecipeChangeTracking();
@@ -366,6 +376,9 @@ namespace SeldaRio.BatchXpert.DataBase
             get { return _DataSet != null && _DataSet.HasChanges(); }
         }
 
+        /// <summary>The user that edits the materials.</summary>
+        public string UserName { get; set; } = System.Environment.UserName;
+
         /// <summary>Reads every table of the material database into DataSet.</summary>
         public void Load()
         {
@@ -396,6 +409,12 @@ namespace SeldaRio.BatchXpert.DataBase
                         TableCommands.CreateAdapter(table, SQLConnection).Update(changed);
                 }
             }
+        }
+
+        /// <summary>Drops every change made since the last Load or Save.</summary>
+        public void Reject()
+        {
+            DataSet.RejectChanges();
         }
     }
 }

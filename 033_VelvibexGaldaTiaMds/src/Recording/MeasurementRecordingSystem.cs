@@ -89,6 +89,12 @@ namespace Velvibex.GaldaTia.Ms.Common
             Archives = new List<ArchiveBase>();
             Variables = new List<MrsVariable>();
             savedConfig = CreateConfig();
+            // the project's SQL connection file sits beside the recorder's folder: ...\USER_DAT\SQL\GP.UDL
+            string folder = path.TrimEnd('\\', '/');
+            int separator = folder.LastIndexOfAny(new[] { '\\', '/' });
+            string udl = folder.Substring(0, Math.Max(separator, 0)) + "\\USER_DAT\\SQL\\GP.UDL";
+            if (File.Exists(udl))
+                SqlArchive.ConnectionString = "File Name = " + udl;
         }
 
         /// <summary>The recorder configuration of the folder, or an empty one when the folder has none yet.</summary>

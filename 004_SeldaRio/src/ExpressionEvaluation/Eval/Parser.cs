@@ -340,11 +340,11 @@ namespace SeldaRio.Eval
         }
 
         /// <summary>
-        /// The environment object that holds the name: the last one added wins.
+        /// The environment object that holds the name: the first one added wins.
         /// </summary>
         private object Bind(Token name)
         {
-            for (int i = _Environment.Length - 1; i >= 0; i--)
+            for (int i = 0; i < _Environment.Length; i++)
             {
                 if (Members.Has(_Environment[i], name.Text)) return _Environment[i];
             }

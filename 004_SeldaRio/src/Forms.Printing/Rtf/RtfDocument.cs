@@ -293,14 +293,18 @@ namespace SeldaRio.Forms.Rtf
         }
 
         /// <summary>
-        /// Replaces every complete document nested in the body by a group holding its body.
+        /// Replaces every complete document nested in the body by a group holding its body. The
+        /// nested document uses this one's numbers (it was made compatible with it); the fonts and
+        /// colours it has beyond this one's tables are added to them.
         /// </summary>
-        private static string Flatten(string body)
+        private string Flatten(string body)
         {
             int nested = body.IndexOf(@"{\rtf", StringComparison.Ordinal);
             if (nested < 0) return body;
             int close = MatchingBrace(body, nested);
             var inner = new RtfDocument(body.Substring(nested, close - nested + 1));
+            for (int i = _Fonts.Count; i < inner._Fonts.Count; i++) _Fonts.Add(inner._Fonts[i]);
+            for (int i = _Colors.Count; i < inner._Colors.Count; i++) _Colors.Add(inner._Colors[i]);
             return body.Substring(0, nested) + "{" + inner._Body + "}" + Flatten(body.Substring(close + 1));
         }
 

@@ -288,15 +288,15 @@ namespace SeldaRio.BatchXpert.DataBase.BatchReport
             return stb.ToString();
         }
         /// <summary>
-        /// Compares Prid only, so two instances loaded separately for the same row are equal.
+        /// Compares Prid only, so two instances loaded separately for the same row are equal; null equals only null.
         /// </summary>
         public static bool operator ==(Batch Batch1, Batch Batch2)
         {
-            return Batch1.Prid == Batch2.Prid;
+            return ReferenceEquals(Batch1, Batch2) || (!ReferenceEquals(Batch1, null) && !ReferenceEquals(Batch2, null) && Batch1.Prid == Batch2.Prid);
         }
         public static bool operator !=(Batch Batch1, Batch Batch2)
         {
-            return Batch1.Prid != Batch2.Prid;
+            return !(Batch1 == Batch2);
         }
     }
 }

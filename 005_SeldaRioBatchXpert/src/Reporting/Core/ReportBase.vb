@@ -428,17 +428,17 @@ Public MustInherit Class ReportBase
         End Property
         Public ReadOnly Property PCName() As String
             Get
-                Return My.Computer.Name
+                Return Global.My.Computer.Name
             End Get
         End Property
         Public ReadOnly Property OSUserName() As String
             Get
-                Return My.User.Name
+                Return Global.My.User.Name
             End Get
         End Property
         Public ReadOnly Property ReportVersion() As String
             Get
-                Return My.Application.Info.Version.ToString
+                Return Global.My.Application.Info.Version.ToString
             End Get
         End Property
 

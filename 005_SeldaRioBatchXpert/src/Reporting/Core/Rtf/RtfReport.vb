@@ -52,7 +52,7 @@ Public MustInherit Class RtfReport
         End If
     End Sub
 
-    Protected Sub AppendDocumentTemplate(ByVal Template As RtfTemplate, ByVal ExposedObjects() As Object)
+    Protected Sub AppendDocumentTemplate(ByVal Template As RtfTemplate, ByVal ParamArray ExposedObjects() As Object)
         SetUpTokenParser(ExposedObjects)
         AppendRTF(ProcessRtf(Template.Rtf.Rtf, _RtfTemplateParser))
     End Sub
@@ -177,7 +177,7 @@ Public MustInherit Class RtfReport
     ''' </summary>
     ''' <param name="Template">The template used as a source</param>
     ''' <param name="ExposedObjects">Used for resolving Token Values</param>
-    Protected Sub ExtractAndProcessHeader(ByVal Template As RtfTemplate, ByVal ExposedObjects() As Object)
+    Protected Sub ExtractAndProcessHeader(ByVal Template As RtfTemplate, ByVal ParamArray ExposedObjects() As Object)
         HeaderRtf = Template.Rtf.GetPageHeader()
         If HeaderRtf Is Nothing Then
             'no header
@@ -195,7 +195,7 @@ Public MustInherit Class RtfReport
     ''' </summary>
     ''' <param name="Template">The template used as a source</param>
     ''' <param name="ExposedObjects">Used for resolving Token Values</param>
-    Protected Sub ExtractAndProcessFooter(ByVal Template As RtfTemplate, ByVal ExposedObjects() As Object)
+    Protected Sub ExtractAndProcessFooter(ByVal Template As RtfTemplate, ByVal ParamArray ExposedObjects() As Object)
         FooterRtf = Template.Rtf.GetPageFooter()
         If FooterRtf Is Nothing Then
             'no footer

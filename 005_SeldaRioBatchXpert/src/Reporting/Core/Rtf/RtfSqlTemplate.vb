@@ -180,7 +180,7 @@ Public Class RtfSqlTemplate
 
     Public Overrides Sub Edit()
         ' Returns immediately; the load, edit and save run on a thread pool thread.
-        Threading.ThreadPool.QueueUserWorkItem(AddressOf AsyncEdit)
+        System.Threading.ThreadPool.QueueUserWorkItem(AddressOf AsyncEdit)
     End Sub
 
     Private Sub AsyncEdit()

@@ -1,0 +1,121 @@
+using System;
+using System.Data;
+using System.Drawing.Printing;
+using System.Reflection;
+using System.Windows.Forms;
+using SeldaRio.BatchXpert.DataBase;
+
+namespace WeldeNia
+{
+    /// <summary>
+    /// Base of every detail view: a UserControl that edits the rows behind one tree node.
+    /// </summary>
+    public class DvBase : UserControl
+    {
+        protected BatchConfigDataSet batchConfigDataSet = new BatchConfigDataSet();
+        protected BindingNavigator Navigator = new BindingNavigator(true) { Dock = DockStyle.Top, Visible = false };
+        private CustomTreeNode _Node;
+
+        public DvBase()
+        {
+            Controls.Add(Navigator);
+        }
+
+        public CustomTreeNode Node { get { return _Node; } }
+
+        public virtual bool CanPrint { get { return false; } }
+
+        public virtual PrintDocument PrintDocument { get { return null; } }
+
+        public virtual RibbonPanel[] EditRibbonPanels { get { return null; } }
+
+        public virtual RibbonTab RibbonTab { get { return null; } }
+
+        protected virtual bool isControlModuleList { get { return false; } }
+
+        /// <summary>True while the logged-in user lacks the right for the node's type.</summary>
+        public bool ReadOnly { get; private set; }
+
+        /// <summary>
+        /// Binds the view to the node's data set (binding sources that still point at the designer's empty
+        /// data set follow it) and locks the editors when the user may not edit this node type.
+        /// </summary>
+        public virtual void Init(CustomTreeNode node)
+        {
+            _Node = node;
+            BatchConfigDataSet designerDataSet = batchConfigDataSet;
+            batchConfigDataSet = node.ConfigDataSet;
+            foreach (BindingSource bs in GetBindingSources())
+            {
+                if (bs.DataSource == designerDataSet) bs.DataSource = batchConfigDataSet;
+            }
+            ReadOnly = !node.CanEdit();
+            if (ReadOnly) LockControls(Controls);
+        }
+
+        private static void LockControls(Control.ControlCollection controls)
+        {
+            foreach (Control c in controls)
+            {
+                if (c is TextBoxBase) ((TextBoxBase)c).ReadOnly = true;
+                else if (c is DataGridView)
+                {
+                    var grid = (DataGridView)c;
+                    grid.ReadOnly = true;
+                    grid.AllowUserToAddRows = false;
+                    grid.AllowUserToDeleteRows = false;
+                }
+                else if (c is ComboBox || c is CheckBox || c is NumericUpDown || c is ButtonBase || c is ToolStrip || c is DateTimePicker)
+                    c.Enabled = false;
+                else
+                    LockControls(c.Controls);
+            }
+        }
+
+        private BindingSource[] GetBindingSources()
+        {
+            var list = new System.Collections.Generic.List<BindingSource>();
+            for (Type t = GetType(); t != typeof(DvBase).BaseType; t = t.BaseType)
+            {
+                foreach (FieldInfo f in t.GetFields(BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public | BindingFlags.DeclaredOnly))
+                {
+                    if (typeof(BindingSource).IsAssignableFrom(f.FieldType) && f.GetValue(this) != null)
+                        list.Add((BindingSource)f.GetValue(this));
+                }
+            }
+            return list.ToArray();
+        }
+
+        /// <summary>Writes pending edits of the bound controls into the data set.</summary>
+        public virtual void SaveChanges()
+        {
+            if (ReadOnly) return;
+            Validate();
+            foreach (BindingSource bs in GetBindingSources())
+            {
+                try { bs.EndEdit(); }
+                catch (Exception ex) { MessageBox.Show(ex.Message); }
+            }
+        }
+
+        protected void ResetBindingSources()
+        {
+            foreach (BindingSource bs in GetBindingSources()) bs.ResetBindings(false);
+        }
+
+        /// <summary>Unhooks the view from the data set; runs once when the view is disposed.</summary>
+        protected virtual void Cleanup()
+        {
+        }
+
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing && _Node != null)
+            {
+                Cleanup();
+                _Node = null;
+            }
+            base.Dispose(disposing);
+        }
+    }
+}

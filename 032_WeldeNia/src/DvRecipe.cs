@@ -1,0 +1,69 @@
+using System.Windows.Forms;
+
+namespace WeldeNia
+{
+    /// <summary>A recipe (BC_RECIPES row): its steps (BC_STEP_PHASES) in a grid, with the recipe ribbon.</summary>
+    public class DvRecipe : DvRecipeBase
+    {
+        private readonly BindingSource stepsBindingSource = new BindingSource();
+        private readonly DataGridView grid = new DataGridView { Dock = DockStyle.Fill, AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells };
+
+        public DvRecipe()
+        {
+            grid.DataSource = stepsBindingSource;
+            Controls.Add(grid);
+            grid.BringToFront();
+        }
+
+        public override bool CanPrint { get { return true; } }
+
+        public override System.Drawing.Printing.PrintDocument PrintDocument { get { return SeldaRio.Forms.Printing.PrintHelper.PrintDataGridView(grid, Node.Text); } }
+
+        public override void Init(CustomTreeNode node)
+        {
+            base.Init(node);
+            stepsBindingSource.DataSource = batchConfigDataSet;
+            stepsBindingSource.DataMember = "BC_STEP_PHASES";
+            stepsBindingSource.Filter = "BC_RECIPE_ID = " + node.Row["ID"];
+            grid.AllowUserToAddRows = false;
+            if (ReadOnly) grid.ReadOnly = true;
+        }
+    }
+
+    /// <summary>A recipe step (BC_STEP_PHASES row): the setpoints of its parameters (BC_STEP_SETPOINTS.VAL).</summary>
+    public class DvStepPhase : DvParameterBase
+    {
+        private readonly BindingSource setpointsBindingSource = new BindingSource();
+        private readonly DataGridView grid = new DataGridView { Dock = DockStyle.Fill, AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells };
+
+        public DvStepPhase()
+        {
+            grid.DataSource = setpointsBindingSource;
+            Controls.Add(grid);
+            grid.BringToFront();
+        }
+
+        public override bool CanPrint { get { return true; } }
+
+        public override System.Drawing.Printing.PrintDocument PrintDocument { get { return SeldaRio.Forms.Printing.PrintHelper.PrintDataGridView(grid, Node.Text); } }
+
+        public override void Init(CustomTreeNode node)
+        {
+            base.Init(node);
+            setpointsBindingSource.DataSource = batchConfigDataSet;
+            setpointsBindingSource.DataMember = "BC_STEP_SETPOINTS";
+            setpointsBindingSource.Filter = "BC_STEP_PHASE_ID = " + node.Row["ID"];
+            grid.AllowUserToAddRows = false;
+            grid.AllowUserToDeleteRows = false;
+            foreach (DataGridViewColumn c in grid.Columns) c.ReadOnly = c.DataPropertyName != "VAL";
+            if (ReadOnly) grid.ReadOnly = true;
+        }
+
+        public override void SaveChanges()
+        {
+            base.SaveChanges();
+            grid.EndEdit();
+            setpointsBindingSource.EndEdit();
+        }
+    }
+}

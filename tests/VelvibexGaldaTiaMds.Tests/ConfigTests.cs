@@ -1,0 +1,115 @@
+using System;
+using System.Drawing;
+using System.IO;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using Velvibex.GaldaTia.Mds;
+using Velvibex.GaldaTia.Mds.Common;
+using Xunit;
+using Mrs = Velvibex.GaldaTia.Ms.Common;
+
+namespace VelvibexGaldaTiaMds.Tests
+{
+    /// <summary>The configuration files the modules write are read back: config.cfg (030 → 034), mrsConfig.xml (035), a layout (034).</summary>
+    public class ConfigTests : IClassFixture<RuntimeFixture>
+    {
+        readonly RuntimeFixture runtime;
+        public ConfigTests(RuntimeFixture runtime) { this.runtime = runtime; }
+
+        [Fact]
+        public void SettingsWrittenByTheDialogAreReadByMeasurementView()
+        {
+            string file = Path.Combine(runtime.Folder, "config.cfg");
+            var written = new MdsDConfigDb();
+            written.MdsDConfig.AddMdsDConfigRow(Guid.NewGuid(), FrameType.NoFrame, false, LoadConfigType.LoadConfigUri, "", "layout003.xml", "MdsCmd", "Overview");
+            written.WriteXml(file);
+
+            var read = new MdsDConfigDb();
+            read.ReadXml(file);
+
+            Assert.Equal(FrameType.NoFrame, read.MdsDConfig[0].FrameType);
+            Assert.Equal(LoadConfigType.LoadConfigUri, read.MdsDConfig[0].LoadConfigType);
+            Assert.Equal("layout003.xml", read.MdsDConfig[0].LoadConfigUri);
+            Assert.Equal("MdsCmd", read.MdsDConfig[0].SystemGroup);
+            Assert.True(Velvibex.GaldaTia.Ms.Common.ExtensionMethods.DeepEquals(read, written));
+        }
+
+        [Fact]
+        public void RecorderConfigurationIsSavedAndLoaded()
+        {
+            string folder = Path.Combine(runtime.Folder, "mrs");
+            Directory.CreateDirectory(folder);
+            var mrs = new Mrs.MeasurementRecordingSystem(folder, null, true);
+            var ring = mrs.CreateRingBuffer("Archive", "", Path.Combine(folder, "Archive.gdf"), TimeSpan.FromSeconds(1), 1073741824);
+            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            variable.Unit = "°C";
+            variable.MaxDisplayValue = 120;
+            Assert.True(mrs.HasChanged);
+            mrs.SaveCurrentConfig();
+
+            var loaded = Mrs.MeasurementRecordingSystem.Load(folder, null, true);
+
+            Assert.False(loaded.HasChanged);
+            Assert.Equal("Archive.gdf", loaded.Archives.Single().DataUri);
+            Assert.Equal(1073741824, ((Mrs.RingBufferArchive)loaded.Archives.Single()).Size);
+            Assert.Same(loaded.Archives[0], loaded.Variables.Single().Archive);
+            Assert.Equal(120, loaded.Variables[0].MaxDisplayValue);
+            loaded.Variables[0].Unit = "K";
+            Assert.True(loaded.HasChanged);
+        }
+
+        [Fact]
+        public void MeasurementViewOpensItsLayoutWithAChartOfTheArchive()
+        {
+            string meas = Path.Combine(runtime.Folder, "meas");
+            string mds = Path.Combine(meas, "mds");
+            Directory.CreateDirectory(mds);
+            var mrs = new Mrs.MeasurementRecordingSystem(meas, null, true);
+            var ring = mrs.CreateRingBuffer("Ring", "", Path.Combine(meas, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 1000 * 19);
+            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            var start = DateTime.UtcNow.AddMinutes(-5);
+            ring.Open();
+            for (int i = 0; i < 200; i++)
+                ring.Write(variable, (double)i, start.AddSeconds(i), Mrs.VariableFlags.None);
+            ring.Close();
+            mrs.SaveCurrentConfig();
+
+            var layout = new MdsConfigDb();
+            Guid chartGuid = Guid.NewGuid();
+            var mdsRow = layout.Mds.NewMdsRow();
+            mdsRow.Guid = Guid.NewGuid(); mdsRow.Height = 500; mdsRow.Width = 700; mdsRow.Location = new Point(0, 0); mdsRow.ConfigVersion = 1; mdsRow.FirstControlGuid = chartGuid;
+            layout.Mds.AddMdsRow(mdsRow);
+            var chartRow = layout.ChartControl.AddChartControlRow(chartGuid, "Temperature", 500, false, DateTime.Now.AddMinutes(-10), DateTime.Now, false, 150, true, false, AxesPosition.Left, true);
+            layout.Series.AddSeriesRow(chartRow, variable.Guid, -1);
+            layout.WriteXml(Path.Combine(mds, "layout000.xml"));
+            var settings = new MdsDConfigDb();
+            settings.MdsDConfig.AddMdsDConfigRow(Guid.NewGuid(), FrameType.ThinFrame, true, LoadConfigType.LoadConfigUri, "", "layout000.xml", "", "");
+            settings.WriteXml(Path.Combine(mds, "config.cfg"));
+
+            // the module folder as the runtime gives it on Windows (MONO_IOMAP maps it)
+            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", mds.Replace('/', '\\') + "\\");
+            Type mainFormType = Assembly.Load("gp10mdsr").GetType("Velvibex.GaldaTia.Mds.Gui.MainForm");
+            var form = (Form)Activator.CreateInstance(mainFormType);
+            try
+            {
+                form.Show();
+                var chart = form.Controls.OfType<ChartControl>().Single();
+                var tChart = (Steema.TeeChart.TChart)typeof(ChartControl).GetField("tChart1", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(chart);
+                for (int i = 0; i < 100 && (tChart.Series.Count == 0 || !tChart.Series[0].YValues.Contains(150.0)); i++)
+                {
+                    Application.DoEvents();
+                    System.Threading.Thread.Sleep(50);
+                }
+                Assert.Equal("MeasurementView - layout000.xml", form.Text);
+                Assert.Equal("Temperature", chart.Title);
+                Assert.Contains(150.0, tChart.Series[0].YValues);
+            }
+            finally
+            {
+                form.Dispose();
+                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
+            }
+        }
+    }
+}

@@ -1,0 +1,117 @@
+using System;
+using System.Collections.Generic;
+using System.Data.SqlClient;
+using System.Diagnostics;
+using System.IO;
+using System.Net;
+using System.Net.Sockets;
+using System.Text.RegularExpressions;
+
+namespace WeldeNia.Tests
+{
+    /// <summary>
+    /// Starts the SQL Server stand-in on a free loopback port with a BatchConfig database made from the shipped
+    /// schema and filled with a small configuration, and points the suite's settings (BatchXpert.config in a
+    /// temporary installation folder) at it; stops it after.
+    /// </summary>
+    public sealed class BatchConfigFixture : IDisposable
+    {
+        private readonly Process _Process;
+        private readonly string _Folder = Path.Combine(Path.GetTempPath(), "WeldeNia.Tests." + Guid.NewGuid().ToString("N"));
+        public readonly int Port;
+
+        public BatchConfigFixture()
+        {
+            var listener = new TcpListener(IPAddress.Loopback, 0);
+            listener.Start();
+            Port = ((IPEndPoint)listener.LocalEndpoint).Port;
+            listener.Stop();
+            Directory.CreateDirectory(_Folder);
+            string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServerStandIn.exe");
+            string arguments = Port + " \"" + Path.Combine(_Folder, "sql") + "\"";
+            bool mono = Type.GetType("Mono.Runtime") != null;
+            _Process = Process.Start(new ProcessStartInfo(mono ? "mono" : exe, mono ? "\"" + exe + "\" " + arguments : arguments) { UseShellExecute = false, RedirectStandardOutput = true });
+            _Process.StandardOutput.ReadLine();
+
+            string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BatchConfig.sql"));
+            foreach (string batch in Regex.Split(script, @"^\s*GO\s*$", RegexOptions.Multiline))
+                if (batch.Trim().Length > 0) Execute(batch.Contains("CREATE DATABASE") ? "master" : "BatchConfig", batch);
+            Fill();
+
+            File.WriteAllText(Path.Combine(_Folder, "BatchXpert.config"),
+                "<configuration><applicationSettings><BatchXpert><setting name=\"BatchConfigConnectionString\"><value>" + ConnectionString("BatchConfig") +
+                "</value></setting></BatchXpert></applicationSettings></configuration>");
+            Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", _Folder);
+        }
+
+        public string ConnectionString(string database)
+        {
+            return string.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=sa", Port, database);
+        }
+
+        public void Execute(string database, string sql, params object[] values)
+        {
+            using (var connection = new SqlConnection(ConnectionString(database)))
+            {
+                connection.Open();
+                var command = new SqlCommand(sql, connection);
+                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i] ?? DBNull.Value);
+                command.ExecuteNonQuery();
+            }
+        }
+
+        public object Scalar(string sql, params object[] values)
+        {
+            using (var connection = new SqlConnection(ConnectionString("BatchConfig")))
+            {
+                connection.Open();
+                var command = new SqlCommand(sql, connection);
+                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i]);
+                return command.ExecuteScalar();
+            }
+        }
+
+        public void Insert(string table, params object[] values)
+        {
+            var names = new List<string>();
+            for (int i = 0; i < values.Length; i++) names.Add("@p" + i);
+            Execute("BatchConfig", "INSERT INTO " + table + " VALUES (" + string.Join(", ", names) + ")", values);
+        }
+
+        /// <summary>
+        /// One area "Production" with the class "Tank" (phase 1 "Dosing" with parameter 1 "Amount"), the recipe 5
+        /// "Tank recipe" (one step of that phase, setpoint 10), a controller with one unit, the defaults the fast
+        /// check asks for, and no users (the tests add theirs).
+        /// </summary>
+        private void Fill()
+        {
+            Insert("BC_VERSION", "1.0.0.0", DateTime.Now);
+            for (int no = 1; no <= 12; no++) Insert("BC_LIMITS (NO, DESCRIPTION, LIMIT)", no, "Limit " + no, 10);
+            Insert("BC_ENUMS (NO, TEXT_0, TEXT_1, TEXT_2)", 1, "On/Off", "Ein/Aus", "On/Off");
+            foreach (string unit in new[] { "s", "min", "h", "days", "kg" }) Insert("BC_ENG_UNITS (TEXT_0, TEXT_1, TEXT_2)", unit, unit, unit);
+            Insert("BC_PARAM_VISU (NO, TEXT_0, TEXT_1, TEXT_2)", 0, "Standard", "Standard", "Standard");
+            Insert("BC_PARAM_TYPES (NO, TEXT_0, TEXT_1, TEXT_2)", 0, "Setpoint and value", "Sollwert und Wert", "Setpoint and value");
+            Insert("BC_AREAS (NO, TEXT_0, TEXT_1, TEXT_2)", 1, "Production", "Produktion", "Production");
+            Insert("BC_CLASSES (NO, BC_AREA_NO, TEXT_0, TEXT_1, TEXT_2)", 1, 1, "Tank", "Tank", "Tank");
+            Insert("BC_PHASES (ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, COMMENT)", 1, 1, 1, "Dosing", "Dosieren", "Dosing", "");
+            Insert("BC_PARAMS (ID, NO, BC_PHASE_ID, TEXT_0, TEXT_1, TEXT_2, VAL, MIN_VAL, MAX_VAL, FORMAT, BC_PARAM_TYPE, BC_PARAM_VISU, BC_ENG_UNIT_TEXT, BC_ENUM_NO, M_MATERIAL_BASIC, M_MATERIAL_TYPE, COMMENT)",
+                1, 1, 1, "Amount", "Menge", "Amount", 5.0, 0.0, 100.0, "0.0", 0, 0, "kg", 1, 0, 0, "");
+            Insert("BC_RECIPE_TEXT (ID, NO, BC_AREA_NO, TEXT_0, TEXT_1, TEXT_2, VERSION, STATUS, TYPE, RECIPE_GROUP, CREATOR, CREATED_DATE, CHANGED_BY, CHANGED_DATE)",
+                1, 5, 1, "Tank recipe", "Tankrezept", "Tank recipe", "1", 1, 0, "", "test", DateTime.Now, "test", DateTime.Now);
+            Insert("BC_RECIPES (ID, BC_RECIPE_NO, BC_CLASS_NO, VERSION, CHANGED_BY, COMMENT)", 1, 5, 1, "1", "test", "");
+            Insert("BC_STEP_PHASES (ID, NO, BC_RECIPE_ID, BC_PHASE_ID)", 1, 1, 1, 1);
+            Insert("BC_STEP_SETPOINTS (ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL)", 1, 1, 1, 10.0);
+            Insert("BC_PLCS (NO, TEXT_0, TEXT_1, TEXT_2, PLC_ADDRESS, PLC_TYPE, PLC_CONN_PARAMS)", 1, "PLC 1", "SPS 1", "PLC 1", "127.0.0.1", "S7", "");
+            Insert("BC_UNITS (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO)", 1, 1, "T1", "Tank 1", "Tank 1", "Tank 1", "", 0, 1);
+            Insert("BC_ACT (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FBA1_IO_ADRESS, FBA2_IO_ADRESS)",
+                1, 1, "V1", "Valve 1", "Ventil 1", "Valve 1", "", "E1.0", "1", "ET200", "", "");
+        }
+
+        public void Dispose()
+        {
+            if (!_Process.HasExited) _Process.Kill();
+            _Process.WaitForExit();
+            try { Directory.Delete(_Folder, true); } catch (IOException) { }
+        }
+    }
+}

@@ -1,0 +1,165 @@
+using System;
+using System.Data;
+using System.Linq;
+using System.Reflection;
+using System.Windows.Forms;
+using SeldaRio.BatchXpert.DataBase;
+using Xunit;
+
+namespace WeldeNia.Tests
+{
+    /// <summary>The editor as its user drives it: log in through the ribbon, select tree nodes, edit their views, save.</summary>
+    public class EditorTests : IClassFixture<BatchConfigFixture>
+    {
+        private readonly BatchConfigFixture _Db;
+
+        public EditorTests(BatchConfigFixture db)
+        {
+            _Db = db;
+        }
+
+        private static T Field<T>(object o, string name)
+        {
+            return (T)o.GetType().GetField(name, BindingFlags.Instance | BindingFlags.NonPublic | BindingFlags.Public).GetValue(o);
+        }
+
+        /// <summary>Adds the user (password key made by the editor's own hashing) unless present.</summary>
+        private void AddUser(int id, string name, string password, int flags)
+        {
+            if ((int)_Db.Scalar("SELECT COUNT(*) FROM BC_USERS WHERE ID = @p0", id) == 0)
+                _Db.Insert("BC_USERS (ID, USER_NAME, PASSWORD, FLAGS, DEFAULT_LANG_ID)", id, name, LoginHelper.GetPasswordKey(id, password), flags, 0);
+        }
+
+        /// <summary>Runs action on the first open form of type T as soon as it shows (e.g. a modal dialog).</summary>
+        private static void WhenShown<T>(Action<T> action) where T : Form
+        {
+            var timer = new Timer { Interval = 50 };
+            timer.Tick += (s, e) =>
+            {
+                T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+                if (form == null) return;
+                timer.Stop();
+                action(form);
+            };
+            timer.Start();
+        }
+
+        private static MainForm StartEditor()
+        {
+            var form = new MainForm();
+            form.Show();
+            Application.DoEvents();
+            return form;
+        }
+
+        private static void Login(MainForm form, string user, string password)
+        {
+            WhenShown<LoginForm>(login =>
+            {
+                login.tbUserName.Text = user;
+                login.tbPassword.Text = password;
+                ((Button)login.AcceptButton).PerformClick();
+            });
+            Field<RibbonButton>(form, "ribbonButtonLogin").PerformClick();
+            Assert.Equal(user, LoginHelper.CurrentUser);
+        }
+
+        private static CustomTreeNode Select(MainForm form, Type nodeType, DataRow row)
+        {
+            CustomTreeNode node = form.tvMain.FindNodeByRowAndNodeType(form.tvMain.Nodes, nodeType, row);
+            form.tvMain.SelectedNode = node;
+            Application.DoEvents();
+            return node;
+        }
+
+        private static TextBox BoundTextBox(Control parent, string column)
+        {
+            foreach (Control c in parent.Controls)
+            {
+                if (c is TextBox && c.DataBindings.Cast<Binding>().Any(b => b.BindingMemberInfo.BindingField == column)) return (TextBox)c;
+                TextBox found = BoundTextBox(c, column);
+                if (found != null) return found;
+            }
+            return null;
+        }
+
+        [Fact]
+        public void UserLogsInEditsParameterAndRecipeAndSaves()
+        {
+            AddUser(1, "engineer", "secret", 0x3);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "engineer", "secret");
+                BatchConfigDataSet data = form.tvMain.Data;
+
+                Select(form, typeof(ParamTreeNode), data.BC_PARAMS.FindByID(1));
+                TextBox value = BoundTextBox(form.GetDetailView(), "VAL");
+                Assert.False(value.ReadOnly);
+                value.Text = "42";
+                value.DataBindings["Text"].WriteValue();
+
+                Select(form, typeof(StepPhaseTreeNode), data.BC_STEP_PHASES.FindByID(1));
+                DataGridView grid = form.GetDetailView().Controls.OfType<DataGridView>().Single();
+                grid.Rows[0].Cells.Cast<DataGridViewCell>().Single(c => c.OwningColumn.DataPropertyName == "VAL").Value = 33.0;
+
+                Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+
+                Assert.Equal(42.0, (double)_Db.Scalar("SELECT VAL FROM BC_PARAMS WHERE ID = 1"));
+                Assert.Equal(33.0, (double)_Db.Scalar("SELECT VAL FROM BC_STEP_SETPOINTS WHERE ID = 1"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void UserWithoutTheRightCannotEditParameters()
+        {
+            AddUser(2, "operator", "op", 0x2);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "operator", "op");
+                CustomTreeNode node = Select(form, typeof(ParamTreeNode), form.tvMain.Data.BC_PARAMS.FindByID(1));
+
+                Assert.False(node.CanEdit());
+                Assert.True(BoundTextBox(form.GetDetailView(), "VAL").ReadOnly);
+                Assert.False(Field<RibbonButton>(form, "ribbonButtonReplaceTexts").Enabled);
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void ReplaceTextChangesTheTexts()
+        {
+            AddUser(3, "author", "pw", 0x1);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "author", "pw");
+                Field<RibbonButton>(form, "ribbonButtonReplaceTexts").PerformClick();
+                ReplaceTextForm replace = Application.OpenForms.OfType<ReplaceTextForm>().Single();
+                Field<TextBox>(replace, "tbFindText").Text = "Dosing";
+                Field<Button>(replace, "buttonSearch").PerformClick();
+                Field<TextBox>(replace, "tbReplaceText").Text = "Filling";
+                Field<RadioButton>(replace, "radioButtonReplaceMatch").Checked = true;
+                WhenShown<Form>(box => { if (box.GetType().Name.Contains("MessageBox")) box.DialogResult = DialogResult.Yes; });
+                Field<Button>(replace, "buttonReplace").PerformClick();
+                replace.Close();
+
+                Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+
+                Assert.Equal("Filling", (string)_Db.Scalar("SELECT TEXT_0 FROM BC_PHASES WHERE ID = 1"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+    }
+}
