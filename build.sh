@@ -12,14 +12,14 @@ runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.conso
 passed=0; failed=0; status=0
 for dll in tests/*/bin/*.Tests.dll; do
   [ -e "$dll" ] || continue
-  out=$(timeout 1200 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none 2>&1); rc=$?
-  echo "$out" | grep -vE '^\s*$' | tail -n 40
-  line=$(echo "$out" | grep -E 'Total: [0-9]+' | tail -n 1)
+  log=$(mktemp)
+  # to a file, not a pipe: a server that a test leaves behind must not hold the run open
+  timeout -k 10 600 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none >"$log" 2>&1 </dev/null; rc=$?
+  grep -vE '^\s*$|^ALSA lib' "$log" | tail -n 40
+  line=$(grep -E 'Total: [0-9]+' "$log" | tail -n 1); rm -f "$log"
   if [ -z "$line" ]; then failed=$((failed + 1)); status=1; continue; fi
-  total=$(echo "$line" | sed -E 's/.*Total: ([0-9]+).*/\1/')
-  fail=$(echo "$line" | sed -E 's/.*Failed: ([0-9]+).*/\1/')
-  err=$(echo "$line" | sed -E 's/.*Errors: ([0-9]+).*/\1/')
-  skip=$(echo "$line" | sed -E 's/.*Skipped: ([0-9]+).*/\1/')
+  num() { echo "$line" | grep -oE "$1: [0-9]+" | grep -oE '[0-9]+' || echo 0; }
+  total=$(num Total); fail=$(num Failed); err=$(num Errors); skip=$(num Skipped)
   passed=$((passed + total - fail - skip)); failed=$((failed + fail + err))
   [ "$rc" -eq 0 ] || status=1
 done

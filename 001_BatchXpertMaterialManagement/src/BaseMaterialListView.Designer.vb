@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class BaseMaterialListView
-    Inherits SeldaRio.DetailViewBase
+    Inherits DetailViewBase
 
     Friend WithEvents DataGridView As System.Windows.Forms.DataGridView
     Friend WithEvents BindingNavigatorSeparator2 As System.Windows.Forms.ToolStripSeparator

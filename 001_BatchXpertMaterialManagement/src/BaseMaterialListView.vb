@@ -5,7 +5,7 @@ Imports SeldaRio.Forms.Printing
 Imports SeldaRio.Commons
 
 Public Class BaseMaterialListView
-    Inherits SeldaRio.DetailViewBase
+    Inherits DetailViewBase
     Implements IPrintable
 
 #Region "Properties"

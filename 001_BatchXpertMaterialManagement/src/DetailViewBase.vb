@@ -16,6 +16,7 @@ Public Class DetailViewBase
 
     Private _ViewModel As IViewModel = Nothing
     Private _HandlerAssigned As Boolean = False
+    Private ReadOnly _ErrorControls As New List(Of Control)
 
 #End Region
 
@@ -92,9 +93,11 @@ Public Class DetailViewBase
     Private Sub OnBindingComplete(ByVal sender As Object, ByVal e As System.Windows.Forms.BindingCompleteEventArgs)
         ' If the binding completed successfully, clear any previous errors.
         If e.BindingCompleteState = BindingCompleteState.Success Then
-            ' An empty string clears the error icon for this control.
-            ErrorProvider.SetError(CType(e.Binding.BindableComponent, Control), "")
+            ' An empty string clears the error icon for this control. Only a control that shows one is
+            ' cleared: Mono places an icon beside every control it is asked about, which a full table refuses.
+            If _ErrorControls.Remove(CType(e.Binding.BindableComponent, Control)) Then ErrorProvider.SetError(CType(e.Binding.BindableComponent, Control), "")
         Else
+            _ErrorControls.Add(CType(e.Binding.BindableComponent, Control))
             ' If the binding did not complete successfully, use the ErrorProvider
             ' to display the validation error.
             ErrorProvider.SetError(CType(e.Binding.BindableComponent, Control), e.ErrorText)

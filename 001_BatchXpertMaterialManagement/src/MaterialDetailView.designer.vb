@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class MaterialDetailView
-    Inherits SeldaRio.BatchXpert.Forms.DetailViewBase
+    Inherits DetailViewBase
 
     'Wird vom Windows Form-Designer benötigt.
     Private components As System.ComponentModel.IContainer

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class MaterialTypeDetailView
-    Inherits SeldaRio.Forms.DetailViewBase
+    Inherits DetailViewBase
 
 
     'Erforderlich für den Windows Form-Designer

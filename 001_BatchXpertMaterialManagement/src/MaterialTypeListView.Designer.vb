@@ -1,5 +1,5 @@
 Partial Class MaterialTypeListView
-    Inherits SeldaRio.BatchXpert.Forms.DetailViewBase
+    Inherits DetailViewBase
 
     'Required by the Component Designer
     Private components As System.ComponentModel.IContainer

@@ -26,7 +26,7 @@ Public Class MaterialVM
         Return New MaterialTreeNode(Me)
     End Function
 
-    Public Overrides Function GetDetailView() As SeldaRio.Forms.DetailViewBase
+    Public Overrides Function GetDetailView() As DetailViewBase
         Return New MaterialDetailView(Me)
     End Function
 

@@ -1,6 +1,6 @@
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class SupplierDetailView
-  Inherits SeldaRio.Forms.DetailViewBase
+  Inherits DetailViewBase
 
   'Required by the Windows Form Designer
   Private components As System.ComponentModel.IContainer

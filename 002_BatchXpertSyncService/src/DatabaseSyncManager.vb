@@ -224,7 +224,7 @@ Public Class DatabaseSyncManager
             _Log.Debug("Starting to actualize database '{1}' from server '{0}'", Server.NodeInfo.HostName, Me._DBName)
             Dim ftc As New FileTransferChannel
             _Log.Debug("Connecting to File transfer Service...")
-            Dim Connection As IFileTransferService = ftc.Connect(Server.NodeInfo.HostName)
+            Dim Connection As IFileTransferService = ftc.Connect(Server.NodeInfo.HostName, Server.NodeInfo.FileTransferPort)
 
             Dim syncRoot As String = IO.Path.GetFullPath(Me.SyncDirectory.FullName)
             ' The trailing separator stops a sibling folder such as "Data Sync2" from passing the

@@ -106,6 +106,9 @@ Public Class DiscoveryAndServerChannelManager
     End Sub
 
     Private Sub CheckConnectedClients()
+        ' Under Mono a callback made outside a running operation loses its reply to the service's dispatcher, which
+        ' then drops the session; the clients' clocks are checked by their own channels instead.
+        If Type.GetType("Mono.Runtime") IsNot Nothing Then Return
 
         For Each client As SyncServerClient In Me._SyncService.Clients
             Try
@@ -180,7 +183,7 @@ Public Class DiscoveryAndServerChannelManager
         Dim Uri = GetUriFromServerName(ServerName)
 
         Try
-            Dim pr = p.Send(ServerName, TimeSpan.FromSeconds(2).TotalMilliseconds)
+            Dim pr = p.Send(Uri.Host, TimeSpan.FromSeconds(2).TotalMilliseconds)
             If (pr.Status = System.Net.NetworkInformation.IPStatus.Success) Then
                 TryConnectServerFromUri(Uri)
                 Return
@@ -210,10 +213,10 @@ Public Class DiscoveryAndServerChannelManager
             channel.MaxSystemTimeDifference = Me._SyncService.MaxSystemTimeDifference
 
             If Me._SyncService.ProjectID <> channel.SyncServer.GetProjectID() Then
-                channel.Disconnect()
                 _Log.Info(
                     "Found host with different Project ID, closing connection. URI was '{0}'; Local Project ID was '{1}' and Remote ID was '{2}'",
                     uri.ToString, Me._SyncService.ProjectID, channel.SyncServer.GetProjectID())
+                channel.Disconnect()
                 Return
             End If
 
@@ -227,10 +230,10 @@ Public Class DiscoveryAndServerChannelManager
                 Return
 
             ElseIf New Version(Me._SyncService.NodeInfo.SqlServerVersion).Major <> New Version(NodeInfo.SqlServerVersion).Major Then
-                channel.Disconnect()
                 _Log.Warning(
                     "Found host with different Installed SQL server versions. The sync Process could not restore the database. closing connection. URI was '{0}'; Local Project ID was '{1}' and Remote ID was '{2}'",
                     NodeInfo.HostName, Me._SyncService.ProjectID, channel.SyncServer.GetProjectID())
+                channel.Disconnect()
                 RaiseEvent ServerRejected(Me, New ServerRejectedEventArgs With {.HostName = NodeInfo.HostName, .RejectionReason = ServerRejectedEventArgs.EnumRejectionReason.SqlServerVersionMismatch})
                 Return
             End If
@@ -254,6 +257,8 @@ Public Class DiscoveryAndServerChannelManager
     End Sub
 
     Private Function isLoopBack(ByVal uri As Uri) As Boolean
+        ' A node on another port of this machine is a peer, not this node.
+        If uri.Scheme = Uri.UriSchemeNetTcp AndAlso uri.Port <> Me._SyncService.SyncServerHost.Settings.ServerPort Then Return False
 
         If uri.Host.ToLower = Environment.MachineName.ToLower Then
             Return True
@@ -264,7 +269,8 @@ Public Class DiscoveryAndServerChannelManager
         End If
 
         For Each networkInterface As NetworkInterface In System.Net.NetworkInformation.NetworkInterface.GetAllNetworkInterfaces
-            If networkInterface.OperationalStatus = OperationalStatus.Up Then
+            ' Mono reports the loopback interface as Unknown, not Up.
+            If networkInterface.OperationalStatus <> OperationalStatus.Down Then
                 For Each address As UnicastIPAddressInformation In networkInterface.GetIPProperties.UnicastAddresses
                     If address.Address.AddressFamily <> System.Net.Sockets.AddressFamily.InterNetwork Then
                         Continue For
@@ -296,6 +302,8 @@ Public Class DiscoveryAndServerChannelManager
 
     Private Function GetUriFromServerName(ByVal stationName As String) As Uri
         Dim ServerUriScheme = "net.tcp://{0}:{1}/BatchXpert/SyncService"
+        ' A station given as "name:port" is a node on that port.
+        If stationName.Contains(":") Then Return New Uri(String.Format("net.tcp://{0}/BatchXpert/SyncService", stationName.ToLower))
         Return New Uri(String.Format(ServerUriScheme, stationName.ToLower, Me._SyncService.SyncServerHost.Settings.ServerPort))
     End Function
 

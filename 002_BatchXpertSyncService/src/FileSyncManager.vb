@@ -249,7 +249,7 @@ Public Class FileSyncManager
             _Log.Debug("Starting to actualize file '{1}' from server '{0}'", Server.NodeInfo.HostName, FileName)
             Dim c As New FileTransferChannel
             _Log.Debug("Connecting to File transfer Service...")
-            Dim fts = c.Connect(Server.NodeInfo.HostName)
+            Dim fts = c.Connect(Server.NodeInfo.HostName, Server.NodeInfo.FileTransferPort)
             Dim tmpname As New FileInfo(Path.Combine(SyncDirectory.FullName, back.BackupName))
             ' BackupName comes from the peer. Any name that resolves outside SyncDirectory, such
             ' as one containing "..", is refused.
@@ -295,7 +295,7 @@ Public Class FileSyncManager
             _Log.Debug("Starting to actualize file '{1}' from server '{0}'", Server.NodeInfo.HostName, Directory)
             Dim c As New FileTransferChannel
             _Log.Debug("Connecting to File transfer Service...")
-            Dim fts = c.Connect(Server.NodeInfo.HostName)
+            Dim fts = c.Connect(Server.NodeInfo.HostName, Server.NodeInfo.FileTransferPort)
             Dim localBase = ExpandFileNameToLoacalFileName(Directory)
             For Each backFile In back
                 Dim tmpname As New FileInfo(SyncDirectory.FullName & "\" & backFile.BackupName)
@@ -498,6 +498,7 @@ Public Class FileSyncManager
             Dim tmpBackupDir = CreateLocalBackupNameForDirectory(directory, lastdate)
             'check if file allready exists
             If Not tmpBackupDir.Exists Then
+                tmpBackupDir.Create()
                 ' Folders are created first so that every file copy below has an existing target
                 ' folder.
                 For Each d In tmpDir.GetDirectories("*", SearchOption.AllDirectories)

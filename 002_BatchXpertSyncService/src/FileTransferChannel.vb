@@ -32,9 +32,9 @@ Public Class FileTransferChannel
 
     End Function
 
-    Public Function Connect(ByVal HostName As String) As IFileTransferService
+    Public Function Connect(ByVal HostName As String, Optional ByVal Port As Integer = 8893) As IFileTransferService
 
-        Dim uri As New Uri("net.tcp://" & HostName & ":8893/BatchXpert/FileTransferService")
+        Dim uri As New Uri("net.tcp://" & HostName & ":" & Port & "/BatchXpert/FileTransferService")
         Return Connect(uri)
 
     End Function

@@ -39,7 +39,7 @@ Public Class FileTransferServiceHost
                 Throw New System.InvalidOperationException("Server Already Running")
 
             End If
-            Dim baseAddresses = New Uri() {New Uri("net.tcp://" & Environment.MachineName & ":8893")}
+            Dim baseAddresses = New Uri() {New Uri("net.tcp://" & NodeAddress.HostName & ":" & NodeAddress.FileTransferPort)}
             _Host = New ServiceHost(GetType(FileTransferService), baseAddresses)
 
             'Bindings und Endpoints anmelden

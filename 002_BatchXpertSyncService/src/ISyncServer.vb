@@ -71,13 +71,15 @@ Public Interface ISyncServerCallback
 	''' <summary>
 	''' gets the information about a node
 	''' </summary>
-	<OperationContract()> _
+	' GetInfo and GetSystemTime are sent with actions of their own: under Mono a callback whose action equals one of ISyncServer's
+	' is taken for the reply of a call the peer has pending.
+	<OperationContract(Action:="http://tempuri.org/ISyncServerCallback/GetInfo", ReplyAction:="http://tempuri.org/ISyncServer/GetInfoResponse")> _
 	Function GetInfo() As SyncNodeInfo
 
 	''' <summary>
 	''' Gets the current system date
 	''' </summary>
-	<OperationContract()> _
+	<OperationContract(Action:="http://tempuri.org/ISyncServerCallback/GetSystemTime", ReplyAction:="http://tempuri.org/ISyncServer/GetSystemTimeResponse")> _
 	Function GetSystemTime() As Date
 
 	''' <summary>

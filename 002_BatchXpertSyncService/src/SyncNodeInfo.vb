@@ -13,9 +13,10 @@ Public Class SyncNodeInfo
     Public Property ApplicationPID As String = ""
     Public Property Version As String = ""
     Public Property SqlServerVersion As String = ""
+    Public Property FileTransferPort As Integer = NodeAddress.FileTransferPort
 
     Public Sub New()
-        HostName = Environment.MachineName
+        HostName = NodeAddress.HostName
         ApplicationPID = CStr(Process.GetCurrentProcess.Id)
         Version = Assembly.GetExecutingAssembly.GetName.Version.ToString
         SqlServerVersion = SQLTools.GetVersionFromServer(GeneralBatchXpertSettings.Instance.BatchConfigConnection).ToString

@@ -54,6 +54,8 @@ Public Class SyncServerClient
 
     Private Sub GetClientEndpointdress()
         Dim LinkProp = CType(ServiceModel.OperationContext.Current.IncomingMessageProperties(ServiceModel.Channels.RemoteEndpointMessageProperty.Name), ServiceModel.Channels.RemoteEndpointMessageProperty)
+        ' Mono's net.tcp transport does not give the client's remote endpoint; the address then stays empty.
+        If LinkProp Is Nothing Then Return
         Me._EndpointAddress = String.Format("net.tcp://{0}:{1}/BatchXpert/SyncService", LinkProp.Address, LinkProp.Port)
     End Sub
 

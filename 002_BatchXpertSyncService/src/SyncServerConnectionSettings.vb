@@ -60,7 +60,12 @@ Public Class SyncServerDiscoverer
             ' Find blocks until this duration elapses and returns whatever answers arrived by
             ' then, so a search takes the full timeout (10 seconds by default).
             findCriteria.Duration = _TimeOut
-            GetURIs(discoveryClient.Find(findCriteria))
+            Try
+                GetURIs(discoveryClient.Find(findCriteria))
+            Catch ex As ServiceModel.EndpointNotFoundException
+                ' Mono throws when no answer came within the duration, where .NET returns no endpoints.
+                _FoundURIs.Clear()
+            End Try
             discoveryClient.Close()
         End Using
     End Sub

@@ -24,7 +24,7 @@ Public Class SyncServerHost
 
             Dim BaseAddresses(1) As Uri
             BaseAddresses(0) = New Uri("net.pipe://" & Environment.MachineName)
-            BaseAddresses(1) = New Uri("net.tcp://" & Environment.MachineName & ":" & Me._Settings.ServerPort)
+            BaseAddresses(1) = New Uri("net.tcp://" & NodeAddress.HostName & ":" & Me._Settings.ServerPort)
 
 
             _Host = New ServiceModel.ServiceHost(GetType(SyncServerClient), BaseAddresses)
@@ -36,8 +36,13 @@ Public Class SyncServerHost
             _Host.AddServiceEndpoint(GetType(ISyncServer), TcpBinding, SyncServerName)
             Log.Debug("TCPEndpoint Created")
 
-            _Host.AddServiceEndpoint(New ServiceModel.Discovery.UdpDiscoveryEndpoint())
-            Log.Debug("UDPDiscovery Endpoint Created")
+            Try
+                _Host.AddServiceEndpoint(New ServiceModel.Discovery.UdpDiscoveryEndpoint())
+                Log.Debug("UDPDiscovery Endpoint Created")
+            Catch ex As InvalidOperationException
+                ' Mono's ServiceHost takes no discovery endpoint; the node is then found through BC_STATIONS only.
+                Log.Warning("UDP discovery is not available: {0}", ex.Message)
+            End Try
 
             Dim serviceBehaviorAttribute As ServiceModel.ServiceBehaviorAttribute = _Host.Description.Behaviors.Find(Of ServiceModel.ServiceBehaviorAttribute)()
             serviceBehaviorAttribute.ConcurrencyMode = ServiceModel.ConcurrencyMode.Multiple

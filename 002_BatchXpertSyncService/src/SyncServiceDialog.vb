@@ -199,6 +199,8 @@ Public Class SyncServiceDialog
                 e.Cancel = True
             End If
         End If
+        ' Mono's Application.Exit (the "-shutdown" of a second start) raises FormClosing but no FormClosed.
+        If e.CloseReason = CloseReason.ApplicationExitCall AndAlso Type.GetType("Mono.Runtime") IsNot Nothing Then SyncServiceDialog_FormClosed(sender, Nothing)
     End Sub
 
     Private Sub SyncServiceDialog_Shown(sender As Object, e As EventArgs) Handles Me.Shown
@@ -243,9 +245,9 @@ Public Class SyncServiceDialog
     Private Sub NotifyIcon_MouseUp(sender As Object, e As MouseEventArgs) Handles NotifyIcon.MouseUp
         If e.Button = Windows.Forms.MouseButtons.Left Then
             ' Left clicks open the same tray menu as right clicks, by invoking NotifyIcon's
-            ' non-public ShowContextMenu through reflection.
+            ' non-public ShowContextMenu through reflection (Mono's NotifyIcon has none).
             Dim mi = GetType(NotifyIcon).GetMethod("ShowContextMenu", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-            mi.Invoke(NotifyIcon, Nothing)
+            mi?.Invoke(NotifyIcon, Nothing)
         End If
     End Sub
 

@@ -99,7 +99,7 @@ Public Class AppStartupHandler
             p.Arguments.Add(OpenConfigCmd)
             p.Arguments.Add(OpenArchiveCmd)
 
-            p.DefaultCmdLineHandling()
+            p.Parse(Environment.GetCommandLineArgs().Skip(1))
 
             ' openconfig and openarchive load the same file for both backup and restore and switch
             ' to the advanced view. Returning False lets the constructor open the UI.
@@ -166,7 +166,7 @@ Public Class AppStartupHandler
                 ' When True, the job runs on a thread pool thread while the modal status dialog
                 ' blocks here. Otherwise it runs synchronously on this thread.
                 If DirectCast(Me.ShowUICmd, CommandLine.BooleanCmdArguement).Value Then
-                    Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBackup, backup)
+                    System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBackup, backup)
                     Dim vDlg As New UI.ProjectBackupStatusDialog()
                     vDlg.showdialog(backup)
                 Else
@@ -214,7 +214,7 @@ Public Class AppStartupHandler
                     If DirectCast(Me.ShowUICmd, CommandLine.BooleanCmdArguement).Value Then
                         ' QueueUserWorkItem passes a single state object, so the backup and the
                         ' target directory are packed as items 0 and 1.
-                        Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreToDir, New Object() {backup, Me.DestinationCmd.Value})
+                        System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreToDir, New Object() {backup, Me.DestinationCmd.Value})
                         Dim vDlg As New UI.ProjectBackupStatusDialog()
                         vDlg.showdialog(backup)
                     Else
@@ -222,7 +222,7 @@ Public Class AppStartupHandler
                     End If
                 Else
                     If DirectCast(Me.ShowUICmd, CommandLine.BooleanCmdArguement).Value Then
-                        Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreToOrg, backup)
+                        System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreToOrg, backup)
                         Dim vDlg As New UI.ProjectBackupStatusDialog()
                         vDlg.showdialog(backup)
                     Else

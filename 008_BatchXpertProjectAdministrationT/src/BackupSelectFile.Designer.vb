@@ -32,7 +32,7 @@ Partial Class BackupSelectFile
         Me.FileNameSelectionTextBox.FileNameString = "C:\Daten\Backup\Backup.bxbak"
         Me.FileNameSelectionTextBox.InvalidFileNameColor = System.Drawing.Color.Salmon
         Me.FileNameSelectionTextBox.Name = "FileNameSelectionTextBox"
-        Me.FileNameSelectionTextBox.SelectionType = SeldaRio.Forms.FileNameSelectionTextBox.EnumSelectionType.SaveAs
+        Me.FileNameSelectionTextBox.SelectionType = SeldaRio.Forms.FileNameSelectionTextBox.EnumSelectionType.SaveFile
         Me.FileNameSelectionTextBox.ValidFileNameColor = System.Drawing.Color.LightGreen
         '
         'Label3

@@ -16,7 +16,7 @@ Partial Class RestoreDestinationDirectory
         Me.FileNameSelectionTextBox.FileNameString = "C:\Daten\Backup\Temp"
         Me.FileNameSelectionTextBox.InvalidFileNameColor = System.Drawing.Color.Salmon
         Me.FileNameSelectionTextBox.Name = "FileNameSelectionTextBox"
-        Me.FileNameSelectionTextBox.SelectionType = SeldaRio.Forms.FileNameSelectionTextBox.EnumSelectionType.Folder
+        Me.FileNameSelectionTextBox.SelectionType = SeldaRio.Forms.FileNameSelectionTextBox.EnumSelectionType.FolderSelection
         Me.FileNameSelectionTextBox.ValidFileNameColor = System.Drawing.Color.LightGreen
         '
         'Label2

@@ -48,7 +48,8 @@ Public Class SelectPhaseIDDialog
     ''' area. Returns Nothing when no node is selected or no node on the path matches.
     ''' </summary>
     Private Function TryFindSelectedTag(ByVal T As Type)
-        Dim CurrentNode As TreeNode = TreeViewParameters.SelectedNode
+        ' Mono's tree view forgets its selection when the closed dialog loses its handle: the last selected node stands in.
+        Dim CurrentNode As TreeNode = If(TreeViewParameters.SelectedNode, _LastSelectedNode)
         Do While (CurrentNode IsNot Nothing)
             If CurrentNode.Tag IsNot Nothing AndAlso CurrentNode.Tag.GetType = T Then Return CurrentNode.Tag
 
@@ -80,6 +81,11 @@ Public Class SelectPhaseIDDialog
     ''' <summary>
     ''' Callers read the Selected properties after OK.
     ''' </summary>
+    Private _LastSelectedNode As TreeNode
+    Private Sub TreeViewParameters_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TreeViewParameters.AfterSelect
+        _LastSelectedNode = e.Node
+    End Sub
+
     Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles ButtonOK.Click
         DialogResult = Windows.Forms.DialogResult.OK
         Close()

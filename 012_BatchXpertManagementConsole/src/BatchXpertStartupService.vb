@@ -81,6 +81,7 @@ Public Class BatchXpertStartupService
 
 		t.Definition.Actions.Clear()
 		t.Definition.Actions.Add(New ExecAction(BxInstallation.GetBatchXpertPath & "BatchXpert Launcher.exe"))
+		t.RegisterChanges()
 	End Sub
 
 

@@ -260,6 +260,9 @@ Public Class ExportManOps
 
 
     Private Sub ExportManOps_Load(sender As Object, e As EventArgs) Handles Me.Load
+        ' Mono answers InvokeRequired with False while the box has no window handle yet, so the
+        ' export thread would create it; it is created here on the UI thread instead.
+        TextBoxError.Handle.ToInt64()
         SetUpBindings()
     End Sub
 
@@ -283,7 +286,7 @@ Public Class ExportManOps
         ChangeFileExtension()
     End Sub
 
-    Private Sub RadioButtonRtf_CheckedChanged(sender As Object, e As EventArgs)
+    Private Sub RadioButtonRtf_CheckedChanged(sender As Object, e As EventArgs) Handles RadioButtonRtf.CheckedChanged
         ChangeFileExtension()
     End Sub
 

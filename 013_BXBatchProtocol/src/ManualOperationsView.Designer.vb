@@ -79,7 +79,7 @@ Partial Class ManualOperationsView
         Me.ManOpGroupTreeView.DataBindings.Add(New System.Windows.Forms.Binding("Font", My.MySettings.Default, "TreeViewFont", True, System.Windows.Forms.DataSourceUpdateMode.OnPropertyChanged))
         resources.ApplyResources(Me.ManOpGroupTreeView, "ManOpGroupTreeView")
         Me.ManOpGroupTreeView.Font = My.MySettings.Default.TreeViewFont
-        Me.ManOpGroupTreeView.GroupBy = SeldaRio.BatchXpert.DataBase.ManOpReader.EnumManOpGroupBy.Time
+        Me.ManOpGroupTreeView.GroupBy = SeldaRio.BatchXpert.DataBase.ManOpReader.EnumManOpGroupBy.byTime
         Me.ManOpGroupTreeView.IconSize = SeldaRio.BatchXpert.Forms.IconSizeType.Small
         Me.ManOpGroupTreeView.ManOpReader = Nothing
         Me.ManOpGroupTreeView.Name = "ManOpGroupTreeView"

@@ -161,16 +161,16 @@ Public Class ManualOperationsView
         ' This mapping of group kinds to buttons must match the click handlers below, and a group
         ' kind not listed leaves every button unchecked and the old text in place.
         Select Case Me.GroupBy
-            Case ManOpReader.EnumManOpGroupBy.Time
+            Case ManOpReader.EnumManOpGroupBy.byTime
                 RibbonButtonByTime.Checked = True
                 RibbonButtonSortOrder.Text = byTimeText.ToString()
-            Case ManOpReader.EnumManOpGroupBy.PrgPgmName
+            Case ManOpReader.EnumManOpGroupBy.byObjectAndEvent
                 RibbonButtonByObjectAndEvent.Checked = True
                 RibbonButtonSortOrder.Text = byObjectAndEventText.ToString()
-            Case ManOpReader.EnumManOpGroupBy.Fehler
+            Case ManOpReader.EnumManOpGroupBy.byObject
                 RibbonButtonByObject.Checked = True
                 RibbonButtonSortOrder.Text = byObjectText.ToString()
-            Case ManOpReader.EnumManOpGroupBy.Quittierer
+            Case ManOpReader.EnumManOpGroupBy.byEventID
                 RibbonButtonbyEvent.Checked = True
                 RibbonButtonSortOrder.Text = byEventText.ToString()
         End Select
@@ -348,25 +348,25 @@ Public Class ManualOperationsView
     End Sub
 
     Private Sub RibbonButtonByObject_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonByObject.Click
-        Me.GroupBy = ManOpReader.EnumManOpGroupBy.Fehler
+        Me.GroupBy = ManOpReader.EnumManOpGroupBy.byObject
         RefreshSortOrderView()
         RefreshData()
     End Sub
 
     Private Sub RibbonButtonByTime_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonByTime.Click
-        Me.GroupBy = ManOpReader.EnumManOpGroupBy.Time
+        Me.GroupBy = ManOpReader.EnumManOpGroupBy.byTime
         RefreshSortOrderView()
         RefreshData()
     End Sub
 
     Private Sub RibbonButtonByObjectAndEvent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonByObjectAndEvent.Click
-        Me.GroupBy = ManOpReader.EnumManOpGroupBy.PrgPgmName
+        Me.GroupBy = ManOpReader.EnumManOpGroupBy.byObjectAndEvent
         RefreshSortOrderView()
         RefreshData()
     End Sub
 
     Private Sub RibbonButtonbyEvent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RibbonButtonbyEvent.Click
-        Me.GroupBy = ManOpReader.EnumManOpGroupBy.Quittierer
+        Me.GroupBy = ManOpReader.EnumManOpGroupBy.byEventID
         RefreshSortOrderView()
         RefreshData()
     End Sub

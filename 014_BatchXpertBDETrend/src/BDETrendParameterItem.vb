@@ -107,7 +107,7 @@ Public Class BDETrendTreeItem : Inherits TreeNode
         End Get
     End Property
 
-    Private Sub OnPropertyChanged(sender As Object, e As ComponentModel.PropertyChangedEventArgs)
+    Private Sub OnPropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
         Me.Text = BDETrendItem.ToString
     End Sub
 End Class

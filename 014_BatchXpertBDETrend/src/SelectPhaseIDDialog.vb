@@ -45,7 +45,8 @@ Public Class SelectPhaseIDDialog
 	''' exactly T. Returns Nothing when nothing is selected or no ancestor matches.
 	''' </summary>
 	Private Function TryFindSelectedTag(ByVal T As Type) As Object
-		Dim EditNode As TreeNode = TreeViewParameters.SelectedNode
+		' Mono's tree view forgets its selection when the closed dialog loses its handle: the last selected node stands in.
+		Dim EditNode As TreeNode = If(TreeViewParameters.SelectedNode, _LastSelectedNode)
 		While EditNode IsNot Nothing
 			If EditNode.Tag IsNot Nothing AndAlso EditNode.Tag.[GetType]() Is T Then
 				Return EditNode.Tag
@@ -77,6 +78,11 @@ Public Class SelectPhaseIDDialog
 		If BC Is Nothing Then Throw New ArgumentNullException("BC")
 		' Add any initialization after the InitializeComponent() call.
 		_BC = BC
+	End Sub
+
+	Private _LastSelectedNode As TreeNode
+	Private Sub TreeViewParameters_AfterSelect(sender As Object, e As TreeViewEventArgs) Handles TreeViewParameters.AfterSelect
+		_LastSelectedNode = e.Node
 	End Sub
 
 	Private Sub ButtonOK_Click(sender As Object, e As EventArgs) Handles ButtonOK.Click

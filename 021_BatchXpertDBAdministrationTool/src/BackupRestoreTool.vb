@@ -250,7 +250,7 @@ Public Class BackupRestoreTool
         End If
 
         _WaitDialog.Close()
-        LogMessage(SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Information, text)
+        LogMessage(SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Info, text)
     End Sub
 #End Region
 
@@ -267,7 +267,7 @@ Public Class BackupRestoreTool
 
             ' The save dialog has already closed, so the worker reads its FileName after the user
             ' has confirmed it.
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBackupAll)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBackupAll)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -286,7 +286,7 @@ Public Class BackupRestoreTool
 
             If SaveFileDialog.ShowDialog <> DialogResult.OK Then Exit Sub
 
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBDEBackup)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBDEBackup)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -303,7 +303,7 @@ Public Class BackupRestoreTool
 
             If SaveFileDialog.ShowDialog <> DialogResult.OK Then Exit Sub
 
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBatchConfigBackup)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBatchConfigBackup)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -320,7 +320,7 @@ Public Class BackupRestoreTool
 
             If SaveFileDialog.ShowDialog <> DialogResult.OK Then Exit Sub
 
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoMaterialConfigBackup)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoMaterialConfigBackup)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -505,7 +505,7 @@ Public Class BackupRestoreTool
         End If
 
         _WaitDialog.Close()
-        LogMessage(SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Information, text)
+        LogMessage(SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Info, text)
     End Sub
 
 #End Region
@@ -519,7 +519,7 @@ Public Class BackupRestoreTool
 
             If OpenFileDialogBxBak.ShowDialog() <> System.Windows.Forms.DialogResult.OK Then Exit Sub
 
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreAll)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreAll)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -563,7 +563,7 @@ Public Class BackupRestoreTool
 
             ' All confirmations happen on the UI thread before this point. The worker never asks
             ' the user anything.
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBDERestore)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBDERestore)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -600,7 +600,7 @@ Public Class BackupRestoreTool
                 If MsgBox(DatabaseInUseWarning.ToString("Batch Config"), MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
             End If
 
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBatchConfigRestore)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBatchConfigRestore)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -638,7 +638,7 @@ Public Class BackupRestoreTool
                 If MsgBox(DatabaseInUseWarning.ToString("Material Config"), MsgBoxStyle.Exclamation Or MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
             End If
 
-            Threading.ThreadPool.QueueUserWorkItem(AddressOf DoMaterialConfigRestore)
+            System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoMaterialConfigRestore)
         Catch ex As Exception
             ErrorHandler(ex)
         End Try

@@ -157,7 +157,7 @@ Public Class DBLogEvent
             EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Warning
             Event_ = New DBLogEvent(CDate(Data("TIME")), CStr(Data("MESSAGE")), EventType, CStr(Data("ORIGEN")))
         Else
-            EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Information
+            EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Info
             Dim message As String = ""
             Dim origin As String = ""
             ' Only this branch tolerates DBNull in MESSAGE and ORIGEN; in the other branches

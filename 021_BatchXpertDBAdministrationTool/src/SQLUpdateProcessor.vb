@@ -145,7 +145,7 @@ Public Class SQLUpdateProcessor
                             _SQLError = Nothing
 
                             cmd2.CommandText = s
-                            cmd2.NotificationAutoEnlist = True
+                            If Type.GetType("Mono.Runtime") Is Nothing Then cmd2.NotificationAutoEnlist = True ' not implemented by Mono's SqlClient
 
                             cmd2.ExecuteNonQuery()
 

@@ -144,7 +144,7 @@ Public Class ToolViewBase
                 Log.Debug(logMessage.Message)
             Case MessageLogViewEvent.EnumEventType.Error
                 Log.Error(logMessage.Message)
-            Case MessageLogViewEvent.EnumEventType.Fault
+            Case MessageLogViewEvent.EnumEventType.Success
                 Log.Info(logMessage.Message)
             Case MessageLogViewEvent.EnumEventType.Info
                 Log.Info(logMessage.Message)
@@ -168,7 +168,7 @@ Public Class ToolViewBase
                 Log.Debug(message)
             Case MessageLogViewEvent.EnumEventType.Error
                 Log.Error(message)
-            Case MessageLogViewEvent.EnumEventType.Fault
+            Case MessageLogViewEvent.EnumEventType.Success
                 Log.Info(message)
             Case MessageLogViewEvent.EnumEventType.Info
                 Log.Info(message)

@@ -174,8 +174,8 @@ Public Class AuditBatchTreeView
             Next
 
             MarkLastChangeDate()
-            BatchConfigTreeView.EndUpdate()
         End If
+        BatchConfigTreeView.EndUpdate()
     End Sub
 
     Private Sub AddCMUnitAuditToBatchTreeView(ByVal AuditVM As AuditViewModelBase)

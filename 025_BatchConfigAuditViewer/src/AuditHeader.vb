@@ -6,6 +6,7 @@ Imports System.Runtime.Serialization
 Imports System.Xml.Serialization
 
 
+Namespace Global.SeldaRio.BatchXpert.DataBase
 ''' <summary>
 ''' Entity Framework entity for one audit header row in AuditModel. IsReference lets data-contract
 ''' serialization keep shared references, so a header reached again through its AuditDetails is not
@@ -277,3 +278,4 @@ Public Class AuditHeader
         End Set
     End Property
 End Class
+End Namespace

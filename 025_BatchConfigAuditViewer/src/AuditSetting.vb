@@ -6,6 +6,7 @@ Imports System.Runtime.Serialization
 Imports System.Xml.Serialization
 
 
+Namespace Global.SeldaRio.BatchXpert.DataBase
 ''' <summary>
 ''' Entity Framework entity for one named audit setting in AuditModel.
 ''' </summary>
@@ -82,3 +83,4 @@ Public Class AuditSetting
         End Set
     End Property
 End Class
+End Namespace

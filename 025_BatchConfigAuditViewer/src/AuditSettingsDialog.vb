@@ -65,7 +65,7 @@ Public Class AuditSettingsDialog
         Try
             ' Checked before SaveChanges, which resets the entity state to Unchanged and would
             ' hide the storage change.
-            If DataSourceSetting.EntityState = System.Data.EntityState.Modified Then
+            If DataSourceSetting.EntityState = System.Data.Entity.EntityState.Modified Then
                 Audits.SaveChanges()
                 ' The rebuild gets 180 seconds instead of the default command timeout.
                 Audits.CommandTimeout = 180

@@ -17,6 +17,7 @@ Public MustInherit Class AuditViewModelBase
         Update
         [New]
         Delete
+        Insert = [New]
     End Enum
     Public Event HistoricDataLoaded As EventHandler
     Public Shared Event AllTreeNodesLoaded As EventHandler

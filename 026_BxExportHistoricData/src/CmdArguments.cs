@@ -78,7 +78,7 @@ namespace BxExportHistoricData
 
             // Create the command Line Parser
             var parser = new CommandLineParser();
-            // Every argument must be added to the parser before DefaultCmdLineHandling runs, or it
+            // Every argument must be added to the parser before the arguments are parsed, or it
             // is never filled from the command line.
             try
             {
@@ -92,8 +92,10 @@ namespace BxExportHistoricData
                 parser.Arguments.Add(toDate);
                 parser.Arguments.Add(Sql);
                 parser.Arguments.Add(LangID);
-                // Tell the Parser to use the Default handling for cmdlineArguments
-                parser.DefaultCmdLineHandling();
+                // The arguments as the runtime split them: Mono rebuilds Environment.CommandLine
+                // from them and quotes a value with spaces as a whole, which the raw-line parsing
+                // cannot split.
+                parser.Parse(System.Environment.GetCommandLineArgs().Skip(1));
             }
             catch (ArgumentException ex)
             {

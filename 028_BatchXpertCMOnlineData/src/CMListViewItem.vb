@@ -297,7 +297,7 @@ Public Class CMListViewItemUnit
     ''' Returns an empty string when no phase of the parent has the given number.
     ''' </summary>
     Private Function GetCurrentPhase(CurrentPhaseNo As Integer) As String
-        For Each ph As Phase In ConfigData.Parent.Phases
+        For Each ph As Phase In ConfigData.Parent.GetPhases
             If ph.No = CurrentPhaseNo Then Return ph.Name
         Next
         Return ""

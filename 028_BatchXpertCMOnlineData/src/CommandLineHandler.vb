@@ -54,22 +54,22 @@ Public Class CommandLineHandler
     Public Shared Sub ParseCommandline(cmdline As String)
         ' Both overloads must register the same argument list; a switch left out here is never
         ' parsed.
-        Dim Parser As New CommandLineParser With _
-                {.Arguments = {UploadCmd, AllCmd, xlsxCmd, csvCmd, xmlCmd, sqlCmd, actCmd, dinCmd, ainCmd, pidCmd, cntCmd,
-                               msgCmd, mmCmd, valxCmd, modxCmd, polygonCmd, unitCmd, FCCmd, SelectUnit, Online}}
+        Dim Parser As New CommandLineParser
+        Parser.Arguments.AddRange({UploadCmd, AllCmd, xlsxCmd, csvCmd, xmlCmd, sqlCmd, PLCCmd, actCmd, dinCmd, ainCmd, pidCmd, cntCmd,
+                               msgCmd, mmCmd, valxCmd, modxCmd, polygonCmd, unitCmd, FCCmd, SelectUnit, Online})
         Parser.DefaultCmdLineHandling(cmdline)
     End Sub
 
     Public Shared Sub ParseCommandline(commandline As IEnumerable(Of String))
-        Dim Parser As New CommandLineParser With _
-                {.Arguments = {UploadCmd, AllCmd, xlsxCmd, csvCmd, xmlCmd, sqlCmd, actCmd, dinCmd, ainCmd, pidCmd, cntCmd,
-                               msgCmd, mmCmd, valxCmd, modxCmd, polygonCmd, unitCmd, FCCmd, SelectUnit, Online}}
+        Dim Parser As New CommandLineParser
+        Parser.Arguments.AddRange({UploadCmd, AllCmd, xlsxCmd, csvCmd, xmlCmd, sqlCmd, PLCCmd, actCmd, dinCmd, ainCmd, pidCmd, cntCmd,
+                               msgCmd, mmCmd, valxCmd, modxCmd, polygonCmd, unitCmd, FCCmd, SelectUnit, Online})
         Parser.Parse(commandline)
     End Sub
 
     Public Shared Sub ExecuteCommandline()
         Try
-            ParseCommandline(Environment.CommandLine)
+            ParseCommandline(Environment.GetCommandLineArgs().Skip(1))
             ' Without the Upload switch nothing else runs here: no console is opened and nothing
             ' is read or exported.
             If UploadCmd.Value = False Then

@@ -50,25 +50,30 @@ namespace WeldeNia
                 if (bs.DataSource == designerDataSet) bs.DataSource = batchConfigDataSet;
             }
             ReadOnly = !node.CanEdit();
-            if (ReadOnly) LockControls(Controls);
+            if (ReadOnly)
+            {
+                foreach (Control c in Controls) Lock(c);
+                ControlAdded += (s, e) => Lock(e.Control);
+            }
         }
 
-        private static void LockControls(Control.ControlCollection controls)
+        /// <summary>Makes the control and its children (also those added later, e.g. value editors) read-only.</summary>
+        private static void Lock(Control c)
         {
-            foreach (Control c in controls)
+            if (c is TextBoxBase) ((TextBoxBase)c).ReadOnly = true;
+            else if (c is DataGridView)
             {
-                if (c is TextBoxBase) ((TextBoxBase)c).ReadOnly = true;
-                else if (c is DataGridView)
-                {
-                    var grid = (DataGridView)c;
-                    grid.ReadOnly = true;
-                    grid.AllowUserToAddRows = false;
-                    grid.AllowUserToDeleteRows = false;
-                }
-                else if (c is ComboBox || c is CheckBox || c is NumericUpDown || c is ButtonBase || c is ToolStrip || c is DateTimePicker)
-                    c.Enabled = false;
-                else
-                    LockControls(c.Controls);
+                var grid = (DataGridView)c;
+                grid.ReadOnly = true;
+                grid.AllowUserToAddRows = false;
+                grid.AllowUserToDeleteRows = false;
+            }
+            else if (c is ComboBox || c is CheckBox || c is NumericUpDown || c is ButtonBase || c is ToolStrip || c is DateTimePicker)
+                c.Enabled = false;
+            else
+            {
+                foreach (Control child in c.Controls) Lock(child);
+                c.ControlAdded += (s, e) => Lock(e.Control);
             }
         }
 
@@ -91,6 +96,14 @@ namespace WeldeNia
         {
             if (ReadOnly) return;
             Validate();
+            // The focused editor has not been left yet, so its value may not have reached the row (Mono's
+            // Validate does not push it).
+            Control active = ActiveControl;
+            while (active is ContainerControl && ((ContainerControl)active).ActiveControl != null) active = ((ContainerControl)active).ActiveControl;
+            if (active != null)
+            {
+                foreach (Binding binding in active.DataBindings) binding.WriteValue();
+            }
             foreach (BindingSource bs in GetBindingSources())
             {
                 try { bs.EndEdit(); }

@@ -1,5 +1,6 @@
 // PLC stand-in: the memory of the stand-in CPU (data blocks and diagnostic lists), seeded from a plain
-// file whose format the file S7Plc.seed describes at its top.
+// file whose format the file S7Plc.seed describes at its top. The diagnostic lists are read again from the seed
+// file when it changes, so a run or test can change a station's state while the stand-in runs.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
@@ -10,14 +11,16 @@ namespace S7Plc
     public class PlcMemory
     {
         private readonly Dictionary<int, byte[]> _DataBlocks = new Dictionary<int, byte[]>();
-        private readonly Dictionary<int, List<byte[]>> _Szl = new Dictionary<int, List<byte[]>>();
+        private Dictionary<int, List<byte[]>> _Szl = new Dictionary<int, List<byte[]>>();
+        private string _FileName;
+        private DateTime _FileTime;
 
         public int Rack { get; private set; }
         public int Slot { get; private set; } = 2;
 
         public static PlcMemory Load(string fileName)
         {
-            PlcMemory memory = new PlcMemory();
+            PlcMemory memory = new PlcMemory { _FileName = fileName, _FileTime = File.GetLastWriteTimeUtc(fileName) };
             int lineNo = 0;
             foreach (string rawLine in File.ReadAllLines(fileName))
             {
@@ -117,8 +120,23 @@ namespace S7Plc
         /// <summary>The records of a diagnostic list, or null when the CPU has no such list.</summary>
         public List<byte[]> GetSzl(int id, int index)
         {
+            ReloadSzlWhenSeedChanged();
             List<byte[]> records;
             return _Szl.TryGetValue(SzlKey(id, index), out records) ? records : null;
+        }
+
+        /// <summary>Takes the diagnostic lists of the seed file again when the file changed (data blocks keep their contents).</summary>
+        private void ReloadSzlWhenSeedChanged()
+        {
+            lock (_DataBlocks)
+            {
+                DateTime time = File.GetLastWriteTimeUtc(_FileName);
+                if (time != _FileTime)
+                {
+                    _Szl = Load(_FileName)._Szl;
+                    _FileTime = time;
+                }
+            }
         }
 
         private static int SzlKey(int id, int index)

@@ -1,10 +1,12 @@
 // SQL Server stand-in: the server's list of databases (name, id, SQLite file), kept in catalog.txt in the
-// data folder, with create/drop/attach/detach, backup/restore as file copies, single-user mode and the
-// open sessions (for sys.sysprocesses).
+// data folder, with create/drop/attach/detach, backup/restore as file copies, single-user mode, the state of each
+// database (a file that fails SQLite's check on load is SUSPECT), DBCC CHECKDB's check and repair, each table's
+// last change (for sys.dm_db_index_usage_stats) and the open sessions (for sys.sysprocesses).
 using System;
 using System.Collections.Generic;
 using System.IO;
 using System.Linq;
+using Mono.Data.Sqlite;
 
 namespace SqlServerStandIn
 {
@@ -15,6 +17,10 @@ namespace SqlServerStandIn
         public string Path;          // the SQLite file
         public Session SingleUser;   // the session that holds it in SINGLE_USER mode
         public DateTime Created;
+        public int State;            // 0 ONLINE, 4 SUSPECT, 5 EMERGENCY
+        public string StateDesc => State == 4 ? "SUSPECT" : State == 5 ? "EMERGENCY" : "ONLINE";
+        /// <summary>per table, the time of the last INSERT/UPDATE/DELETE since the server started or the database was restored</summary>
+        public readonly Dictionary<string, DateTime> LastUserUpdate = new Dictionary<string, DateTime>(StringComparer.OrdinalIgnoreCase);
     }
 
     /// <summary>A SQL error with its SQL Server number.</summary>
@@ -43,7 +49,9 @@ namespace SqlServerStandIn
                 foreach (var line in File.ReadAllLines(CatalogFile).Where(l => l.Trim().Length > 0))
                 {
                     var p = line.Split('\t');
-                    Databases.Add(new DatabaseEntry { Id = int.Parse(p[0]), Name = p[1], Path = p[2], Created = File.Exists(p[2]) ? File.GetCreationTime(p[2]) : DateTime.Now });
+                    bool exists = File.Exists(p[2]);
+                    Databases.Add(new DatabaseEntry { Id = int.Parse(p[0]), Name = p[1], Path = p[2], Created = exists ? File.GetCreationTime(p[2]) : DateTime.Now,
+                        State = exists && Check(p[2], "quick_check").Count > 0 ? 4 : 0 });
                 }
         }
 
@@ -133,6 +141,76 @@ namespace SqlServerStandIn
             if (single) foreach (var s in others) s.Kill();
         }
 
+        /// <summary>SQLite's check of a database file: what it finds wrong (nothing when the file is sound).</summary>
+        public static List<string> Check(string file, string pragma = "integrity_check")
+        {
+            var found = new List<string>();
+            try
+            {
+                using (var c = new SqliteConnection("Data Source=" + file + ";Version=3;FailIfMissing=True;"))
+                {
+                    c.Open();
+                    using (var cmd = new SqliteCommand("PRAGMA " + pragma, c))
+                    using (var rd = cmd.ExecuteReader())
+                        while (rd.Read()) if (rd.GetString(0) != "ok") found.Add(rd.GetString(0));
+                }
+            }
+            catch (Exception e) { found.Add(e.Message.Split('\n').Last().Trim()); }
+            return found;
+        }
+
+        /// <summary>DBCC CHECKDB's repair: copies, table by table, the rows that can still be read into a fresh file with the
+        /// same schema, which takes the old one's place; REPAIR_REBUILD keeps the old file when a row would be lost.</summary>
+        public static void Repair(DatabaseEntry db, bool allowDataLoss, Session by)
+        {
+            lock (Lock)
+            {
+                by.Release(db);
+                string fresh = db.Path + ".repair";
+                bool lost = false;
+                File.Delete(fresh);
+                using (var c = new SqliteConnection("Data Source=" + fresh + ";Version=3;"))
+                {
+                    c.Open();
+                    void Exec(string sql, object value = null)
+                    {
+                        using (var cmd = new SqliteCommand(sql, c))
+                        {
+                            cmd.Parameters.Add(new SqliteParameter("@p", value));
+                            cmd.ExecuteNonQuery();
+                        }
+                    }
+                    List<object[]> Read(string sql)
+                    {
+                        var rows = new List<object[]>();
+                        try
+                        {
+                            using (var cmd = new SqliteCommand(sql, c))
+                            using (var rd = cmd.ExecuteReader())
+                                while (rd.Read()) rows.Add(Enumerable.Range(0, rd.FieldCount).Select(rd.GetValue).ToArray());
+                        }
+                        catch (SqliteException) { lost = true; }   // the rest cannot be read
+                        return rows;
+                    }
+                    // no transaction: a statement that meets a damaged page would spoil it
+                    Exec("PRAGMA journal_mode = OFF; PRAGMA synchronous = OFF; ATTACH DATABASE @p AS old", db.Path);
+                    var schema = Read("SELECT type, name, sql FROM old.sqlite_master WHERE sql IS NOT NULL AND name NOT LIKE 'sqlite%'");
+                    foreach (var t in schema.Where(t => (string)t[0] == "table"))
+                    {
+                        Exec((string)t[2]);
+                        foreach (var row in Read($"SELECT rowid FROM old.[{t[1]}]"))
+                            try { Exec($"INSERT INTO main.[{t[1]}] SELECT * FROM old.[{t[1]}] WHERE rowid = @p", row[0]); } catch (SqliteException) { lost = true; }
+                    }
+                    foreach (var t in schema.Where(t => (string)t[0] != "table"))
+                        try { Exec((string)t[2]); } catch (SqliteException) { lost = true; }
+                    Exec("DETACH DATABASE old");
+                }
+                if (lost && !allowDataLoss) { File.Delete(fresh); return; }
+                File.Delete(db.Path);
+                File.Move(fresh, db.Path);
+            }
+        }
+
         public static void Backup(string name, string file)
         {
             var db = Get(name);
@@ -155,6 +233,7 @@ namespace SqlServerStandIn
                     throw new SqlError(3101, $"Exclusive access could not be obtained because the database is in use.");
                 by.Release(db);
                 File.Copy(file, db.Path, true);
+                db.LastUserUpdate.Clear();
             }
         }
     }

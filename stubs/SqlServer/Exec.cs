@@ -1,10 +1,12 @@
 // SQL Server stand-in: runs one T-SQL statement. Database statements (USE, CREATE/DROP/ALTER DATABASE,
-// BACKUP/RESTORE, attach/detach), variables (DECLARE, SET, SELECT @v =), stored procedures (kept in the
-// table __procedures of their database and run statement by statement) and everything else through SQLite.
+// BACKUP/RESTORE, attach/detach, DBCC CHECKDB), variables (DECLARE, SET, SELECT @v =), stored procedures (kept in the
+// table __procedures of their database and run statement by statement), triggers (as SQLite row triggers),
+// table-valued functions (their SELECT put in place of the call) and everything else through SQLite.
 using System;
 using System.Collections.Generic;
 using System.Globalization;
 using System.Linq;
+using System.Text;
 using Mono.Data.Sqlite;
 
 namespace SqlServerStandIn
@@ -44,6 +46,7 @@ namespace SqlServerStandIn
                     if (s[1].Kind == TokKind.Param && s.Count > 2 && s[2].Is("=")) ctx.Vars[s[1].Text] = Evaluate(s.Skip(3).ToList(), ctx);
                     Done(ctx); return;
                 case "DECLARE": Declare(s, ctx); Done(ctx); return;
+                case "DBCC" when k2 == "CHECKDB": CheckDb(s, ctx); Done(ctx); return;
                 case "PRINT": case "DBCC": case "CHECKPOINT": case "GRANT": case "DENY": case "REVOKE": Done(ctx); return;
                 case "RETURN": ctx.Return = s.Count > 1 ? Convert.ToInt32(Evaluate(s.Skip(1).ToList(), ctx)) : 0; return;
                 case "CREATE": case "ALTER": case "DROP": Ddl(s, ctx); return;
@@ -73,6 +76,8 @@ namespace SqlServerStandIn
 
         SqliteCommand Command(List<Tok> s, ExecContext ctx)
         {
+            // T-SQL's variable names ignore case, SQLite's do not: @Id and @ID become one
+            s = ExpandFunctions(s, 0).Select(t => t.Kind == TokKind.Param ? new Tok(TokKind.Param, t.Text.ToUpperInvariant()) : t).ToList();
             var text = Sql.Translate(s, ResolveDb, FillSys, GlobalVar);
             EnsureTransaction();
             var cmd = new SqliteCommand(text, _conn);
@@ -87,9 +92,21 @@ namespace SqlServerStandIn
             using (var rd = cmd.ExecuteReader())
             {
                 if (rd.FieldCount > 0) { WriteResult(rd, ctx); return; }
-                if (curCmd == CmdInsert || curCmd == CmdUpdate || curCmd == CmdDelete) Done(ctx, curCmd, rd.RecordsAffected);
+                if (curCmd == CmdInsert || curCmd == CmdUpdate || curCmd == CmdDelete) { NoteUserUpdate(s); Done(ctx, curCmd, rd.RecordsAffected); }
                 else Done(ctx, curCmd);
             }
+        }
+
+        /// <summary>INSERT [INTO] / UPDATE / DELETE [FROM] [db.][dbo.]table: the time of the change, for the table's row in
+        /// sys.dm_db_index_usage_stats (kept per database until the server stops or the database is restored).</summary>
+        void NoteUserUpdate(List<Tok> s)
+        {
+            int i = s.Count > 1 && (s[1].Is("INTO") || s[1].Is("FROM")) ? 2 : 1, st = i;
+            if (i >= s.Count || !s[i].IsName) return;
+            while (i + 2 < s.Count && s[i + 1].Is(".") && (s[i + 2].IsName || s[i + 2].Is("."))) i += s[i + 2].IsName ? 2 : 1;
+            var names = s.GetRange(st, i - st + 1).Where(t => t.IsName).Select(t => t.Text).ToList();
+            var db = i - st >= 3 ? Catalog.Find(names[0]) ?? Db : Db;
+            lock (Catalog.Lock) db.LastUserUpdate[names[names.Count - 1]] = DateTime.Now;
         }
 
         static List<object[]> ReadRows(SqliteDataReader rd, out string[] decls)
@@ -193,7 +210,7 @@ namespace SqlServerStandIn
             if (db.Path == null) return null;
             if (!_attached.Contains(db.Name))
             {
-                if (db.SingleUser != null && db.SingleUser != this) throw new SqlError(924, $"Database '{db.Name}' is already open and can only have one user at a time.", 14);
+                CheckAccess(db);
                 using (var c = new SqliteCommand("ATTACH DATABASE @f AS [" + db.Name + "]", _conn)) { c.Parameters.Add(new SqliteParameter("@f", db.Path)); c.ExecuteNonQuery(); }
                 _attached.Add(db.Name);
             }
@@ -224,7 +241,7 @@ namespace SqlServerStandIn
                     case "databases":
                     case "sysdatabases":
                         cols = "name, database_id, dbid, state, state_desc, user_access, user_access_desc, compatibility_level, create_date, crdate, filename, recovery_model_desc, collation_name";
-                        rows = Catalog.Databases.Select(d => new object[] { d.Name, d.Id, d.Id, 0, "ONLINE", d.SingleUser != null ? 1 : 0, d.SingleUser != null ? "SINGLE_USER" : "MULTI_USER", 130,
+                        rows = Catalog.Databases.Select(d => new object[] { d.Name, d.Id, d.Id, d.State, d.StateDesc, d.SingleUser != null ? 1 : 0, d.SingleUser != null ? "SINGLE_USER" : "MULTI_USER", 130,
                             Sql.FormatDate(d.Created), Sql.FormatDate(d.Created), d.Path, "SIMPLE", "SQL_Latin1_General_CP1_CI_AS" }).ToList();
                         break;
                     case "sysprocesses":
@@ -239,8 +256,18 @@ namespace SqlServerStandIn
                             .Select(d => new object[] { d.Id, 1, d.Name, d.Path, 0, "ROWS", System.IO.File.Exists(d.Path) ? new System.IO.FileInfo(d.Path).Length / 8192 : 0 }).ToList();
                         break;
                     case "dm_db_index_usage_stats":
+                        // the current database's tables changed since the server started or the database was restored
                         cols = "database_id, object_id, index_id, last_user_update, last_user_seek, last_user_scan";
+                        rows = Db.LastUserUpdate.Select(u => new object[] { Db.Id, ObjectId(u.Key), 0, Sql.FormatDate(u.Value), null, null }).Where(r => !(r[1] is DBNull)).ToList();
+                        break;
+                    case "sysobjects":
+                        cols = "name, id, xtype";
                         rows = new List<object[]>();
+                        using (var c = new SqliteCommand("SELECT name, rowid FROM sqlite_master WHERE type = 'table' AND name NOT LIKE 'sqlite%' AND name <> '__procedures'", _conn))
+                        using (var rd = c.ExecuteReader()) while (rd.Read()) rows.Add(new object[] { rd.GetString(0), rd.GetInt64(1), "U" });
+                        if (HasProcedureTable())
+                            using (var c = new SqliteCommand("SELECT name, 1000000 + rowid, kind FROM __procedures", _conn))
+                            using (var rd = c.ExecuteReader()) while (rd.Read()) rows.Add(new object[] { rd.GetString(0), rd.GetInt64(1), rd.GetString(2) });
                         break;
                     case "tables":
                     case "objects":
@@ -257,7 +284,7 @@ namespace SqlServerStandIn
                     default:
                         throw new SqlError(208, $"Invalid object name 'sys.{view}'.");
                 }
-            Exec($"DROP TABLE IF EXISTS temp.[sys_{view}]; CREATE TEMP TABLE [sys_{view}] ({string.Join(", ", cols.Split(',').Select(c => c.Trim() + (c.Contains("name") || c.Contains("desc") || c.Contains("status") || c.Contains("cmd") ? " nvarchar(256) COLLATE NOCASE" : c.Contains("date") || c.Contains("time") || c.Contains("last_batch") ? " datetime" : c.Contains("filename") ? " nvarchar(260)" : " int")))})");
+            Exec($"DROP TABLE IF EXISTS temp.[sys_{view}]; CREATE TEMP TABLE [sys_{view}] ({string.Join(", ", cols.Split(',').Select(c => c.Trim() + (c.Contains("name") || c.Contains("desc") || c.Contains("status") || c.Contains("cmd") || c.Contains("xtype") ? " nvarchar(256) COLLATE NOCASE" : c.Contains("date") || c.Contains("time") || c.Contains("last_batch") ? " datetime" : c.Contains("filename") ? " nvarchar(260)" : " int")))})");
             foreach (var r in rows)
                 using (var c = new SqliteCommand($"INSERT INTO temp.[sys_{view}] VALUES ({string.Join(",", r.Select((_, i) => "@p" + i))})", _conn))
                 {
@@ -287,6 +314,25 @@ namespace SqlServerStandIn
             using (var c = new SqliteCommand("SELECT count(*) FROM sqlite_master WHERE name = '__procedures'", _conn)) return Convert.ToInt64(c.ExecuteScalar()) > 0;
         }
 
+        /// <summary>DBCC CHECKDB [('name'[, REPAIR_REBUILD|REPAIR_ALLOW_DATA_LOSS])] [WITH NO_INFOMSGS]: SQLite's integrity check,
+        /// its findings as messages; a repair needs SINGLE_USER and brings the database ONLINE once the check is clean.</summary>
+        void CheckDb(List<Tok> s, ExecContext ctx)
+        {
+            var db = s.Count > 3 && s[2].Is("(") ? Catalog.Get(s[3].Text) : Db;
+            string repair = s.Count > 5 && s[4].Is(",") ? s[5].Text.ToUpperInvariant() : null;
+            bool infoMsgs = !s.Any(t => t.Is("NO_INFOMSGS"));
+            void Message(string text) => ctx.W.Error(0, 10, text, Environment.MachineName, null);
+            if (db.Path == null) return;
+            if (db.State == 4) throw new SqlError(926, $"Database '{db.Name}' cannot be opened. It has been marked SUSPECT by recovery. See the SQL Server errorlog for more information.", 14);
+            if (repair != null && db.SingleUser != this) throw new SqlError(7919, "Repair statement not processed. Database needs to be in single user mode.");
+            if (repair != null) Catalog.Repair(db, repair == "REPAIR_ALLOW_DATA_LOSS", this);
+            var found = Catalog.Check(db.Path);
+            foreach (var f in found) Message(f);
+            if (found.Count > 0 || infoMsgs) Message($"CHECKDB found 0 allocation errors and {found.Count} consistency errors in database '{db.Name}'.");
+            if (found.Count > 0) Message($"repair_allow_data_loss is the minimum repair level for the errors found by DBCC CHECKDB ({db.Name}).");
+            else if (repair != null) db.State = 0;
+        }
+
         // ---------------------------------------------------------------- DDL
 
         void Ddl(List<Tok> s, ExecContext ctx)
@@ -299,7 +345,7 @@ namespace SqlServerStandIn
                 case "PROCEDURE": case "PROC": case "FUNCTION":
                     Procedure(k, s); Done(ctx); return;
                 case "USER": case "LOGIN": case "ROLE": case "SCHEMA": Done(ctx); return;
-                case "TRIGGER": throw new SqlError(50000, "triggers are not supported by this server");
+                case "TRIGGER": Trigger(k, s); Done(ctx); return;
                 default: Sqlite(s, ctx, 0); return;
             }
         }
@@ -327,6 +373,7 @@ namespace SqlServerStandIn
                     Catalog.Get(name);
                     if (s.Any(t => t.Is("SINGLE_USER"))) Catalog.SetUserMode(name, this, true, s.Any(t => t.Is("IMMEDIATE")));
                     else if (s.Any(t => t.Is("MULTI_USER"))) Catalog.SetUserMode(name, this, false, false);
+                    else if (s.Any(t => t.Is("EMERGENCY"))) Catalog.Get(name).State = 5;
                     return;
             }
         }
@@ -356,6 +403,114 @@ namespace SqlServerStandIn
                 c.Parameters.Add(new SqliteParameter("@k", Word(s, 1) == "FUNCTION" ? "FN" : "P"));
                 c.Parameters.Add(new SqliteParameter("@d", Sql.Join(s)));
                 c.ExecuteNonQuery();
+            }
+        }
+
+        /// <summary>CREATE TRIGGER name ON table AFTER|FOR INSERT, UPDATE, DELETE AS statements: one SQLite row trigger
+        /// per event, whose statements read T-SQL's inserted and deleted tables from the row's NEW and OLD values.</summary>
+        void Trigger(string k, List<Tok> s)
+        {
+            int i = 2;
+            if (k == "DROP" && Word(s, 2) == "IF") i = 4;
+            string name = ObjectName(s, ref i);
+            EnsureTransaction();
+            EnsureProcedureTable();
+            foreach (var e in new[] { "insert", "update", "delete" }) Exec($"DROP TRIGGER IF EXISTS [{name}__{e}]");
+            Exec("DELETE FROM __procedures WHERE name = '" + name.Replace("'", "''") + "'");
+            if (k == "DROP") return;
+            i++;
+            string table = ObjectName(s, ref i);
+            var events = new List<string>();
+            for (; i < s.Count && !s[i].Is("AS"); i++) if (s[i].Is("INSERT") || s[i].Is("UPDATE") || s[i].Is("DELETE")) events.Add(s[i].Text.ToUpperInvariant());
+            var columns = new List<string>();
+            using (var c = new SqliteCommand($"PRAGMA table_info([{table}])", _conn))
+            using (var rd = c.ExecuteReader()) while (rd.Read()) columns.Add(rd.GetString(1));
+            if (columns.Count == 0) throw new SqlError(8197, $"The object '{table}' does not exist or is invalid for this operation.");
+            var body = Sql.Split(s.Skip(i + 1).ToList()).Where(st => !(st[0].Is("BEGIN") || st[0].Is("END") || st[0].Is("SET"))).ToList();
+            foreach (var e in events)
+            {
+                var text = new StringBuilder($"CREATE TRIGGER [{name}__{e.ToLowerInvariant()}] AFTER {e} ON [{table}] FOR EACH ROW BEGIN ");
+                foreach (var st in body) text.Append(Sql.Translate(RowSources(st, columns, e != "DELETE", e != "INSERT"), ResolveDb, FillSys, GlobalVar)).Append("; ");
+                Exec(text.Append("END").ToString());
+            }
+            using (var c = new SqliteCommand("INSERT INTO __procedures (name, kind, definition) VALUES (@n, 'TR', @d)", _conn))
+            {
+                c.Parameters.Add(new SqliteParameter("@n", name));
+                c.Parameters.Add(new SqliteParameter("@d", Sql.Join(s)));
+                c.ExecuteNonQuery();
+            }
+        }
+
+        /// <summary>FROM/JOIN inserted or deleted: the row's NEW or OLD values, or no row where the event has none.</summary>
+        static List<Tok> RowSources(List<Tok> st, List<string> columns, bool hasNew, bool hasOld)
+        {
+            var o = new List<Tok>();
+            for (int i = 0; i < st.Count; i++)
+            {
+                bool isNew = st[i].IsName && st[i].Text.Equals("inserted", StringComparison.OrdinalIgnoreCase), isOld = st[i].IsName && st[i].Text.Equals("deleted", StringComparison.OrdinalIgnoreCase);
+                if ((isNew || isOld) && i > 0 && (st[i - 1].Is("FROM") || st[i - 1].Is("JOIN")))
+                {
+                    bool has = isNew ? hasNew : hasOld;
+                    o.AddRange(Sql.Tokenize("(SELECT " + string.Join(", ", columns.Select(c => (has ? (isNew ? "NEW" : "OLD") + ".[" + c + "]" : "NULL") + " AS [" + c + "]")) + (has ? ")" : " WHERE 0)")));
+                    continue;
+                }
+                o.Add(st[i]);
+            }
+            return o;
+        }
+
+        /// <summary>A call of a table-valued function (CREATE FUNCTION ... RETURNS TABLE AS RETURN (SELECT ...)) becomes
+        /// the function's SELECT as a subquery, each of its parameters replaced by the argument of the call.</summary>
+        List<Tok> ExpandFunctions(List<Tok> s, int depth)
+        {
+            if (depth > 16 || !s.Any(t => t.Is("FROM")) || !HasProcedureTable()) return s;
+            var o = new List<Tok>();
+            for (int i = 0; i < s.Count; i++)
+            {
+                var def = i > 0 && s[i].IsName && i + 1 < s.Count && s[i + 1].Is("(") ? TableFunction(s[i].Text) : null;
+                if (def == null) { o.Add(s[i]); continue; }
+                if (o.Count >= 2 && o[o.Count - 1].Is(".") && o[o.Count - 2].IsName) o.RemoveRange(o.Count - 2, 2);
+                var args = new List<List<Tok>> { new List<Tok>() };
+                int d = 0;
+                for (i += 2; i < s.Count; i++)
+                {
+                    if (s[i].Is(")") && d-- == 0) break;
+                    if (s[i].Is("(")) d++;
+                    if (s[i].Is(",") && d == 0) args.Add(new List<Tok>());
+                    else args[args.Count - 1].Add(s[i]);
+                }
+                var f = Sql.Tokenize(def);
+                int returns = f.FindIndex(t => t.Is("RETURNS"));
+                var pars = f.Take(returns).Where(t => t.Kind == TokKind.Param).Select(t => t.Text).ToList();
+                var body = f.Skip(f.FindIndex(returns, t => t.Is("RETURN")) + 1).ToList();
+                if (body.Count > 1 && body[0].Is("(") && ClosingParen(body, 0) == body.Count - 1) body = body.GetRange(1, body.Count - 2);
+                o.Add(new Tok(TokKind.Sym, "("));
+                foreach (var t in ExpandFunctions(body, depth + 1))
+                {
+                    int p = t.Kind == TokKind.Param ? pars.FindIndex(x => x.Equals(t.Text, StringComparison.OrdinalIgnoreCase)) : -1;
+                    if (p < 0 || p >= args.Count) { o.Add(t); continue; }
+                    o.Add(new Tok(TokKind.Sym, "(")); o.AddRange(args[p]); o.Add(new Tok(TokKind.Sym, ")"));
+                }
+                o.Add(new Tok(TokKind.Sym, ")"));
+            }
+            return o;
+        }
+
+        static int ClosingParen(List<Tok> s, int open)
+        {
+            for (int i = open, d = 0; i < s.Count; i++)
+                if (s[i].Is("(")) d++;
+                else if (s[i].Is(")") && --d == 0) return i;
+            return -1;
+        }
+
+        string TableFunction(string name)
+        {
+            using (var c = new SqliteCommand("SELECT definition FROM __procedures WHERE name = @n AND kind = 'FN'", _conn))
+            {
+                c.Parameters.Add(new SqliteParameter("@n", name));
+                var def = c.ExecuteScalar() as string;
+                return def != null && Sql.Tokenize(def).SkipWhile(t => !t.Is("RETURNS")).Skip(1).FirstOrDefault()?.Is("TABLE") == true ? def : null;
             }
         }
 
@@ -426,7 +581,15 @@ namespace SqlServerStandIn
                     return 0;
                 case "sp_attach_db": Catalog.Attach(Convert.ToString(Arg(0, "@dbname")), Convert.ToString(Arg(1, "@filename1"))); return 0;
                 case "sp_detach_db": Catalog.Remove(Convert.ToString(Arg(0, "@dbname")), this, false); return 0;
-                case "sp_resetstatus": case "sp_addrolemember": case "sp_addlogin": case "sp_grantlogin": case "sp_grantdbaccess":
+                case "sp_resetstatus":
+                    {
+                        // turns off the suspect flag; the database stays SUSPECT until it is recovered or repaired
+                        var db = Catalog.Get(Convert.ToString(Arg(0, "@DBName")));
+                        ctx.W.Error(0, 10, db.State == 4 ? $"The suspect flag on the database \"{db.Name}\" is reset. Warning: You must recover this database prior to access."
+                            : $"The suspect flag on the database \"{db.Name}\" is already reset.", Environment.MachineName, null);
+                        return 0;
+                    }
+                case "sp_addrolemember": case "sp_addlogin": case "sp_grantlogin": case "sp_grantdbaccess":
                 case "sp_adduser": case "sp_change_users_login": case "sp_dboption": case "sp_configure": case "sp_addsrvrolemember":
                     return 0;
             }
@@ -470,7 +633,7 @@ namespace SqlServerStandIn
             }
             finally
             {
-                if (Db != previous && !_txOpen && Catalog.Find(previous.Name) != null) SwitchTo(previous);
+                if (Db != previous && Catalog.Find(previous.Name) != null) SwitchTo(previous);
             }
         }
     }

@@ -1,6 +1,6 @@
 // SQL Server stand-in: the T-SQL functions the suite's SQL calls, registered as SQLite functions
 // (GETDATE, DATEADD, DATEDIFF, DATEPART, YEAR/MONTH/DAY, NEWID, DB_NAME, DB_ID, SERVERPROPERTY, DATABASEPROPERTYEX,
-// OBJECT_ID, CONVERT, CHARINDEX, CONCAT, HAS_DBACCESS, HOST_NAME, APP_NAME, SUSER_SNAME). Dates are kept as 'yyyy-MM-dd HH:mm:ss.fff' text.
+// OBJECT_ID, SCHEMA_ID, CONVERT, CHARINDEX, CONCAT, HAS_DBACCESS, HOST_NAME, APP_NAME, SUSER_SNAME). Dates are kept as 'yyyy-MM-dd HH:mm:ss.fff' text.
 using System;
 using System.Globalization;
 using System.Linq;
@@ -194,6 +194,10 @@ namespace SqlServerStandIn
                 return Session.Current.ObjectId(parts.LastOrDefault() ?? "");
             }
         }
+
+        /// <summary>Schemas are not kept: only dbo is known.</summary>
+        [SqliteFunction(Name = "SCHEMA_ID", Arguments = 1, FuncType = FunctionType.Scalar)]
+        public class SchemaId : SqliteFunction { public override object Invoke(object[] a) => string.Equals(Convert.ToString(a[0]), "dbo", StringComparison.OrdinalIgnoreCase) ? 1L : (object)DBNull.Value; }
 
         [SqliteFunction(Name = "CONVERT", Arguments = -1, FuncType = FunctionType.Scalar)]
         public class ConvertTo : SqliteFunction

@@ -32,10 +32,21 @@ namespace SqlServerStandIn
         public DateTime LoginTime = DateTime.Now;
         public DatabaseEntry Db;
         public bool InTransaction;   // a transaction was begun by the client
-        bool _txOpen;                // ... and SQLite's transaction is open (from the first statement on)
         string _initialDb = "master";
-        SqliteConnection _conn;
-        readonly HashSet<string> _attached = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+
+        /// <summary>This session's SQLite connection to one database, the databases attached to it, and whether
+        /// it takes part in the client's transaction.</summary>
+        class DbConnection
+        {
+            public SqliteConnection Conn;
+            public readonly HashSet<string> Attached = new HashSet<string>(StringComparer.OrdinalIgnoreCase);
+            public bool InTransaction;
+        }
+
+        readonly Dictionary<DatabaseEntry, DbConnection> _open = new Dictionary<DatabaseEntry, DbConnection>();
+        DbConnection _cur;
+        SqliteConnection _conn => _cur.Conn;
+        HashSet<string> _attached => _cur.Attached;
         readonly TcpClient _client;
         TdsStream _tds;
 
@@ -49,38 +60,51 @@ namespace SqlServerStandIn
             return c;
         }
 
-        public bool Uses(DatabaseEntry db) => Db == db || _attached.Contains(db.Name);
+        public bool Uses(DatabaseEntry db) => Db == db || _open.ContainsKey(db) || _open.Values.Any(c => c.Attached.Contains(db.Name));
         public void Kill() { try { _client.Close(); } catch { } }
 
         /// <summary>Lets go of a database that is detached, dropped or restored.</summary>
         public void Release(DatabaseEntry db)
         {
             if (Db == db) SwitchTo(Catalog.Get("master"));
-            else if (_attached.Remove(db.Name)) Exec("DETACH DATABASE [" + db.Name + "]");
+            if (_open.TryGetValue(db, out var own)) { own.Conn.Dispose(); _open.Remove(db); }
+            foreach (var c in _open.Values.Where(c => c.Attached.Remove(db.Name)))
+                using (var cmd = new SqliteCommand("DETACH DATABASE [" + db.Name + "]", c.Conn)) cmd.ExecuteNonQuery();
         }
 
+        /// <summary>USE: each database keeps its own SQLite connection, so a transaction may span several databases.</summary>
         void SwitchTo(DatabaseEntry db)
         {
-            if (_txOpen) throw new SqlError(3902, "A change of database after the first statement of a transaction is not supported by this server.");
-            if (db.SingleUser != null && db.SingleUser != this)
-                throw new SqlError(924, $"Database '{db.Name}' is already open and can only have one user at a time.", 14);
-            _conn?.Dispose();
-            _attached.Clear();
-            _conn = OpenFile(db.Path);
+            CheckAccess(db);
+            if (!_open.TryGetValue(db, out var c)) _open[db] = c = new DbConnection { Conn = OpenFile(db.Path) };
+            _cur = c;
             Db = db;
+            if (!InTransaction)
+                foreach (var other in _open.Where(o => o.Value != c).ToList()) { other.Value.Conn.Dispose(); _open.Remove(other.Key); }
         }
 
-        /// <summary>SQLite's transaction starts with the first statement after the client's BEGIN, so that a USE may come first.</summary>
+        void CheckAccess(DatabaseEntry db)
+        {
+            if (db.SingleUser != null && db.SingleUser != this)
+                throw new SqlError(924, $"Database '{db.Name}' is already open and can only have one user at a time.", 14);
+            if (db.State == 4)
+                throw new SqlError(926, $"Database '{db.Name}' cannot be opened. It has been marked SUSPECT by recovery. See the SQL Server errorlog for more information.", 14);
+        }
+
+        /// <summary>SQLite's transaction on a database starts with the first statement there after the client's BEGIN.</summary>
         void EnsureTransaction()
         {
-            if (InTransaction && !_txOpen) { Exec("BEGIN"); _txOpen = true; }
+            if (InTransaction && !_cur.InTransaction) { Exec("BEGIN"); _cur.InTransaction = true; }
         }
 
         void EndTransaction(bool commit)
         {
-            bool open = _txOpen;
-            InTransaction = _txOpen = false;
-            if (open) Exec(commit ? "COMMIT" : "ROLLBACK");
+            InTransaction = false;
+            foreach (var c in _open.Values.Where(c => c.InTransaction))
+            {
+                c.InTransaction = false;
+                using (var cmd = new SqliteCommand(commit ? "COMMIT" : "ROLLBACK", c.Conn)) cmd.ExecuteNonQuery();
+            }
         }
 
         void Exec(string sql) { using (var c = new SqliteCommand(sql, _conn)) c.ExecuteNonQuery(); }
@@ -96,16 +120,26 @@ namespace SqlServerStandIn
                 while ((m = _tds.Read()) != null)
                 {
                     var w = new TdsWriter();
-                    if (m.ResetConnection) Reset(w);
-                    switch (m.Type)
+                    try
                     {
-                        case TdsConst.PreLogin: _tds.Write(TdsConst.Reply, PreLoginReply()); continue;
-                        case TdsConst.Login7: if (!Login(m.Data, w)) { _tds.Write(TdsConst.Reply, w.ToArray()); return; } break;
-                        case TdsConst.SqlBatch: Batch(m.Data, w); break;
-                        case TdsConst.Rpc: Rpc(m.Data, w); break;
-                        case TdsConst.TransactionManager: Transaction(m.Data, w); break;
-                        case TdsConst.Attention: w.Done(0xFD, 0x20, 0, 0); break;
-                        default: w.Error(50000, 16, "unsupported request", Environment.MachineName, null); w.Done(0xFD, 0x02, 0, 0); break;
+                        if (m.ResetConnection) Reset(w);
+                        switch (m.Type)
+                        {
+                            case TdsConst.PreLogin: _tds.Write(TdsConst.Reply, PreLoginReply()); continue;
+                            case TdsConst.Login7: if (!Login(m.Data, w)) { _tds.Write(TdsConst.Reply, w.ToArray()); return; } break;
+                            case TdsConst.SqlBatch: Batch(m.Data, w); break;
+                            case TdsConst.Rpc: Rpc(m.Data, w); break;
+                            case TdsConst.TransactionManager: Transaction(m.Data, w); break;
+                            case TdsConst.Attention: w.Done(0xFD, 0x20, 0, 0); break;
+                            default: w.Error(50000, 16, "unsupported request", Environment.MachineName, null); w.Done(0xFD, 0x02, 0, 0); break;
+                        }
+                    }
+                    catch (Exception e) when (!(e is IOException || e is SocketException || e is ObjectDisposedException))
+                    {
+                        // a request this server cannot read (e.g. a parameter type it does not know) fails alone
+                        w = new TdsWriter();
+                        w.Error(50000, 16, e.Message, Environment.MachineName, null);
+                        w.Done(0xFD, 0x02, 0, 0);
                     }
                     _tds.Write(TdsConst.Reply, w.ToArray());
                 }
@@ -120,7 +154,7 @@ namespace SqlServerStandIn
                     Catalog.Sessions.Remove(this);
                     foreach (var d in Catalog.Databases.Where(d => d.SingleUser == this)) d.SingleUser = null;
                 }
-                _conn?.Dispose();
+                foreach (var c in _open.Values) c.Conn.Dispose();
                 _client.Close();
             }
         }
@@ -140,7 +174,6 @@ namespace SqlServerStandIn
 
         bool Login(byte[] d, TdsWriter w)
         {
-            var r = new TdsReader(d);
             int packetSize = BitConverter.ToInt32(d, 8);
             HostProcess = BitConverter.ToInt32(d, 16).ToString(CultureInfo.InvariantCulture);
             bool featureExt = (d[27] & 0x10) != 0;

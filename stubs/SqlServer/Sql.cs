@@ -156,13 +156,11 @@ namespace SqlServerStandIn
             var prev = cur[cur.Count - 1];
             string first = cur[0].Text.ToUpperInvariant();
             if (prev.Is("ON") || prev.Is("(") || prev.Is("UNION") || prev.Is("ALL") || prev.Is("EXCEPT") || prev.Is("INTERSECT") || prev.Is("AS") && first != "CREATE") return false;
-            if (t.Is("SELECT") && (first == "INSERT" || first == "CREATE" && cur.Any(x => x.Is("VIEW")) || first == "DECLARE" && cur.Count <= 1)) return false;
+            if (t.Is("SELECT") && (first == "INSERT" && !cur.Any(x => x.Is("VALUES")) || first == "CREATE" && cur.Any(x => x.Is("VIEW")))) return false;
             if (t.Is("SET") && (first == "UPDATE" || first == "ALTER")) return false;
-            if (t.Is("DELETE") && first == "GRANT" || t.Is("UPDATE") && first == "GRANT" || t.Is("INSERT") && first == "GRANT" || t.Is("SELECT") && first == "GRANT" || t.Is("EXECUTE") && first == "GRANT") return false;
+            if ((first == "GRANT" || first == "DENY" || first == "REVOKE") && !t.Is("GO")) return false;
             if (t.Is("IF") && (first == "DROP" || first == "CREATE" || first == "ALTER")) return false;
             if (first == "WITH" && !t.Is("GO")) return false;
-            if (t.Is("GO")) return true;
-            if (first == "BEGIN" && cur.Count == 1) return true;
             return true;
         }
 
@@ -201,6 +199,8 @@ namespace SqlServerStandIn
                     o.Add(obj);
                     continue;
                 }
+                // the old catalog view sysobjects, named without a schema
+                if (t.IsName && t.Text.Equals("sysobjects", StringComparison.OrdinalIgnoreCase) && i > 0 && (s[i - 1].Is("FROM") || s[i - 1].Is("JOIN"))) { sysTable(t.Text); o.Add(new Tok(TokKind.Ident, "sys_sysobjects")); continue; }
                 if (t.IsName && Next(1).Is(".") && Next(2).IsName)
                 {
                     if (t.Text.Equals("dbo", StringComparison.OrdinalIgnoreCase)) { i++; continue; }
@@ -268,6 +268,8 @@ namespace SqlServerStandIn
                     }
                     if (u == "PRIMARY" && createTable && Next(1).Is("KEY") && CreateTableHasAutoIncrementPk(s, o)) { i++; while (i + 1 < s.Count && !s[i].Is(")")) i++; if (o.Count > 0 && o[o.Count - 1].Is("CONSTRAINT")) { o.RemoveAt(o.Count - 1); } else if (o.Count > 1 && o[o.Count - 2].Is("CONSTRAINT")) o.RemoveRange(o.Count - 2, 2); if (o.Count > 0 && o[o.Count - 1].Is(",")) o.RemoveAt(o.Count - 1); continue; }
                 }
+                // 'text' + x: T-SQL's string concatenation
+                if (t.Is("+") && (Next(1).Kind == TokKind.String || i > 0 && s[i - 1].Kind == TokKind.String)) { o.Add(new Tok(TokKind.Sym, "||")); continue; }
                 if (t.Kind == TokKind.Param && t.Text.StartsWith("@@"))
                 {
                     string u = t.Text.ToUpperInvariant();

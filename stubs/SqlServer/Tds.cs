@@ -1,5 +1,5 @@
 // SQL Server stand-in: TDS 7.4 wire format. Reads client packets into messages and writes the server's
-// token stream (LOGINACK, ENVCHANGE, COLMETADATA, ROW, RETURNSTATUS, RETURNVALUE, DONE, ERROR) and the
+// token stream (LOGINACK, ENVCHANGE, COLMETADATA, ROW, RETURNSTATUS, RETURNVALUE, DONE, ERROR, INFO) and the
 // column/parameter types the suite uses.
 using System;
 using System.Collections.Generic;
@@ -289,7 +289,7 @@ namespace SqlServerStandIn
         {
             var body = new TdsWriter();
             body.Int(number); body.Byte(1); body.Byte(cls); body.UsVarChar(message); body.BVarChar(server); body.BVarChar(proc ?? ""); body.Int(1);
-            Byte(0xAA); UShort(body.Length); Bytes(body.ToArray());
+            Byte(cls <= 10 ? 0xAB : 0xAA); UShort(body.Length); Bytes(body.ToArray());   // class 10 and below: INFO
         }
 
         public void ReturnStatus(int value) { Byte(0x79); Int(value); }

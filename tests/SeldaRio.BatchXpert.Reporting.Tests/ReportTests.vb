@@ -38,6 +38,21 @@ Public Class TemplateFolderFixture
     End Sub
 End Class
 
+Public Module ReportFiles
+    ''' <summary>
+    ''' Renders the report and writes it as .rtf (RtfToDiskRenderer) and .html (RtfToHtmlRenderer);
+    ''' returns the text of both files.
+    ''' </summary>
+    Public Function RenderToFiles(report As RtfReport, folder As String, name As String) As String()
+        report.Render()
+        Dim rtfFile As New FileInfo(Path.Combine(folder, name & ".rtf"))
+        report.GetFileRenderer().SaveToDisk(rtfFile)
+        Dim htmlFile = Path.Combine(folder, name & ".html")
+        File.WriteAllText(htmlFile, report.GetHtmlRenderer().GetHtml())
+        Return {File.ReadAllText(rtfFile.FullName), File.ReadAllText(htmlFile)}
+    End Function
+End Module
+
 Public Class ReportTests
     Implements IClassFixture(Of TemplateFolderFixture)
 
@@ -47,25 +62,12 @@ Public Class ReportTests
         _Folder = folder
     End Sub
 
-    ''' <summary>
-    ''' Renders the report and writes it as .rtf (RtfToDiskRenderer) and .html (RtfToHtmlRenderer);
-    ''' returns the text of both files.
-    ''' </summary>
-    Private Function RenderToFiles(report As RtfReport, name As String) As String()
-        report.Render()
-        Dim rtfFile As New FileInfo(Path.Combine(_Folder.DataFolder, name & ".rtf"))
-        report.GetFileRenderer().SaveToDisk(rtfFile)
-        Dim htmlFile = Path.Combine(_Folder.DataFolder, name & ".html")
-        File.WriteAllText(htmlFile, report.GetHtmlRenderer().GetHtml())
-        Return {File.ReadAllText(rtfFile.FullName), File.ReadAllText(htmlFile)}
-    End Function
-
     <Fact>
     Public Sub BatchReportHoldsBatchUnitEventAndParameter()
         Dim batch = DatabaseMockupProvider.GetBatchReportMockup()
         Dim report As New RtfBatchReport(batch)
 
-        For Each content In RenderToFiles(report, "batch")
+        For Each content In RenderToFiles(report, _Folder.DataFolder, "batch")
             Assert.Contains("Fake Program", content)
             Assert.Contains("Fake Unit Name", content)
             Assert.Contains("Fake Phase", content)
@@ -86,7 +88,7 @@ Public Class ReportTests
         ' The event type is built by the reader from its rows; its constructor is not public.
         Dim manOp = CType(GetType(ManOpEvent).GetConstructors(BindingFlags.Instance Or BindingFlags.NonPublic)(0).Invoke({row, New BDE("Data Source=127.0.0.1")}), ManOpEvent)
 
-        For Each content In RenderToFiles(New RtfManOpReport({manOp}), "manop")
+        For Each content In RenderToFiles(New RtfManOpReport({manOp}), _Folder.DataFolder, "manop")
             Assert.Contains("V4711", content)
             Assert.Contains("Inlet valve", content)
             Assert.Contains("815", content)
@@ -108,7 +110,7 @@ Public Class ReportTests
         file.Save()
         Dim template = RtfBatchSummaryReportTemplateProvider.GetTemplates(batch).Single(Function(t) t.TemplateName = summary.TemplateName & ".rtf")
 
-        For Each content In RenderToFiles(New RtfBatchSummaryReport(batch, template), "summary")
+        For Each content In RenderToFiles(New RtfBatchSummaryReport(batch, template), _Folder.DataFolder, "summary")
             Assert.Contains("Fake Program", content)
             Assert.Contains("Unit 1 Fake Unit Name", content)
             Assert.DoesNotContain("has no units", content)
@@ -120,7 +122,7 @@ Public Class ReportTests
     Public Sub BatchTraceReportHoldsTheBatch()
         Dim batch = DatabaseMockupProvider.GetBatchReportMockup()
 
-        For Each content In RenderToFiles(New RtfBatchTraceReport(batch), "trace")
+        For Each content In RenderToFiles(New RtfBatchTraceReport(batch), _Folder.DataFolder, "trace")
             Assert.Contains("Batch trace", content)
             Assert.Contains("Fake Program", content)
         Next
@@ -138,7 +140,7 @@ Public Class ReportTests
         template.Rtf = broken
         template.Save()
 
-        Dim content = RenderToFiles(New RtfBatchSummaryReport(batch, template), "broken")(0)
+        Dim content = RenderToFiles(New RtfBatchSummaryReport(batch, template), _Folder.DataFolder, "broken")(0)
 
         Assert.Contains("A Unknown name 'NoSuchValue' at position 1 B C  D", content)
     End Sub

@@ -3,9 +3,12 @@ using System.Collections.Generic;
 using System.Data;
 using System.IO;
 using System.Linq;
+using System.Threading;
+using System.Windows.Forms;
 using SeldaRio.BatchXpert.Configuration;
 using SeldaRio.BatchXpert.Environment;
 using SeldaRio.CommandLine;
+using SeldaRio.Forms;
 using SeldaRio.Logging;
 using SeldaRio.Settings;
 using SeldaRio.Strings;
@@ -165,6 +168,51 @@ namespace SeldaRio.Tests
             reader.BlockMoreColoumsThanHeaders = true;
             reader.fromString(csv + "c;3;extra\r\n");
             Assert.Single(reader.Exceptions);
+        }
+
+        [Fact]
+        public void ReadOnlyPropertyGridDialog_shows_the_objects_properties_as_read_only()
+        {
+            var shown = new SampleSettings { Server = "127.0.0.1" };
+            var labels = new List<string>();
+            Exception failure = null;
+            var thread = new Thread(() =>
+            {
+                try
+                {
+                        using (var dialog = new ReadOnlyPropertyGridDialog(shown))
+                    {
+                        dialog.Show();
+                        Application.DoEvents();
+                        GridItem root = dialog.Controls.OfType<PropertyGrid>().Single().SelectedGridItem;
+                        while (root.Parent != null) root = root.Parent;
+                        labels.AddRange(root.GridItems.Cast<GridItem>().SelectMany(c => c.GridItems.Cast<GridItem>()).Select(g => g.Label));
+                    }
+                }
+                catch (Exception ex)
+                {
+                    failure = ex;
+                }
+            }) { IsBackground = true };
+            thread.SetApartmentState(ApartmentState.STA);
+            thread.Start();
+
+            Assert.True(thread.Join(TimeSpan.FromSeconds(30)), "the dialog did not open");
+            Assert.Null(failure);
+            Assert.Contains("Server", labels);
+            Assert.Contains("Port", labels);
+            Assert.True(System.ComponentModel.TypeDescriptor.GetAttributes(shown).Contains(System.ComponentModel.ReadOnlyAttribute.Yes));
+        }
+
+        [Fact]
+        public void FileNameSelectionTextBox_Text_is_the_file_name()
+        {
+            using (var box = new FileNameSelectionTextBox { SelectionType = FileNameSelectionTextBox.EnumSelectionType.FolderSelection })
+            {
+                box.Text = _Dir;
+                Assert.Equal(_Dir, box.FileNameString);
+                Assert.Equal(_Dir, box.Text);
+            }
         }
     }
 }

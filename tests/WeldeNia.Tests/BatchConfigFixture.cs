@@ -10,8 +10,8 @@ using System.Text.RegularExpressions;
 namespace WeldeNia.Tests
 {
     /// <summary>
-    /// Starts the SQL Server stand-in on a free loopback port with a BatchConfig database made from the shipped
-    /// schema and filled with a small configuration, and points the suite's settings (BatchXpert.config in a
+    /// Starts the SQL Server stand-in on a free loopback port with the BatchConfig and Material databases made from the shipped
+    /// schemas and filled with a small configuration, and points the suite's settings (BatchXpert.config in a
     /// temporary installation folder) at it; stops it after.
     /// </summary>
     public sealed class BatchConfigFixture : IDisposable
@@ -32,16 +32,36 @@ namespace WeldeNia.Tests
             bool mono = Type.GetType("Mono.Runtime") != null;
             _Process = Process.Start(new ProcessStartInfo(mono ? "mono" : exe, mono ? "\"" + exe + "\" " + arguments : arguments) { UseShellExecute = false, RedirectStandardOutput = true });
             _Process.StandardOutput.ReadLine();
+            try
+            {
+                CreateDatabase();
+            }
+            catch
+            {
+                Dispose();
+                throw;
+            }
+        }
 
-            string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "BatchConfig.sql"));
-            foreach (string batch in Regex.Split(script, @"^\s*GO\s*$", RegexOptions.Multiline))
-                if (batch.Trim().Length > 0) Execute(batch.Contains("CREATE DATABASE") ? "master" : "BatchConfig", batch);
+        private void CreateDatabase()
+        {
+            RunScript("BatchConfig");
+            RunScript("Material");
             Fill();
 
             File.WriteAllText(Path.Combine(_Folder, "BatchXpert.config"),
                 "<configuration><applicationSettings><BatchXpert><setting name=\"BatchConfigConnectionString\"><value>" + ConnectionString("BatchConfig") +
+                "</value></setting><setting name=\"MaterialConnectionString\"><value>" + ConnectionString("Material") +
                 "</value></setting></BatchXpert></applicationSettings></configuration>");
             Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", _Folder);
+        }
+
+        /// <summary>Runs the shipped schema script of the database (batches separated by GO).</summary>
+        private void RunScript(string database)
+        {
+            string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, database + ".sql"));
+            foreach (string batch in Regex.Split(script, @"^\s*GO\s*$", RegexOptions.Multiline))
+                if (batch.Trim().Length > 0) Execute(batch.Contains("CREATE DATABASE") ? "master" : database, batch);
         }
 
         public string ConnectionString(string database)
@@ -85,8 +105,7 @@ namespace WeldeNia.Tests
         /// </summary>
         private void Fill()
         {
-            Insert("BC_VERSION", "1.0.0.0", DateTime.Now);
-            for (int no = 1; no <= 12; no++) Insert("BC_LIMITS (NO, DESCRIPTION, LIMIT)", no, "Limit " + no, 10);
+            for (int no = 1; no <= 12; no++) Insert("BC_LIMITS (NO, DESCRIPTION, [LIMIT])", no, "Limit " + no, 10);
             Insert("BC_ENUMS (NO, TEXT_0, TEXT_1, TEXT_2)", 1, "On/Off", "Ein/Aus", "On/Off");
             foreach (string unit in new[] { "s", "min", "h", "days", "kg" }) Insert("BC_ENG_UNITS (TEXT_0, TEXT_1, TEXT_2)", unit, unit, unit);
             Insert("BC_PARAM_VISU (NO, TEXT_0, TEXT_1, TEXT_2)", 0, "Standard", "Standard", "Standard");
@@ -103,8 +122,8 @@ namespace WeldeNia.Tests
             Insert("BC_STEP_SETPOINTS (ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL)", 1, 1, 1, 10.0);
             Insert("BC_PLCS (NO, TEXT_0, TEXT_1, TEXT_2, PLC_ADDRESS, PLC_TYPE, PLC_CONN_PARAMS)", 1, "PLC 1", "SPS 1", "PLC 1", "127.0.0.1", "S7", "");
             Insert("BC_UNITS (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO)", 1, 1, "T1", "Tank 1", "Tank 1", "Tank 1", "", 0, 1);
-            Insert("BC_ACT (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FBA1_IO_ADRESS, FBA2_IO_ADRESS)",
-                1, 1, "V1", "Valve 1", "Ventil 1", "Valve 1", "", "E1.0", "1", "ET200", "", "");
+            Insert("BC_ACT (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, MAINT_SW, MAINT_RUNTIME, MAINT_SW_VAL, MAINT_RUNTIME_VAL, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FBA1_IO_ADRESS, FBA2_IO_ADRESS, IO_TYPE)",
+                1, 1, "V1", "Valve 1", "Ventil 1", "Valve 1", 0, 0, 0, 0, "", "E1.0", "1", "ET200", "", "", 0);
         }
 
         public void Dispose()

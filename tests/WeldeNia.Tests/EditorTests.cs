@@ -31,12 +31,12 @@ namespace WeldeNia.Tests
         }
 
         /// <summary>Runs action on the first open form of type T as soon as it shows (e.g. a modal dialog).</summary>
-        private static void WhenShown<T>(Action<T> action) where T : Form
+        private static void WhenShown<T>(Action<T> action, Func<T, bool> match = null) where T : Form
         {
             var timer = new Timer { Interval = 50 };
             timer.Tick += (s, e) =>
             {
-                T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible);
+                T form = Application.OpenForms.OfType<T>().FirstOrDefault(f => f.Visible && (match == null || match(f)));
                 if (form == null) return;
                 timer.Stop();
                 action(form);
@@ -44,9 +44,21 @@ namespace WeldeNia.Tests
             timer.Start();
         }
 
+        /// <summary>
+        /// Starts the editor; a dialog the test does not expect would wait for a click for ever, so after a minute
+        /// every open window is closed and the test goes on (and fails).
+        /// </summary>
         private static MainForm StartEditor()
         {
+            var watchdog = new Timer { Interval = 60000 };
+            watchdog.Tick += (s, e) =>
+            {
+                watchdog.Stop();
+                foreach (Form open in Application.OpenForms.Cast<Form>().ToArray()) open.Close();
+            };
+            watchdog.Start();
             var form = new MainForm();
+            form.Disposed += (s, e) => watchdog.Dispose();
             form.Show();
             Application.DoEvents();
             return form;
@@ -96,8 +108,8 @@ namespace WeldeNia.Tests
                 Select(form, typeof(ParamTreeNode), data.BC_PARAMS.FindByID(1));
                 TextBox value = BoundTextBox(form.GetDetailView(), "VAL");
                 Assert.False(value.ReadOnly);
+                value.Focus();
                 value.Text = "42";
-                value.DataBindings["Text"].WriteValue();
 
                 Select(form, typeof(StepPhaseTreeNode), data.BC_STEP_PHASES.FindByID(1));
                 DataGridView grid = form.GetDetailView().Controls.OfType<DataGridView>().Single();
@@ -148,7 +160,7 @@ namespace WeldeNia.Tests
                 Field<Button>(replace, "buttonSearch").PerformClick();
                 Field<TextBox>(replace, "tbReplaceText").Text = "Filling";
                 Field<RadioButton>(replace, "radioButtonReplaceMatch").Checked = true;
-                WhenShown<Form>(box => { if (box.GetType().Name.Contains("MessageBox")) box.DialogResult = DialogResult.Yes; });
+                WhenShown<Form>(box => box.DialogResult = DialogResult.Yes, box => box.GetType().Name.Contains("MessageBox"));
                 Field<Button>(replace, "buttonReplace").PerformClick();
                 replace.Close();
 

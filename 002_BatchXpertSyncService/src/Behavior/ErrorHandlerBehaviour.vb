@@ -51,8 +51,9 @@ Namespace Behavior
             ' and create a FaultMessage from that FaultException.
             If Not TypeOf [error] Is FaultException Then
                 ' Only the message is carried over. The new Exception has no stack trace or inner
-                ' exception, and the same message becomes the fault reason.
-                Dim FaultException = New FaultException(Of Exception)(New Exception([error].Message), [error].Message)
+                ' exception, and the same message becomes the fault reason. The detail is an ExceptionDetail, which
+                ' Mono's clients can read (a serialized System.Exception they cannot).
+                Dim FaultException = New FaultException(Of ExceptionDetail)(New ExceptionDetail(New Exception([error].Message)), [error].Message)
                 Dim MessageFault As MessageFault = FaultException.CreateMessageFault
                 fault = Channels.Message.CreateMessage(version, MessageFault, "*")
             End If

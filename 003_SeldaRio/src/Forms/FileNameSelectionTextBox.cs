@@ -127,6 +127,9 @@ namespace SeldaRio.Forms
             }
         }
 
+        // The control's text is its inner box's text, as FileNameString is.
+        public override string Text { get => this.TextBoxFileName.Text; set => this.TextBoxFileName.Text = value; }
+
         [DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
         public DirectoryInfo DirectoryName
         {

@@ -39,7 +39,7 @@ public class ReadOnlyPropertyGrid : System.Windows.Forms.PropertyGrid
 	private void SetObjectAsReadOnly(object selectedObject, bool isReadOnly)
 	{
 		// Only the current SelectedObject is marked; with nothing selected this does nothing.
-		if (SelectedObject != null)
+		if (SelectedObject != null && !TypeDescriptor.GetAttributes(SelectedObject).Contains(new ReadOnlyAttribute(_readOnly)))
 		{
 			TypeDescriptor.AddAttributes(SelectedObject, new ReadOnlyAttribute(_readOnly));
 			Refresh();

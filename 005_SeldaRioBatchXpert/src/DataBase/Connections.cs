@@ -187,6 +187,7 @@ namespace SeldaRio.BatchXpert.DataBase
         };
 
         private BatchConfigDataSet _DataSet;
+        private bool _DataSetLoaded;
         private string _UserName = System.Environment.UserName;
 
         public event EventHandler isDirtyChanged;
@@ -257,6 +258,12 @@ namespace SeldaRio.BatchXpert.DataBase
             get { return _DataSet != null && _DataSet.HasChanges(); }
         }
 
+        /// <summary>True once Load has read the configuration into DataSet.</summary>
+        public bool isDataSetLoaded
+        {
+            get { return _DataSetLoaded; }
+        }
+
         /// <summary>
         /// Reads every table of the database into DataSet (the licence limits in BC_LIMITS first, so that they
         /// apply to the rows read after them).
@@ -283,6 +290,7 @@ namespace SeldaRio.BatchXpert.DataBase
             }
             ds.AcceptChanges();
             ds.EnableRecipeChangeTracking();
+            _DataSetLoaded = true;
             isDirtyChanged?.Invoke(this, EventArgs.Empty);
         }
 

@@ -422,7 +422,9 @@ namespace SeldaRio.BatchXpert.Configuration
         public enum DatabaseStartupOption
         {
             GlobalDatabase,
-            AttachedDataBase
+            AttachedDataBase,
+            DataBaseStarted,
+            Microsoft_SQL_20xx
         }
 
         /// <summary>

@@ -41,6 +41,22 @@ namespace SeldaRio.Forms.Printing
             }
         }
 
+        /// <summary>
+        /// The pages are rendered while painting; rendering has ended after the paint, also when
+        /// it failed (e.g. no printer installed) before the document's EndPrint.
+        /// </summary>
+        protected override void OnPaint(PaintEventArgs e)
+        {
+            try
+            {
+                base.OnPaint(e);
+            }
+            finally
+            {
+                _isRendering = false;
+            }
+        }
+
         private void OnDocumentBeginPrint(object sender, PrintEventArgs e)
         {
             _isRendering = true;

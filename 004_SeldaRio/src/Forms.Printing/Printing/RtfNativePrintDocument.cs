@@ -24,7 +24,7 @@ namespace SeldaRio.Forms.Printing
         public RtfDocument TitlePageHeader { get; set; }
         public RtfDocument TitlePageFooter { get; set; }
 
-        public Font Font { get; set; } = new Font(FontFamily.GenericSansSerif, 10f);
+        private readonly Font Font = new Font(FontFamily.GenericSansSerif, 10f);
 
         protected override void OnBeginPrint(PrintEventArgs e)
         {

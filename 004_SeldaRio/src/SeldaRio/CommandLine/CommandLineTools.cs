@@ -55,8 +55,9 @@ namespace SeldaRio.CommandLine
 		
 		public static void ShowNewConsole() {
 			// Opens a console for a process that has none, such as a windowed application; the
-			// result is not checked.
-			NativeMethods.AllocConsole();
+			// result is not checked. AllocConsole is Windows' own; elsewhere the process writes to
+			// the console it was started from.
+			if (Environment.OSVersion.Platform == PlatformID.Win32NT) NativeMethods.AllocConsole();
 		}
     }
 

@@ -936,21 +936,20 @@ namespace SeldaRio.BatchXpert.DataBase
         [Serializable]
         public partial class PROJECT_INFORMATIONDataTable : TypedDataTable<PROJECT_INFORMATIONRow>
         {
-            public PROJECT_INFORMATIONDataTable() : base("PROJECT_INFORMATION", "ID int*, NAME string, VAL string") { }
+            public PROJECT_INFORMATIONDataTable() : base("PROJECT_INFORMATION", "KEY string*, VALUE string") { }
             protected PROJECT_INFORMATIONDataTable(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context) { }
             public PROJECT_INFORMATIONRow NewPROJECT_INFORMATIONRow() { return (PROJECT_INFORMATIONRow)NewRow(); }
             public void AddPROJECT_INFORMATIONRow(PROJECT_INFORMATIONRow row) { Rows.Add(row); }
             public void RemovePROJECT_INFORMATIONRow(PROJECT_INFORMATIONRow row) { Rows.Remove(row); }
-            public PROJECT_INFORMATIONRow AddPROJECT_INFORMATIONRow(int ID, string NAME, string VAL) { return AddRowValues(ID, NAME, VAL); }
-            public PROJECT_INFORMATIONRow FindByID(int ID) { return FindRow(ID); }
+            public PROJECT_INFORMATIONRow AddPROJECT_INFORMATIONRow(string KEY, string VALUE) { return AddRowValues(KEY, VALUE); }
+            public PROJECT_INFORMATIONRow FindByKEY(string KEY) { return FindRow(KEY); }
         }
 
         public partial class PROJECT_INFORMATIONRow : DataRow
         {
             internal PROJECT_INFORMATIONRow(DataRowBuilder rb) : base(rb) { }
-            public int ID { get { return this.Field<int>("ID"); } set { this["ID"] = value; } }
-            public string NAME { get { return this.Field<string>("NAME"); } set { this["NAME"] = value; } }
-            public string VAL { get { return this.Field<string>("VAL"); } set { this["VAL"] = value; } }
+            public string KEY { get { return this.Field<string>("KEY"); } set { this["KEY"] = value; } }
+            public string VALUE { get { return this.Field<string>("VALUE"); } set { this["VALUE"] = value; } }
         }
 
         [Serializable]
@@ -986,22 +985,21 @@ namespace SeldaRio.BatchXpert.DataBase
         [Serializable]
         public partial class BC_STATIONSDataTable : TypedDataTable<BC_STATIONSRow>
         {
-            public BC_STATIONSDataTable() : base("BC_STATIONS", "NO int*, TEXT_0 string, TEXT_1 string, TEXT_2 string, STATION_ADRESS string") { }
+            public BC_STATIONSDataTable() : base("BC_STATIONS", "ID int*, STATION_MASTER_NO int, STATION_NAME string, STATION_ADRESS string") { }
             protected BC_STATIONSDataTable(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context) { }
             public BC_STATIONSRow NewBC_STATIONSRow() { return (BC_STATIONSRow)NewRow(); }
             public void AddBC_STATIONSRow(BC_STATIONSRow row) { Rows.Add(row); }
             public void RemoveBC_STATIONSRow(BC_STATIONSRow row) { Rows.Remove(row); }
-            public BC_STATIONSRow AddBC_STATIONSRow(int NO, string TEXT_0, string TEXT_1, string TEXT_2, string STATION_ADRESS) { return AddRowValues(NO, TEXT_0, TEXT_1, TEXT_2, STATION_ADRESS); }
-            public BC_STATIONSRow FindByNO(int NO) { return FindRow(NO); }
+            public BC_STATIONSRow AddBC_STATIONSRow(int ID, int STATION_MASTER_NO, string STATION_NAME, string STATION_ADRESS) { return AddRowValues(ID, STATION_MASTER_NO, STATION_NAME, STATION_ADRESS); }
+            public BC_STATIONSRow FindByID(int ID) { return FindRow(ID); }
         }
 
         public partial class BC_STATIONSRow : DataRow
         {
             internal BC_STATIONSRow(DataRowBuilder rb) : base(rb) { }
-            public int NO { get { return this.Field<int>("NO"); } set { this["NO"] = value; } }
-            public string TEXT_0 { get { return this.Field<string>("TEXT_0"); } set { this["TEXT_0"] = value; } }
-            public string TEXT_1 { get { return this.Field<string>("TEXT_1"); } set { this["TEXT_1"] = value; } }
-            public string TEXT_2 { get { return this.Field<string>("TEXT_2"); } set { this["TEXT_2"] = value; } }
+            public int ID { get { return this.Field<int>("ID"); } set { this["ID"] = value; } }
+            public int STATION_MASTER_NO { get { return this.Field<int>("STATION_MASTER_NO"); } set { this["STATION_MASTER_NO"] = value; } }
+            public string STATION_NAME { get { return this.Field<string>("STATION_NAME"); } set { this["STATION_NAME"] = value; } }
             public string STATION_ADRESS { get { return this.Field<string>("STATION_ADRESS"); } set { this["STATION_ADRESS"] = value; } }
         }
 

@@ -22,10 +22,15 @@ namespace SeldaRio.BatchXpert
             Tables.Add(new M_SUPPLIER_CONTACTDataTable());
             Tables.Add(new M_MATERIALDataTable());
             Relations.Add(new DataRelation("FK_M_MATERIAL_TYPE_M_MATERIAL_BASIC", Tables["M_MATERIAL_BASIC"].Columns["NO"], Tables["M_MATERIAL_TYPE"].Columns["M_MATERIAL_BASIC_NO"], false));
-            Relations.Add(new DataRelation("FK_M_MATERIAL_M_MATERIAL_TYPE", Tables["M_MATERIAL_TYPE"].Columns["NO"], Tables["M_MATERIAL"].Columns["M_MATERIAL_TYPE_NO"], false));
+            Relations.Add(new DataRelation("FK_M_MATERIAL_TYPE_M_MATERIAL", Tables["M_MATERIAL_TYPE"].Columns["NO"], Tables["M_MATERIAL"].Columns["M_MATERIAL_TYPE_NO"], false));
             Relations.Add(new DataRelation("FK_M_MATERIAL_M_SUPPLIER", Tables["M_SUPPLIER"].Columns["NO"], Tables["M_MATERIAL"].Columns["M_SUPPLIER_NO"], false));
             Relations.Add(new DataRelation("FK_M_MATERIAL_M_STATUS", Tables["M_STATUS"].Columns["NO"], Tables["M_MATERIAL"].Columns["M_STATUS_NO"], false));
             Relations.Add(new DataRelation("FK_M_SUPPLIER_CONTACT_M_SUPPLIER", Tables["M_SUPPLIER"].Columns["NO"], Tables["M_SUPPLIER_CONTACT"].Columns["M_SUPPLIER_NO"], false));
+            // new rows start with values that the typed getters can read: "" for texts, 0 for numbers, today for dates
+            foreach (DataTable table in Tables)
+                foreach (DataColumn column in table.Columns)
+                    if (!column.AutoIncrement)
+                        column.DefaultValue = column.DataType == typeof(string) ? "" : column.DataType == typeof(DateTime) ? (object)DateTime.Today : Convert.ChangeType(0, column.DataType);
         }
 
         public M_STATUSDataTable M_STATUS { get { return (M_STATUSDataTable)Tables["M_STATUS"]; } }
@@ -58,7 +63,7 @@ namespace SeldaRio.BatchXpert
         [Serializable]
         public class M_MATERIAL_BASICDataTable : TypedDataTable<M_MATERIAL_BASICRow>
         {
-            public M_MATERIAL_BASICDataTable() : base("M_MATERIAL_BASIC", "NO int*, TEXT_0 string, TEXT_1 string, TEXT_2 string, REMARK string") { }
+            public M_MATERIAL_BASICDataTable() : base("M_MATERIAL_BASIC", "NO int*+, TEXT_0 string, TEXT_1 string, TEXT_2 string, REMARK string") { }
             public M_MATERIAL_BASICRow NewM_MATERIAL_BASICRow() { return (M_MATERIAL_BASICRow)NewRow(); }
             public void AddM_MATERIAL_BASICRow(M_MATERIAL_BASICRow row) { Rows.Add(row); }
             public void RemoveM_MATERIAL_BASICRow(M_MATERIAL_BASICRow row) { Rows.Remove(row); }
@@ -79,7 +84,7 @@ namespace SeldaRio.BatchXpert
         [Serializable]
         public class M_MATERIAL_TYPEDataTable : TypedDataTable<M_MATERIAL_TYPERow>
         {
-            public M_MATERIAL_TYPEDataTable() : base("M_MATERIAL_TYPE", "NO int*, M_MATERIAL_BASIC_NO int, TEXT_0 string, TEXT_1 string, TEXT_2 string, ENG_UNIT string, REMARK string") { }
+            public M_MATERIAL_TYPEDataTable() : base("M_MATERIAL_TYPE", "NO int*+, M_MATERIAL_BASIC_NO int, TEXT_0 string, TEXT_1 string, TEXT_2 string, ENG_UNIT string, REMARK string") { }
             public M_MATERIAL_TYPERow NewM_MATERIAL_TYPERow() { return (M_MATERIAL_TYPERow)NewRow(); }
             public void AddM_MATERIAL_TYPERow(M_MATERIAL_TYPERow row) { Rows.Add(row); }
             public void RemoveM_MATERIAL_TYPERow(M_MATERIAL_TYPERow row) { Rows.Remove(row); }
@@ -97,13 +102,13 @@ namespace SeldaRio.BatchXpert
             public string ENG_UNIT { get { return this.Field<string>("ENG_UNIT"); } set { this["ENG_UNIT"] = value; } }
             public string REMARK { get { return this.Field<string>("REMARK"); } set { this["REMARK"] = value; } }
             public M_MATERIAL_BASICRow M_MATERIAL_BASICRow { get { return (M_MATERIAL_BASICRow)GetParentRow(Table.ParentRelations["FK_M_MATERIAL_TYPE_M_MATERIAL_BASIC"]); } set { SetParentRow(value, Table.ParentRelations["FK_M_MATERIAL_TYPE_M_MATERIAL_BASIC"]); } }
-            public M_MATERIALRow[] GetM_MATERIALRows() { return (M_MATERIALRow[])GetChildRows(Table.ChildRelations["FK_M_MATERIAL_M_MATERIAL_TYPE"]); }
+            public M_MATERIALRow[] GetM_MATERIALRows() { return (M_MATERIALRow[])GetChildRows(Table.ChildRelations["FK_M_MATERIAL_TYPE_M_MATERIAL"]); }
         }
 
         [Serializable]
         public class M_SUPPLIERDataTable : TypedDataTable<M_SUPPLIERRow>
         {
-            public M_SUPPLIERDataTable() : base("M_SUPPLIER", "NO int*, NAME string, STREET string, ZIPCODE string, CITY string, STATE string, COUNTRY string, TELEPHONE string, FAX string, EMAIL string, REMARK string") { }
+            public M_SUPPLIERDataTable() : base("M_SUPPLIER", "NO int*+, NAME string, STREET string, ZIPCODE string, CITY string, STATE string, COUNTRY string, TELEPHONE string, FAX string, EMAIL string, REMARK string") { }
             public M_SUPPLIERRow NewM_SUPPLIERRow() { return (M_SUPPLIERRow)NewRow(); }
             public void AddM_SUPPLIERRow(M_SUPPLIERRow row) { Rows.Add(row); }
             public void RemoveM_SUPPLIERRow(M_SUPPLIERRow row) { Rows.Remove(row); }
@@ -131,7 +136,7 @@ namespace SeldaRio.BatchXpert
         [Serializable]
         public class M_SUPPLIER_CONTACTDataTable : TypedDataTable<M_SUPPLIER_CONTACTRow>
         {
-            public M_SUPPLIER_CONTACTDataTable() : base("M_SUPPLIER_CONTACT", "ID int*, M_SUPPLIER_NO int, TITEL string, FIRSTNAME string, NAME string, TELEPHONE string, MOBILEPHONE string, FAX string, EMAIL string, REMARK string") { }
+            public M_SUPPLIER_CONTACTDataTable() : base("M_SUPPLIER_CONTACT", "ID int*+, M_SUPPLIER_NO int, TITEL string, FIRSTNAME string, NAME string, TELEPHONE string, MOBILEPHONE string, FAX string, EMAIL string, REMARK string") { }
             public M_SUPPLIER_CONTACTRow NewM_SUPPLIER_CONTACTRow() { return (M_SUPPLIER_CONTACTRow)NewRow(); }
             public void AddM_SUPPLIER_CONTACTRow(M_SUPPLIER_CONTACTRow row) { Rows.Add(row); }
             public void RemoveM_SUPPLIER_CONTACTRow(M_SUPPLIER_CONTACTRow row) { Rows.Remove(row); }
@@ -157,7 +162,7 @@ namespace SeldaRio.BatchXpert
         [Serializable]
         public class M_MATERIALDataTable : TypedDataTable<M_MATERIALRow>
         {
-            public M_MATERIALDataTable() : base("M_MATERIAL", "NO int*, M_MATERIAL_TYPE_NO int, M_SUPPLIER_NO int, M_STATUS_NO int, TEXT_0 string, TEXT_1 string, TEXT_2 string, VAL double, DELIVERY_QUANTITY double, DELIVERY_DATE date, DELIVERY_CODE string, EXPIRATION_DATE date, CUSTOM_ID1 string, CUSTOM_ID2 string, REMARK string") { }
+            public M_MATERIALDataTable() : base("M_MATERIAL", "NO int*+, M_MATERIAL_TYPE_NO int, M_SUPPLIER_NO int, M_STATUS_NO int, TEXT_0 string, TEXT_1 string, TEXT_2 string, VAL double, DELIVERY_QUANTITY double, DELIVERY_DATE date, DELIVERY_CODE string, EXPIRATION_DATE date, CUSTOM_ID1 string, CUSTOM_ID2 string, REMARK string") { }
             public M_MATERIALRow NewM_MATERIALRow() { return (M_MATERIALRow)NewRow(); }
             public void AddM_MATERIALRow(M_MATERIALRow row) { Rows.Add(row); }
             public void RemoveM_MATERIALRow(M_MATERIALRow row) { Rows.Remove(row); }
@@ -182,7 +187,7 @@ namespace SeldaRio.BatchXpert
             public string CUSTOM_ID1 { get { return this.Field<string>("CUSTOM_ID1"); } set { this["CUSTOM_ID1"] = value; } }
             public string CUSTOM_ID2 { get { return this.Field<string>("CUSTOM_ID2"); } set { this["CUSTOM_ID2"] = value; } }
             public string REMARK { get { return this.Field<string>("REMARK"); } set { this["REMARK"] = value; } }
-            public M_MATERIAL_TYPERow M_MATERIAL_TYPERow { get { return (M_MATERIAL_TYPERow)GetParentRow(Table.ParentRelations["FK_M_MATERIAL_M_MATERIAL_TYPE"]); } set { SetParentRow(value, Table.ParentRelations["FK_M_MATERIAL_M_MATERIAL_TYPE"]); } }
+            public M_MATERIAL_TYPERow M_MATERIAL_TYPERow { get { return (M_MATERIAL_TYPERow)GetParentRow(Table.ParentRelations["FK_M_MATERIAL_TYPE_M_MATERIAL"]); } set { SetParentRow(value, Table.ParentRelations["FK_M_MATERIAL_TYPE_M_MATERIAL"]); } }
             public M_SUPPLIERRow M_SUPPLIERRow { get { return (M_SUPPLIERRow)GetParentRow(Table.ParentRelations["FK_M_MATERIAL_M_SUPPLIER"]); } set { SetParentRow(value, Table.ParentRelations["FK_M_MATERIAL_M_SUPPLIER"]); } }
             public M_STATUSRow M_STATUSRow { get { return (M_STATUSRow)GetParentRow(Table.ParentRelations["FK_M_MATERIAL_M_STATUS"]); } set { SetParentRow(value, Table.ParentRelations["FK_M_MATERIAL_M_STATUS"]); } }
         }

@@ -127,7 +127,8 @@ namespace SeldaRio.BatchXpert.DataBase
 
     /// <summary>
     /// The SqlDataAdapter of one typed table: SELECT * of the table, and INSERT, UPDATE and DELETE made from the typed
-    /// table's columns and key, all values as parameters.
+    /// table's columns and key, all values as parameters. Identity columns are neither inserted nor updated: the INSERT
+    /// reads the new row back, so that the row gets the number the database gave it.
     /// </summary>
     internal static class TableCommands
     {
@@ -143,6 +144,8 @@ namespace SeldaRio.BatchXpert.DataBase
             foreach (DataColumn column in table.Columns)
             {
                 string name = column.ColumnName;
+                if (column.AutoIncrement)
+                    continue;
                 columns.Add("[" + name + "]");
                 values.Add("@" + name);
                 sets.Add("[" + name + "] = @" + name);
@@ -157,6 +160,9 @@ namespace SeldaRio.BatchXpert.DataBase
             }
             string where = string.Join(" AND ", keys);
             insert.CommandText = string.Format("INSERT INTO [{0}] ({1}) VALUES ({2})", table.TableName, string.Join(", ", columns), string.Join(", ", values));
+            foreach (DataColumn column in table.Columns)
+                if (column.AutoIncrement)
+                    insert.CommandText += string.Format("; SELECT * FROM [{0}] WHERE [{1}] = SCOPE_IDENTITY()", table.TableName, column.ColumnName);
             update.CommandText = string.Format("UPDATE [{0}] SET {1} WHERE {2}", table.TableName, string.Join(", ", sets), where);
             delete.CommandText = string.Format("DELETE FROM [{0}] WHERE {1}", table.TableName, where);
 

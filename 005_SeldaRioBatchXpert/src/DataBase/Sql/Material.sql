@@ -1,5 +1,6 @@
 -- Material database (catalog "Material"): base materials, material types, materials, suppliers and their contacts,
--- material states. Plain T-SQL, batches separated by GO. Columns as the typed MaterialDataSet uses them.
+-- material states, and the users, roles and rights that the login reads (UserConfigConnection points here by default).
+-- Plain T-SQL, batches separated by GO. Columns as the typed MaterialDataSet uses them.
 CREATE DATABASE [Material]
 GO
 USE [Material]
@@ -11,7 +12,7 @@ CREATE TABLE [dbo].[M_VERSION] (
 )
 GO
 CREATE TABLE [dbo].[M_MATERIAL] (
-    [NO] [int] NOT NULL,
+    [NO] [int] IDENTITY(1,1) NOT NULL,
     [M_MATERIAL_TYPE_NO] [int] NULL,
     [M_SUPPLIER_NO] [int] NULL,
     [M_STATUS_NO] [int] NULL,
@@ -30,7 +31,7 @@ CREATE TABLE [dbo].[M_MATERIAL] (
 )
 GO
 CREATE TABLE [dbo].[M_MATERIAL_BASIC] (
-    [NO] [int] NOT NULL,
+    [NO] [int] IDENTITY(1,1) NOT NULL,
     [TEXT_0] [nvarchar](255) NULL,
     [TEXT_1] [nvarchar](255) NULL,
     [TEXT_2] [nvarchar](255) NULL,
@@ -39,7 +40,7 @@ CREATE TABLE [dbo].[M_MATERIAL_BASIC] (
 )
 GO
 CREATE TABLE [dbo].[M_MATERIAL_TYPE] (
-    [NO] [int] NOT NULL,
+    [NO] [int] IDENTITY(1,1) NOT NULL,
     [M_MATERIAL_BASIC_NO] [int] NULL,
     [TEXT_0] [nvarchar](255) NULL,
     [TEXT_1] [nvarchar](255) NULL,
@@ -58,7 +59,7 @@ CREATE TABLE [dbo].[M_STATUS] (
 )
 GO
 CREATE TABLE [dbo].[M_SUPPLIER] (
-    [NO] [int] NOT NULL,
+    [NO] [int] IDENTITY(1,1) NOT NULL,
     [NAME] [nvarchar](255) NULL,
     [STREET] [nvarchar](255) NULL,
     [ZIPCODE] [nvarchar](255) NULL,
@@ -73,7 +74,7 @@ CREATE TABLE [dbo].[M_SUPPLIER] (
 )
 GO
 CREATE TABLE [dbo].[M_SUPPLIER_CONTACT] (
-    [ID] [int] NOT NULL,
+    [ID] [int] IDENTITY(1,1) NOT NULL,
     [M_SUPPLIER_NO] [int] NULL,
     [TITEL] [nvarchar](255) NULL,
     [FIRSTNAME] [nvarchar](255) NULL,
@@ -91,5 +92,29 @@ CREATE TABLE [dbo].[CHANGE_TRACKING] (
     [LAST_DB_CHECK] [datetime] NULL
 )
 GO
-INSERT INTO [dbo].[M_VERSION] ([VERSION], [DATE]) VALUES (N'1.0.0.0', GETDATE())
+CREATE TABLE [dbo].[U_USER] (
+    [ID] [int] NOT NULL,
+    [USER_NAME] [nvarchar](50) NOT NULL,
+    [PASSWORD] [nvarchar](255) NULL,
+    CONSTRAINT [PK_U_USER] PRIMARY KEY CLUSTERED ([ID])
+)
 GO
+CREATE TABLE [dbo].[U_ROLE] (
+    [ID] [int] NOT NULL,
+    [NAME] [nvarchar](50) NULL,
+    CONSTRAINT [PK_U_ROLE] PRIMARY KEY CLUSTERED ([ID])
+)
+GO
+CREATE TABLE [dbo].[U_USER_ROLE] (
+    [U_USER_ID] [int] NOT NULL,
+    [U_ROLE_ID] [int] NOT NULL,
+    CONSTRAINT [PK_U_USER_ROLE] PRIMARY KEY CLUSTERED ([U_USER_ID], [U_ROLE_ID])
+)
+GO
+CREATE TABLE [dbo].[U_ROLE_RIGHT] (
+    [U_ROLE_ID] [int] NOT NULL,
+    [RIGHT_NAME] [nvarchar](100) NOT NULL,
+    CONSTRAINT [PK_U_ROLE_RIGHT] PRIMARY KEY CLUSTERED ([U_ROLE_ID], [RIGHT_NAME])
+)
+GO
+INSERT INTO [dbo].[M_VERSION] ([VERSION], [DATE]) VALUES (N'1.0.0.0', GETDATE())

@@ -1,0 +1,14 @@
+Namespace My
+
+    ''' <summary>
+    ''' The launcher's start: the splash form Main runs the start-up (or the shutdown) and then stays as the tray icon.
+    ''' </summary>
+    Partial Friend Class MyApplication
+
+        Protected Overrides Sub OnCreateMainForm()
+            Me.MainForm = New Global.BatchXpert_Launcher.Main
+        End Sub
+
+    End Class
+
+End Namespace

@@ -1,0 +1,67 @@
+Imports System.IO
+Imports System.Threading
+Imports System.Windows.Forms
+Imports BatchXpert_DB_Administration_Tool
+
+''' <summary>Backup and restore through the command line, metrics and clean-up through the window.</summary>
+Public Class InstalledDatabasesTests
+    Implements IClassFixture(Of InstalledDatabasesFixture)
+
+    Private ReadOnly _Sql As InstalledDatabasesFixture
+
+    Public Sub New(sql As InstalledDatabasesFixture)
+        _Sql = sql
+    End Sub
+
+    <Fact>
+    Public Sub BackupThenRestoreBringsBackRowsDeletedInBetween()
+        _Sql.Scalar("BDE", "INSERT INTO BDE_MANUAL_OP (TELEGR_NO, TIME_ID) VALUES (7, GETDATE())")
+        Dim backup As String = SqlStandInFixture.Quoted(Path.Combine(_Sql.Folder, "BDE.bak"))
+        Dim bde As String = SqlStandInFixture.Quoted(_Sql.ConnectionString("BDE"))
+        Assert.Equal(0, _Sql.RunTool("-backup", "-f=" & backup, "-sql=" & bde))
+        _Sql.Scalar("BDE", "DELETE FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")
+
+        Assert.Equal(0, _Sql.RunTool("-restore", "-f=" & backup, "-sql=" & bde))
+        Assert.Equal(1, CInt(_Sql.Scalar("BDE", "SELECT COUNT(*) FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")))
+    End Sub
+
+    <Fact>
+    Public Sub WindowShowsTheMetricsAndDeletesBatchesOlderThanTheAgeChosen()
+        _Sql.Scalar("BDE", "INSERT INTO BDE_CHARGE (PRID, TIME_ID) VALUES (1, DATEADD(day, -400, GETDATE()))")
+        _Sql.Scalar("BDE", "INSERT INTO BDE_CHARGE (PRID, TIME_ID) VALUES (2, DATEADD(day, -10, GETDATE()))")
+        Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", _Sql.Folder)
+        Environment.SetEnvironmentVariable("BX_DATA_PATH", Path.Combine(_Sql.Folder, "data"))
+        Using window As New Main()
+            window.Show()
+            Dim batches As Control = window.Controls.Find("TextBoxBatchCount", True).Single()
+            Assert.Equal("2", WaitFor(Function() batches.Text, "2"))
+            Dim administration As Control = batches.Parent.Parent
+            Assert.Equal("1.0.0.0", administration.Controls.Find("TextBoxBDEVersion", True).Single().Text)
+
+            ' The age dialog opens modally: a timer answers it with one year.
+            Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}
+            AddHandler answer.Tick,
+                Sub()
+                    For Each dialog In Application.OpenForms.OfType(Of DeleteOldBdeDataSelectionDialog)().ToList()
+                        answer.Stop()
+                        dialog.SelectedAge = TimeSpan.FromDays(365)
+                        dialog.DialogResult = DialogResult.OK
+                    Next
+                End Sub
+            answer.Start()
+            DirectCast(administration.Controls.Find("ButtonRemoveBatches", True).Single(), Button).PerformClick()
+
+            Assert.Equal("1", WaitFor(Function() batches.Text, "1"))
+            Assert.Equal(2, CInt(_Sql.Scalar("BDE", "SELECT PRID FROM BDE_CHARGE")))
+        End Using
+    End Sub
+
+    Private Shared Function WaitFor(value As Func(Of String), expected As String) As String
+        Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
+        While value() <> expected AndAlso DateTime.Now < deadline
+            Application.DoEvents()
+            Thread.Sleep(50)
+        End While
+        Return value()
+    End Function
+End Class

@@ -1,0 +1,141 @@
+Imports System.Drawing
+Imports System.Reflection
+Imports BatchXpert_Material_Management
+Imports SeldaRio.BatchXpert.User.Login
+
+''' <summary>
+''' The main window on the fixture's Material database: the tree, new, delete, drag and drop and the edit rights,
+''' clicked through the ribbon as a user would; dialogs are answered from the window's message loop.
+''' </summary>
+Public Class MaterialManagementTests
+    Implements IClassFixture(Of MaterialFixture), IDisposable
+
+    Private ReadOnly _Db As MaterialFixture
+    Private _Main As Main
+
+    Public Sub New(db As MaterialFixture)
+        _Db = db
+        _Main = Start()
+    End Sub
+
+    Private Shared Function Start() As Main
+        Dim form As New Main()
+        form.Show()
+        Application.DoEvents()
+        Return form
+    End Function
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        LoginManager.Instance.DoLogout()
+        _Main.Dispose()
+    End Sub
+
+    ''' <summary>a control or ribbon item that the window's designer declares</summary>
+    Private Function Item(Of T)(name As String) As T
+        Return CType(GetType(Main).GetProperty(name, BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(_Main), T)
+    End Function
+
+    Private ReadOnly Property Tree As TreeView
+        Get
+            Return Item(Of TreeView)("TreeView")
+        End Get
+    End Property
+
+    ''' <summary>the node with this text, expanding the tree on the way down</summary>
+    Private Shared Function FindNode(nodes As TreeNodeCollection, text As String) As TreeNode
+        For Each node As TreeNode In nodes
+            If node.Text = text Then Return node
+            node.Expand()
+            Dim inner = FindNode(node.Nodes, text)
+            If inner IsNot Nothing Then Return inner
+        Next
+        Return Nothing
+    End Function
+
+    Private Sub SelectNode(text As String)
+        Dim node = FindNode(Tree.Nodes, text)
+        Assert.NotNull(node)
+        Tree.SelectedNode = node
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>Runs the action on the first open form of type T when the message loop (also a modal one) idles.</summary>
+    Private Shared Sub Answer(Of T As Form)(action As Action(Of T))
+        Dim handler As EventHandler = Nothing
+        handler = Sub(s, e)
+                      Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                      If form Is Nothing OrElse Not form.Visible Then Return
+                      RemoveHandler Application.Idle, handler
+                      action(form)
+                  End Sub
+        AddHandler Application.Idle, handler
+    End Sub
+
+    <Fact>
+    Public Sub Tree_ShowsTheDatabaseRows()
+        For Each name In {"Pale malt", "Bittering hops", "Pilsner malt", "Magnum pellets", "Northern Maltings", "Hop Farm"}
+            Assert.True(FindNode(Tree.Nodes, name) IsNot Nothing, name)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub NewMaterial_IsSavedAndReadBackAfterRestart()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        SelectNode("Pale malt")
+        Answer(Of DetailViewDialog)(Sub(dlg)
+                                        Dim name = CType(dlg.Controls.Find("TextBoxText_0", True).Single(), TextBox)
+                                        name.Text = "Vienna malt"
+                                        name.DataBindings("Text").WriteValue()
+                                        CType(dlg.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
+                                    End Sub)
+        Item(Of RibbonButton)("RibbonButtonNew").PerformClick()
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+        _Main.Dispose()
+
+        _Main = Start()
+
+        Assert.NotNull(FindNode(Tree.Nodes, "Vienna malt"))
+    End Sub
+
+    <Fact>
+    Public Sub Delete_IsRefusedWhileChildRowsExist()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        SelectNode("Pale malt")
+        Dim refused As Boolean = False
+        Answer(Of SeldaRio.Forms.ExceptionDialog)(Sub(dlg)
+                                                     refused = True
+                                                     dlg.Close()
+                                                 End Sub)
+        Item(Of RibbonButton)("RibbonButtonDelete").PerformClick()
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+
+        Assert.True(refused)
+        Assert.Equal(1, CInt(_Db.Scalar("SELECT COUNT(*) FROM M_MATERIAL_TYPE WHERE NO = 10")))
+    End Sub
+
+    <Fact>
+    Public Sub Drop_MovesAMaterialToAnotherType()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        Dim source = CType(FindNode(Tree.Nodes, "Magnum pellets"), TreeViewItemBase)
+        Dim target = FindNode(Tree.Nodes, "Pale malt")
+        GetType(Main).GetField("_DragViewModel", BindingFlags.Instance Or BindingFlags.NonPublic).SetValue(_Main, source.ViewModel)
+        Answer(Of MaterialDropOperationDialog)(Sub(dlg) CType(dlg.Controls.Find("ButtonMove", True).Single(), Button).PerformClick())
+        Dim at As Point = Tree.PointToScreen(New Point(target.Bounds.X + 5, target.Bounds.Y + target.Bounds.Height \ 2))
+        GetType(Control).GetMethod("OnDragDrop", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(Tree,
+            {New DragEventArgs(New DataObject(), 0, at.X, at.Y, DragDropEffects.All, DragDropEffects.Copy)})
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+
+        Assert.Equal(10, CInt(_Db.Scalar("SELECT M_MATERIAL_TYPE_NO FROM M_MATERIAL WHERE NO = 101")))
+    End Sub
+
+    <Fact>
+    Public Sub UserWithoutEditRight_CannotEdit()
+        Assert.False(LoginManager.Instance.Login("viewer", "wrong"))
+        Assert.True(LoginManager.Instance.Login("viewer", "viewer-pw"))
+        SelectNode("Pilsner malt")
+
+        Dim name = CType(_Main.Controls.Find("TextBoxText_0", True).Single(), TextBox)
+        Assert.True(name.ReadOnly)
+        Assert.False(Item(Of RibbonButton)("RibbonButtonNew").Enabled)
+    End Sub
+End Class

@@ -1,0 +1,66 @@
+Imports System.IO
+
+''' <summary>
+''' One test a job of the sync service, with node A in this process and nodes B (same project) and C (another
+''' project) as programs; see SyncFixture.
+''' </summary>
+Public Class SyncServiceTests
+    Implements IClassFixture(Of SyncFixture)
+
+    Private ReadOnly F As SyncFixture
+
+    Public Sub New(fixture As SyncFixture)
+        F = fixture
+    End Sub
+
+    <Fact>
+    Public Sub NodesOfOneProjectConnectEachOther()
+        ' A connects to B from BC_STATIONS, and B to A (A lists B's session among its clients).
+        Assert.True(SyncFixture.WaitFor(Function() F.Service.Servers.Any(Function(s) s.Settings.EndpointAddress = F.B.Uri AndAlso s.State = ServiceModel.CommunicationState.Opened) AndAlso
+                                                 F.Service.Clients.Count > 0, 45), "A and B did not connect")
+        Assert.Equal("P-1", F.Service.Servers.First(Function(s) s.Settings.EndpointAddress = F.B.Uri).SyncServer.GetProjectID())
+    End Sub
+
+    <Fact>
+    Public Sub PeerOfAnotherProjectIsRejected()
+        Assert.True(SyncFixture.WaitFor(Function() F.Messages.Any(Function(m) m.Contains("different Project ID") AndAlso m.Contains(F.C.Uri)), 45), "C was not rejected")
+        Assert.DoesNotContain(F.Service.Servers, Function(s) s.Settings.EndpointAddress = F.C.Uri)
+    End Sub
+
+    <Fact>
+    Public Sub RowAddedOnOneNodeReachesTheOtherThroughTheDatabaseSync()
+        ' B's BatchConfig is the newest: A fetches B's backup through B's file transfer service and restores it.
+        Assert.True(SyncFixture.WaitFor(Function() "Hectolitre".Equals(SyncFixture.Scalar(F.A, "SELECT [TEXT_1] FROM [BC_ENG_UNITS] WHERE [TEXT_0] = 'hl'")), 110), "the row did not reach A")
+        Assert.Equal("BatchConfig", F.Service.DatabaseSyncStatistics.LastSyncDatabase)
+    End Sub
+
+    <Fact>
+    Public Sub ReportOfOneNodeReachesTheOther()
+        Dim report As String = Path.Combine(F.A.Reports, "Batch 4711.txt")
+        System.Threading.Tasks.Task.Delay(160000).ContinueWith(Sub() File.WriteAllLines("/tmp/syncmsgs.txt", F.Messages.ToArray())) 'DEBUGTMP
+        Assert.True(SyncFixture.WaitFor(Function() File.Exists(report) AndAlso File.ReadAllText(report) = "Batch 4711 report", 75), "the report did not reach A")
+        ' The copy takes the peer's write time, so that the next round finds it up to date.
+        Assert.InRange((File.GetLastWriteTimeUtc(report) - File.GetLastWriteTimeUtc(Path.Combine(F.B.Reports, "Batch 4711.txt"))).Duration(), TimeSpan.Zero, TimeSpan.FromMilliseconds(1))
+    End Sub
+
+    <Fact>
+    Public Sub FileTransferRefusesFilesOutsideItsFolder()
+        ' A serves its sync folder only; the refusal reaches the client as a fault (not as a hang or an unreadable answer).
+        Dim channel As New BatchXpert_SyncService.FileTransferChannel
+        Dim service = channel.Connect("127.0.0.1", F.A.FileTransferPort)
+        Dim fault = Assert.Throws(Of ServiceModel.FaultException(Of ServiceModel.ExceptionDetail))(Function() service.BeginFileDownload(Path.Combine("..", "..", "Installation", "BatchXpert.config")))
+        Assert.Contains("outside of the public directory", fault.Message)
+        channel.Disconnect()
+    End Sub
+
+    <Fact>
+    Public Sub SecondStartWithShutdownEndsTheRunningNode()
+        ' A node of its own (on C's SQL Server stand-in), ended the way the launcher ends it.
+        Dim d As SyncFixture.Node = F.NewNode("D", "P-2", F.C.SqlPort)
+        Dim node = F.StartNode(d)
+        Assert.False(node.WaitForExit(8000), "the node did not run")
+        Dim second = F.StartNode(d, "-shutdown")
+        Assert.True(second.WaitForExit(20000), "the second start did not hand over")
+        Assert.True(node.WaitForExit(20000), "the running node did not end")
+    End Sub
+End Class
