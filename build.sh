@@ -1,14 +1,14 @@
 #!/usr/bin/env bash
-# Installs what is missing (Mono, Xvfb), builds every project of BatchXpert.sln into bin/ and runs every test
+# Installs what is missing (Mono, Xvfb, gcc), builds every project of BatchXpert.sln into bin/ and runs every test
 # project under tests/ with xunit's console runner under Mono. Ends on the line "N passed, N failed".
 set -u
 cd "$(dirname "$0")"
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null; then
-  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb >/dev/null || exit 1
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v gcc >/dev/null; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb gcc >/dev/null || exit 1
 fi
 export MONO_IOMAP=all
 dotnet build BatchXpert.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
-runner=$(ls ~/.nuget/packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe | tail -n 1)
+runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0; status=0
 for dll in tests/*/bin/*.Tests.dll; do
   [ -e "$dll" ] || continue
