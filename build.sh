@@ -10,6 +10,8 @@ export MONO_IOMAP=all
 dotnet build BatchXpert.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }
 runner="${NUGET_PACKAGES:-$HOME/.nuget/packages}/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
 passed=0; failed=0; status=0
+# the tests start from an empty user data folder, as on a new machine
+export XDG_DATA_HOME="$(mktemp -d)"
 for dll in tests/*/bin/*.Tests.dll; do
   [ -e "$dll" ] || continue
   log=$(mktemp)

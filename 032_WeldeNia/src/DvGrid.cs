@@ -89,7 +89,7 @@ namespace WeldeNia
     {
         protected override string TableName { get { return "BC_STATIONS"; } }
         protected override string Filter { get { return null; } }
-        protected override void OnNewRow(DataRow row) { row["NO"] = ConfigDataSetHelper.GetNextNumber(row.Table, "NO"); }
+        protected override void OnNewRow(DataRow row) { row["ID"] = ConfigDataSetHelper.GetNextNumber(row.Table, "ID"); }
     }
 
     /// <summary>The project information entries (PROJECT_INFORMATION).</summary>
@@ -97,7 +97,8 @@ namespace WeldeNia
     {
         protected override string TableName { get { return "PROJECT_INFORMATION"; } }
         protected override string Filter { get { return null; } }
-        protected override void OnNewRow(DataRow row) { row["ID"] = ConfigDataSetHelper.GetNextNumber(row.Table, "ID"); }
+        // the KEY is the user's to enter
+        protected override void OnNewRow(DataRow row) { }
     }
 
     /// <summary>The enumerations (BC_ENUMS).</summary>

@@ -1,8 +1,4 @@
-Imports System.Data.SqlClient
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text.RegularExpressions
-Imports System.Threading
+Imports TestSupport
 
 ''' <summary>
 ''' Starts the SQL Server stand-in (bin/SqlServerStandIn.exe) on a free loopback port, creates BatchConfig and BDE with
@@ -13,36 +9,14 @@ Imports System.Threading
 ''' it; BX_DATA_PATH (where the trend groups are kept) is a folder of its own too.
 ''' </summary>
 Public Class TrendFixture
-    Implements IDisposable
+    Inherits SqlStandIn
 
-    Private ReadOnly _Server As Process
-    Public ReadOnly Property Root As String
-    Public ReadOnly Property Port As Integer
-    Public ReadOnly Property Folder As String = Path.Combine(Path.GetTempPath(), "bx-trend-" & Guid.NewGuid().ToString("N"))
     Public ReadOnly Property Values As Double() = {64.5, 66.0, 65.2}
 
     Public Sub New()
-        Root = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(Root, "BatchXpert.sln"))
-            Root = Path.GetDirectoryName(Root.TrimEnd(Path.DirectorySeparatorChar))
-        End While
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-
-        For Each subFolder In {"sql", "install", "data"}
-            Directory.CreateDirectory(Path.Combine(Folder, subFolder))
-        Next
-        _Server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}""", Path.Combine(Root, "bin", "SqlServerStandIn.exe"), Port, Path.Combine(Folder, "sql"))) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        _Server.BeginOutputReadLine()
-        _Server.BeginErrorReadLine()
+        MyBase.New(Path.Combine(Path.GetTempPath(), "bx-trend-" & Guid.NewGuid().ToString("N")), "sql")
         Try
-            WaitForServer()
-            For Each catalog In {"BatchConfig", "BDE"}
-                RunScript(Path.Combine(Root, "005_SeldaRioBatchXpert", "src", "DataBase", "Sql", catalog & ".sql"))
-            Next
+            CreateDatabases("BatchConfig", "BDE")
             FillBatchConfig()
             For i = 0 To 2
                 Execute("BDE", "EXEC BDE_RecordBatchEvent @PLCNo = 1, @TelegramNo = @tel, @TimeId = @t, @UnitNo = 3, @PrId = @prid, @Charge = @charge, @ProgNo = 7, " &
@@ -50,31 +24,13 @@ Public Class TrendFixture
                     "@tel", 10 + i, "@t", Date.Now.Date.AddDays(i - 3).AddHours(9), "@prid", 101 + i, "@charge", 4711 + i,
                     "@values", "65;" & Values(i).ToString(Globalization.CultureInfo.InvariantCulture))
             Next
-            File.WriteAllText(Path.Combine(Folder, "install", "BatchXpert.config"),
-                "<?xml version=""1.0"" encoding=""utf-8""?><configuration><applicationSettings><BatchXpert>" &
-                "<setting name=""BDEConnectionString""><value>" & ConnectionString("BDE") & "</value></setting>" &
-                "<setting name=""BatchConfigConnectionString""><value>" & ConnectionString("BatchConfig") & "</value></setting>" &
-                "</BatchXpert></applicationSettings></configuration>")
-            System.Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", Path.Combine(Folder, "install"))
+            WriteBatchXpertConfig(Path.Combine(Folder, "install"), "BDE", "BatchConfig")
+            Directory.CreateDirectory(Path.Combine(Folder, "data"))
             System.Environment.SetEnvironmentVariable("BX_DATA_PATH", Path.Combine(Folder, "data"))
         Catch
             Dispose()
             Throw
         End Try
-    End Sub
-
-    Public Function ConnectionString(catalog As String) As String
-        Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=StandIn1;Pooling=false", Port, catalog)
-    End Function
-
-    Public Sub Execute(catalog As String, sql As String, ParamArray parameters As Object())
-        Using con As New SqlConnection(ConnectionString(catalog)), cmd As New SqlCommand(sql, con)
-            For i = 0 To parameters.Length - 1 Step 2
-                cmd.Parameters.AddWithValue(CStr(parameters(i)), parameters(i + 1))
-            Next
-            con.Open()
-            cmd.ExecuteNonQuery()
-        End Using
     End Sub
 
     Private Sub FillBatchConfig()
@@ -99,44 +55,5 @@ Public Class TrendFixture
             "INSERT INTO BC_STEP_SETPOINTS (ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL) VALUES (1, 1000, 100, 65)"}
             Execute("BatchConfig", statement)
         Next
-    End Sub
-
-    Private Sub RunScript(scriptPath As String)
-        Using con As New SqlConnection(ConnectionString("master"))
-            con.Open()
-            For Each batch In Regex.Split(File.ReadAllText(scriptPath), "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
-                If batch.Trim().Length > 0 Then
-                    Using cmd As New SqlCommand(batch, con)
-                        cmd.ExecuteNonQuery()
-                    End Using
-                End If
-            Next
-        End Using
-    End Sub
-
-    Private Sub WaitForServer()
-        For i = 1 To 100
-            Try
-                Using client As New TcpClient()
-                    client.Connect(IPAddress.Loopback, Port)
-                    Return
-                End Using
-            Catch ex As SocketException
-                Thread.Sleep(100)
-            End Try
-        Next
-        Throw New InvalidOperationException("the SQL Server stand-in did not start")
-    End Sub
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            If Not _Server.HasExited Then _Server.Kill()
-            _Server.WaitForExit(5000)
-        Finally
-            Try
-                Directory.Delete(Folder, True)
-            Catch ex As IOException
-            End Try
-        End Try
     End Sub
 End Class

@@ -1,39 +1,22 @@
-Imports System.Data.SqlClient
 Imports System.Diagnostics
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
+Imports TestSupport
 
 ''' <summary>Starts the SQL Server stand-in (SqlServerStandIn.exe) on a free loopback port with an empty data folder, stops it after.</summary>
 Public Class SqlStandInFixture
-    Implements IDisposable
-
-    Private ReadOnly _Process As Process
-    Public ReadOnly Property Folder As String = Path.Combine(Path.GetTempPath(), "DBAdministrationTool.Tests." & Guid.NewGuid().ToString("N"))
-    Public ReadOnly Property Port As Integer
+    Inherits SqlStandIn
 
     Public Sub New()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
-        Directory.CreateDirectory(Folder)
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServerStandIn.exe")
-        Dim arguments As String = Port & " """ & Path.Combine(Folder, "sql") & """"
-        Dim mono As Boolean = Type.GetType("Mono.Runtime") IsNot Nothing
-        _Process = Process.Start(New ProcessStartInfo(If(mono, "mono", exe), If(mono, """" & exe & """ " & arguments, arguments)) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True})
-        ' The stand-in writes one line once it listens.
-        _Process.StandardOutput.ReadLine()
+        MyBase.New(Path.Combine(Path.GetTempPath(), "DBAdministrationTool.Tests." & Guid.NewGuid().ToString("N")), "sql")
     End Sub
 
     ''' <summary>A connection string without blanks: the tool's command-line parser takes a quoted value only where the shell leaves the quotes.</summary>
-    Public Function ConnectionString(database As String) As String
+    Public Overrides Function ConnectionString(database As String) As String
         Return String.Format("Server=127.0.0.1,{0};Database={1};UID=sa;PWD=sa;Pooling=false", Port, database)
     End Function
 
     ''' <summary>Writes a BatchXpert.config into the folder that points the suite's connections at the stand-in; its path.</summary>
-    Public Function WriteBatchXpertConfig(folder As String) As String
+    Public Overloads Function WriteBatchXpertConfig(folder As String) As String
         Dim config As String = Path.Combine(folder, "BatchXpert.config")
         File.WriteAllText(config, "<configuration><applicationSettings><BatchXpert>" &
             "<setting name=""BDEConnectionString""><value>" & ConnectionString("BDE") & "</value></setting>" &
@@ -41,13 +24,6 @@ Public Class SqlStandInFixture
             "<setting name=""MaterialConnectionString""><value>" & ConnectionString("Material") & "</value></setting>" &
             "</BatchXpert></applicationSettings></configuration>")
         Return config
-    End Function
-
-    Public Function Scalar(database As String, sql As String) As Object
-        Using connection As New SqlConnection(ConnectionString(database))
-            connection.Open()
-            Return New SqlCommand(sql, connection).ExecuteScalar()
-        End Using
     End Function
 
     ''' <summary>A value for the tool's command line, in quotes that reach it (paths here hold no blanks).</summary>
@@ -69,10 +45,4 @@ Public Class SqlStandInFixture
             Return If(tool.ExitCode = 255, -1, tool.ExitCode)
         End Using
     End Function
-
-    Public Overridable Sub Dispose() Implements IDisposable.Dispose
-        If Not _Process.HasExited Then _Process.Kill()
-        _Process.WaitForExit()
-        Directory.Delete(Folder, True)
-    End Sub
 End Class

@@ -1,8 +1,7 @@
 Imports System.Data.SqlClient
 Imports System.Diagnostics
 Imports System.IO
-Imports System.Net
-Imports System.Net.Sockets
+Imports TestSupport
 Imports SeldaRio.BatchXpert.Configuration
 
 ''' <summary>
@@ -12,25 +11,14 @@ Imports SeldaRio.BatchXpert.Configuration
 ''' Material is not made.
 ''' </summary>
 Public Class ProjectFixture
-    Implements IDisposable
+    Inherits SqlStandIn
 
-    Private ReadOnly _Server As Process
-    Public ReadOnly Property Folder As String = Path.Combine(Path.GetTempPath(), "ProjectAdministrationTool.Tests." & Guid.NewGuid().ToString("N"))
-    Public ReadOnly Property Port As Integer
     Public ReadOnly Property Installation As String = Path.Combine(Folder, "install")
     Public ReadOnly Property Project As String = Path.Combine(Folder, "project")
 
     Public Sub New()
-        Dim listener As New TcpListener(IPAddress.Loopback, 0)
-        listener.Start()
-        Port = CType(listener.LocalEndpoint, IPEndPoint).Port
-        listener.Stop()
+        MyBase.New(Path.Combine(Path.GetTempPath(), "ProjectAdministrationTool.Tests." & Guid.NewGuid().ToString("N")), "sql")
         Directory.CreateDirectory(Installation)
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServerStandIn.exe")
-        _Server = Process.Start(New ProcessStartInfo("mono", """" & exe & """ " & Port & " """ & Path.Combine(Folder, "sql") & """") With {
-            .UseShellExecute = False, .RedirectStandardOutput = True})
-        ' The stand-in writes one line once it listens.
-        _Server.StandardOutput.ReadLine()
 
         Directory.CreateDirectory(Path.Combine(Project, "Recipes"))
         File.WriteAllText(Path.Combine(Project, "Recipes", "Mix.txt"), "mix 10 min")
@@ -56,11 +44,11 @@ Public Class ProjectFixture
         Next
     End Sub
 
-    Public Function ConnectionString(database As String) As String
+    Public Overrides Function ConnectionString(database As String) As String
         Return String.Format("Server=127.0.0.1,{0};Database={1};UID=sa;PWD=sa;Pooling=false", Port, database)
     End Function
 
-    Public Function Execute(database As String, sql As String, ParamArray parameters As Object()) As Object
+    Public Shadows Function Execute(database As String, sql As String, ParamArray parameters As Object()) As Object
         Using connection As New SqlConnection(ConnectionString(database))
             connection.Open()
             Dim command As New SqlCommand(sql, connection)
@@ -82,12 +70,6 @@ Public Class ProjectFixture
             Return If(tool.ExitCode = 255, -1, tool.ExitCode)
         End Using
     End Function
-
-    Public Sub Dispose() Implements IDisposable.Dispose
-        If Not _Server.HasExited Then _Server.Kill()
-        _Server.WaitForExit()
-        Directory.Delete(Folder, True)
-    End Sub
 End Class
 
 <CollectionDefinition("Project")>

@@ -72,6 +72,11 @@ Public NotInheritable Class SyncFixture
             Execute(B, "INSERT INTO [BC_ENG_UNITS] ([TEXT_0], [TEXT_1]) VALUES (@Unit, @Text)", "@Unit", "hl", "@Text", "Hectolitre")
             File.WriteAllText(Path.Combine(B.Reports, "Batch 4711.txt"), "Batch 4711 report")
 
+            ' B and C first, so that A finds them at its first look (else at the next, 20 s later).
+            B.Process = StartNode(B)
+            C.Process = StartNode(C)
+            WaitFor(Function() B.Output.Contains("Sync Service Started") AndAlso C.Output.Contains("Sync Service Started"), 30)
+
             ' Node A: this process, set up like a program start of its own.
             Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", Path.Combine(A.Folder, "Installation"))
             Environment.SetEnvironmentVariable("BX_DATA_PATH", Path.Combine(A.Folder, "Data"))
@@ -84,8 +89,6 @@ Public NotInheritable Class SyncFixture
                 CType(GetType(SyncService).GetField(manager, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(_Service), DatabaseSyncManager).ActualizationIntervall = TimeSpan.FromSeconds(10)
             Next
             _Service.Start()
-            B.Process = StartNode(B)
-            C.Process = StartNode(C)
         Catch
             Dispose()
             Throw

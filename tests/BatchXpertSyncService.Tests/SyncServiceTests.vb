@@ -37,7 +37,6 @@ Public Class SyncServiceTests
     <Fact>
     Public Sub ReportOfOneNodeReachesTheOther()
         Dim report As String = Path.Combine(F.A.Reports, "Batch 4711.txt")
-        System.Threading.Tasks.Task.Delay(160000).ContinueWith(Sub() File.WriteAllLines("/tmp/syncmsgs.txt", F.Messages.ToArray())) 'DEBUGTMP
         Assert.True(SyncFixture.WaitFor(Function() File.Exists(report) AndAlso File.ReadAllText(report) = "Batch 4711 report", 75), "the report did not reach A")
         ' The copy takes the peer's write time, so that the next round finds it up to date.
         Assert.InRange((File.GetLastWriteTimeUtc(report) - File.GetLastWriteTimeUtc(Path.Combine(F.B.Reports, "Batch 4711.txt"))).Duration(), TimeSpan.Zero, TimeSpan.FromMilliseconds(1))

@@ -1,7 +1,4 @@
-Imports System.Data.SqlClient
-Imports System.Net
-Imports System.Net.Sockets
-Imports System.Text.RegularExpressions
+Imports TestSupport
 Imports SeldaRio.BatchXpert.DataBase
 Imports SeldaRio.BatchXpert.DataBase.BatchConfiguration
 Imports SeldaRio.BatchXpert.Reporting.Core.Rtf
@@ -15,33 +12,11 @@ Imports SeldaRio.BatchXpert.Reporting.RecipeReport
 Public Class BatchConfigServerFixture
     Implements IDisposable
 
-    Private ReadOnly _Server As Process
-    Private ReadOnly _DataFolder As String = Path.Combine(Path.GetTempPath(), "bx-reporting-sql-" & Guid.NewGuid().ToString("N"))
-    Public ReadOnly Property Port As Integer
+    Private ReadOnly _Server As New SqlStandIn(Path.Combine(Path.GetTempPath(), "bx-reporting-sql-" & Guid.NewGuid().ToString("N")))
 
     Public Sub New()
-        Dim root = AppDomain.CurrentDomain.BaseDirectory
-        While Not File.Exists(Path.Combine(root, "BatchXpert.sln"))
-            root = Path.GetDirectoryName(root.TrimEnd(Path.DirectorySeparatorChar))
-        End While
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Port = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Directory.CreateDirectory(_DataFolder)
-        _Server = Process.Start(New ProcessStartInfo("mono", String.Format("""{0}"" {1} ""{2}""", Path.Combine(root, "bin", "SqlServerStandIn.exe"), Port, _DataFolder)) With {
-            .UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
-        _Server.BeginOutputReadLine()
-        _Server.BeginErrorReadLine()
         Try
-            WaitForServer()
-            Using con As New SqlConnection(ConnectionString("master"))
-                con.Open()
-                Dim script = File.ReadAllText(Path.Combine(root, "005_SeldaRioBatchXpert", "src", "DataBase", "Sql", "BatchConfig.sql"))
-                For Each batch In Regex.Split(script, "^\s*GO\s*$", RegexOptions.Multiline Or RegexOptions.IgnoreCase)
-                    If batch.Trim.Length > 0 Then Call New SqlCommand(batch, con).ExecuteNonQuery()
-                Next
-            End Using
+            _Server.CreateDatabases("BatchConfig")
         Catch
             Dispose()
             Throw
@@ -49,46 +24,18 @@ Public Class BatchConfigServerFixture
     End Sub
 
     Public Function ConnectionString(catalog As String) As String
-        Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=StandIn1;Pooling=false", Port, catalog)
+        Return _Server.ConnectionString(catalog)
     End Function
 
     ''' <summary>
     ''' Runs SQL on BatchConfig; the values are its parameters @p0, @p1, ...
     ''' </summary>
     Public Sub Execute(sql As String, ParamArray values() As Object)
-        Using con As New SqlConnection(ConnectionString("BatchConfig")), cmd As New SqlCommand(sql, con)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            con.Open()
-            cmd.ExecuteNonQuery()
-        End Using
-    End Sub
-
-    Private Sub WaitForServer()
-        For i = 1 To 100
-            Try
-                Using client As New TcpClient()
-                    client.Connect(IPAddress.Loopback, Port)
-                    Return
-                End Using
-            Catch ex As SocketException
-                System.Threading.Thread.Sleep(100)
-            End Try
-        Next
-        Throw New InvalidOperationException("the SQL Server stand-in did not start")
+        _Server.Scalar("BatchConfig", sql, values)
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose
-        Try
-            If Not _Server.HasExited Then _Server.Kill()
-            _Server.WaitForExit(5000)
-        Finally
-            Try
-                Directory.Delete(_DataFolder, True)
-            Catch ex As IOException
-            End Try
-        End Try
+        _Server.Dispose()
     End Sub
 End Class
 

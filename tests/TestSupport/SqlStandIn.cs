@@ -12,26 +12,27 @@ namespace TestSupport
     /// <summary>
     /// The SQL Server stand-in (bin/SqlServerStandIn.exe) started on a free loopback port with a data folder of its own;
     /// runs the schema scripts shipped in 005 DataBase/Sql and SQL for the fixtures, and stops it (deleting the folder)
-    /// when disposed.
+    /// when disposed. A fixture derives from it (or holds one) and adds only its own data.
     /// </summary>
     public class SqlStandIn : IDisposable
     {
         private readonly Process _server;
-        private readonly string _removeFolder;
 
         /// <summary>The folder that holds BatchXpert.sln.</summary>
         public string Root => _root;
         private static readonly string _root = FindRoot();
 
         public int Port { get; }
+        /// <summary>The fixture's own folder (deleted when disposed) and the stand-in's data folder in it.</summary>
+        public string Folder { get; }
         public string DataFolder { get; }
 
-        /// <summary>Starts the stand-in on the data folder (a new temporary one when null) and waits until it listens;
-        /// when disposed it deletes removeFolder (the data folder when null).</summary>
-        public SqlStandIn(string dataFolder = null, string removeFolder = null)
+        /// <summary>Starts the stand-in on the folder (a new temporary one when null), or on a sub-folder of it, and
+        /// waits until it listens.</summary>
+        public SqlStandIn(string folder = null, string dataSubFolder = null)
         {
-            DataFolder = dataFolder ?? Path.Combine(Path.GetTempPath(), "bx-sql-" + Guid.NewGuid().ToString("N"));
-            _removeFolder = removeFolder ?? DataFolder;
+            Folder = folder ?? Path.Combine(Path.GetTempPath(), "bx-sql-" + Guid.NewGuid().ToString("N"));
+            DataFolder = dataSubFolder == null ? Folder : Path.Combine(Folder, dataSubFolder);
             Directory.CreateDirectory(DataFolder);
 
             var probe = new TcpListener(IPAddress.Loopback, 0);
@@ -88,7 +89,7 @@ namespace TestSupport
             }
         }
 
-        public string ConnectionString(string catalog)
+        public virtual string ConnectionString(string catalog)
         {
             return string.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=StandIn1;Pooling=false", Port, catalog);
         }
@@ -173,7 +174,7 @@ namespace TestSupport
             }
             finally
             {
-                try { Directory.Delete(_removeFolder, true); } catch (IOException) { }
+                try { Directory.Delete(Folder, true); } catch (IOException) { }
             }
         }
     }

@@ -1,11 +1,7 @@
 using System;
 using System.Collections.Generic;
-using System.Data.SqlClient;
-using System.Diagnostics;
 using System.IO;
-using System.Net;
-using System.Net.Sockets;
-using System.Text.RegularExpressions;
+using TestSupport;
 
 namespace WeldeNia.Tests
 {
@@ -16,25 +12,15 @@ namespace WeldeNia.Tests
     /// </summary>
     public sealed class BatchConfigFixture : IDisposable
     {
-        private readonly Process _Process;
-        private readonly string _Folder = Path.Combine(Path.GetTempPath(), "WeldeNia.Tests." + Guid.NewGuid().ToString("N"));
-        public readonly int Port;
+        private readonly SqlStandIn _Server = new SqlStandIn(Path.Combine(Path.GetTempPath(), "WeldeNia.Tests." + Guid.NewGuid().ToString("N")), "sql");
 
         public BatchConfigFixture()
         {
-            var listener = new TcpListener(IPAddress.Loopback, 0);
-            listener.Start();
-            Port = ((IPEndPoint)listener.LocalEndpoint).Port;
-            listener.Stop();
-            Directory.CreateDirectory(_Folder);
-            string exe = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SqlServerStandIn.exe");
-            string arguments = Port + " \"" + Path.Combine(_Folder, "sql") + "\"";
-            bool mono = Type.GetType("Mono.Runtime") != null;
-            _Process = Process.Start(new ProcessStartInfo(mono ? "mono" : exe, mono ? "\"" + exe + "\" " + arguments : arguments) { UseShellExecute = false, RedirectStandardOutput = true });
-            _Process.StandardOutput.ReadLine();
             try
             {
-                CreateDatabase();
+                _Server.CreateDatabases("BatchConfig", "Material");
+                Fill();
+                _Server.WriteBatchXpertConfig(_Server.Folder, "BatchConfig", "Material");
             }
             catch
             {
@@ -43,52 +29,14 @@ namespace WeldeNia.Tests
             }
         }
 
-        private void CreateDatabase()
-        {
-            RunScript("BatchConfig");
-            RunScript("Material");
-            Fill();
-
-            File.WriteAllText(Path.Combine(_Folder, "BatchXpert.config"),
-                "<configuration><applicationSettings><BatchXpert><setting name=\"BatchConfigConnectionString\"><value>" + ConnectionString("BatchConfig") +
-                "</value></setting><setting name=\"MaterialConnectionString\"><value>" + ConnectionString("Material") +
-                "</value></setting></BatchXpert></applicationSettings></configuration>");
-            Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", _Folder);
-        }
-
-        /// <summary>Runs the shipped schema script of the database (batches separated by GO).</summary>
-        private void RunScript(string database)
-        {
-            string script = File.ReadAllText(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, database + ".sql"));
-            foreach (string batch in Regex.Split(script, @"^\s*GO\s*$", RegexOptions.Multiline))
-                if (batch.Trim().Length > 0) Execute(batch.Contains("CREATE DATABASE") ? "master" : database, batch);
-        }
-
-        public string ConnectionString(string database)
-        {
-            return string.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=sa", Port, database);
-        }
-
         public void Execute(string database, string sql, params object[] values)
         {
-            using (var connection = new SqlConnection(ConnectionString(database)))
-            {
-                connection.Open();
-                var command = new SqlCommand(sql, connection);
-                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i] ?? DBNull.Value);
-                command.ExecuteNonQuery();
-            }
+            _Server.Scalar(database, sql, values);
         }
 
         public object Scalar(string sql, params object[] values)
         {
-            using (var connection = new SqlConnection(ConnectionString("BatchConfig")))
-            {
-                connection.Open();
-                var command = new SqlCommand(sql, connection);
-                for (int i = 0; i < values.Length; i++) command.Parameters.AddWithValue("@p" + i, values[i]);
-                return command.ExecuteScalar();
-            }
+            return _Server.Scalar("BatchConfig", sql, values);
         }
 
         public void Insert(string table, params object[] values)
@@ -128,9 +76,7 @@ namespace WeldeNia.Tests
 
         public void Dispose()
         {
-            if (!_Process.HasExited) _Process.Kill();
-            _Process.WaitForExit();
-            try { Directory.Delete(_Folder, true); } catch (IOException) { }
+            _Server.Dispose();
         }
     }
 }

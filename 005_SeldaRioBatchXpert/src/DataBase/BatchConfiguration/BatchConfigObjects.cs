@@ -220,6 +220,12 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
             get { return _Data.BC_AREA_NO; }
         }
 
+        /// <summary>The recipes of this class.</summary>
+        public List<Recipe> GetRecipes()
+        {
+            return new RecipeReader(BatchConfig).GetRecipesOfClass(this);
+        }
+
         /// <summary>
         /// The units of this class, read on first use.
         /// </summary>
@@ -533,6 +539,11 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
             get { return _Data.NO; }
         }
 
+        public string Text
+        {
+            get { return Name; }
+        }
+
         public List<EnumerationValue> EnumerationValues
         {
             get
@@ -572,6 +583,17 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
         public int EnumNo
         {
             get { return _Data.BC_ENUM_NO; }
+        }
+
+        /// <summary>The value that stands for this entry: its number.</summary>
+        public int Value
+        {
+            get { return No; }
+        }
+
+        public string Text
+        {
+            get { return Name; }
         }
 
         internal EnumerationValue(BatchConfigDataSet.BC_ENUM_VALSRow Data, BatchConfig BatchConfig) : base(Data, BatchConfig, null)
