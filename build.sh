@@ -16,7 +16,10 @@ for dll in tests/*/bin/*.Tests.dll; do
   [ -e "$dll" ] || continue
   log=$(mktemp)
   # to a file, not a pipe: a server that a test leaves behind must not hold the run open
-  timeout -k 10 600 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none >"$log" 2>&1 </dev/null; rc=$?
+  for try in 1 2; do  # a second try only where the virtual display could not be opened
+    timeout -k 10 600 xvfb-run -a mono "$runner" "$dll" -noshadow -parallel none >"$log" 2>&1 </dev/null; rc=$?
+    grep -q "Could not open display" "$log" || break
+  done
   grep -vE '^\s*$|^ALSA lib' "$log" | tail -n 40
   line=$(grep -E 'Total: [0-9]+' "$log" | tail -n 1); rm -f "$log"
   if [ -z "$line" ]; then failed=$((failed + 1)); status=1; continue; fi
