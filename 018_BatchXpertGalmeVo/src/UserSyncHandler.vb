@@ -1,4 +1,4 @@
-Imports System.IO
+﻿Imports System.IO
 Imports System.Data.SqlClient
 Imports SeldaRio.BatchXpert.Configuration
 Imports SeldaRio.Logging
@@ -15,8 +15,11 @@ Public Class UserSyncHandler
                                         Me.Log.Debug("User configuration Changed")
                                         ' Fires for any change to any file in the folder, on a
                                         ' thread-pool thread, so UsersUpdated handlers may run off
-                                        ' the UI thread.
-                                        UpdateUsers()
+                                        ' the UI thread. One sync at a time: a sync that read the
+                                        ' files before a later change must not finish after it.
+                                        SyncLock Me.Watcher
+                                            UpdateUsers()
+                                        End SyncLock
                                     End Sub
     End Sub
 
