@@ -2259,9 +2259,9 @@ namespace Velvibex.GaldaTia.Mds
 			}
 
 			// Save all additional archives that have been used so far in AdditionalArchiveRow
-			foreach (string key in varSelectionForm.dsForm.listBox.Items)
+			foreach (ArchiveOptions key in varSelectionForm.dsForm.listBox.Items)
 			{
-                config.AdditionalArchive.AddAdditionalArchiveRow(chartControlRow, key);
+                config.AdditionalArchive.AddAdditionalArchiveRow(chartControlRow, key.Uri);
 			}
 
             foreach (KeyValuePair<string, TimeSpan> kV in customTimeSpans)

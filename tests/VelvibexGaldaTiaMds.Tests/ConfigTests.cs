@@ -60,6 +60,32 @@ namespace VelvibexGaldaTiaMds.Tests
         }
 
         [Fact]
+        public void ChartSavesTheExtraArchiveItLoaded()
+        {
+            string extra = Path.Combine(runtime.Folder, "extra.gdf");
+            var mrs = new Mrs.MeasurementRecordingSystem(runtime.Folder, null, true);
+            var ring = mrs.CreateRingBuffer("Extra", "", extra, TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 10 * 19);
+            mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            ring.Open();
+            ring.Close();
+            var layout = new MdsConfigDb();
+            var row = layout.ChartControl.AddChartControlRow(Guid.NewGuid(), "Extra", 500, false, DateTime.Now.AddMinutes(-10), DateTime.Now, false, 150, true, false, AxesPosition.Left, true);
+            layout.AdditionalArchive.AddAdditionalArchiveRow(row, extra);
+            GaldaTiaInterface.CurrentInstance = runtime.Connect("MeasurementView");
+            try
+            {
+                using (var chart = new ChartControl(Path.Combine(runtime.Folder, "mds").Replace('/', '\\') + "\\"))
+                {
+                    chart.LoadConfig(layout, row.Guid, 1);
+                    var saved = new MdsConfigDb();
+                    chart.SaveConfig(saved);
+                    Assert.Equal(extra, saved.AdditionalArchive[0].Uri);
+                }
+            }
+            finally { GaldaTiaInterface.CurrentInstance.DisconnectFromGp(); }
+        }
+
+        [Fact]
         public void MeasurementViewOpensItsLayoutWithAChartOfTheArchive()
         {
             string meas = Path.Combine(runtime.Folder, "meas");
