@@ -70,7 +70,7 @@ namespace Velvibex.GaldaTia.Mds
             // Parent directory of mdsPath, keeping the trailing separator. The search starts at
             // Length - 2, so a trailing separator is skipped: "C:\a\b\mds\" and "C:\a\b\mds" both
             // give "C:\a\b\". With no separator the result is "".
-            mrsPath = mdsPath.Substring(0, mdsPath.LastIndexOf(Path.DirectorySeparatorChar, mdsPath.Length - 2) + 1);
+            mrsPath = mdsPath.Substring(0, mdsPath.LastIndexOfAny(new[] { '\\', '/' }, mdsPath.Length - 2) + 1);
 
             mrsConfigUri = Path.Combine(mrsPath, "mrsConfig.xml");
 
@@ -536,11 +536,11 @@ namespace Velvibex.GaldaTia.Mds
                 return;
             }
 
-            string arguments = string.Format("/N=\"{0}\" /T=\"Measurements\" /E /P=\"{1}\"", GaldaTiaInterface.CurrentInstance.ModuleName, mrsPath);
+            // Without the trailing separator, which would escape the closing quote.
+            string arguments = string.Format("/N=\"{0}\" /T=\"Measurements\" /E /P=\"{1}\"", GaldaTiaInterface.CurrentInstance.ModuleName, mrsPath.TrimEnd('\\', '/'));
 
-            // The tool is looked up next to the entry executable. The path is lowercased so the
-            // replace matches regardless of case.
-            string mrsDLocation = Assembly.GetEntryAssembly().Location.ToLower().Replace("gp10mdsr.exe", "gp10mrsd.exe");
+            // The tool is looked up next to the entry executable.
+            string mrsDLocation = Path.Combine(Path.GetDirectoryName(Assembly.GetEntryAssembly().Location), "gp10mrsd.exe");
 
             mrsDProcess = Process.Start(mrsDLocation, arguments);
             

@@ -60,6 +60,22 @@ namespace VelvibexGaldaTiaMds.Tests
         }
 
         [Fact]
+        public void ChannelSelectionReadsTheRecorderFolderAboveABackslashModulePath()
+        {
+            string rec = Path.Combine(runtime.Folder, "Rec");
+            Directory.CreateDirectory(rec);
+            var mrs = new Mrs.MeasurementRecordingSystem(rec, null, true);
+            var ring = mrs.CreateRingBuffer("Recorder", "", Path.Combine(rec, "rec.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 10 * 19);
+            mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            ring.Open();
+            ring.Close();
+            mrs.SaveCurrentConfig();
+
+            using (var form = new VarSelectionForm(Path.Combine(rec, "mds").Replace('/', '\\') + "\\"))
+                Assert.Equal("Recorder", form.treeView.Nodes.Cast<TreeNode>().Single().Text);
+        }
+
+        [Fact]
         public void ChartSavesTheExtraArchiveItLoaded()
         {
             string extra = Path.Combine(runtime.Folder, "extra.gdf");
