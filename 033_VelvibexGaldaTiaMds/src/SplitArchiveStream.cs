@@ -42,8 +42,7 @@ namespace Velvibex.GaldaTia.Mds {
 		private SplitArchiveStream() { }
 		
 		internal SplitArchiveStream(string archiveUri, short[] filter) : base(archiveUri, filter) {
-			// Lower case, because the file names are compared as lower-case strings throughout.
-			this.archiveUri = fs.Name.ToLower();
+			this.archiveUri = fs.Name;
 			SetStartEnd();
 		}
 		
@@ -324,11 +323,9 @@ namespace Velvibex.GaldaTia.Mds {
 			// base name.
 			string[] arch = Directory.GetFiles(Path.GetDirectoryName(archiveUri), Path.GetFileName(archiveUri).Replace(".gdf", "*.gdf"));
 			// Das Array so umsortieren, dass die neuesten Daten am Schluss kommen.
-			for (int i = 0; i < arch.Length; i++)
-				arch[i] = arch[i].ToLower();
 			Array.Sort(arch);
 			// Die aktive Datei am Schluss einreihen.
-			if (arch[0] == archiveUri) {
+			if (string.Equals(arch[0], archiveUri, StringComparison.OrdinalIgnoreCase)) {
 				for (int i = 0; i < arch.Length - 1; i++)
 					arch[i] = arch[i + 1];
 				arch[arch.Length - 1] = archiveUri;
@@ -380,9 +377,9 @@ namespace Velvibex.GaldaTia.Mds {
 		/// Moves to the next newer part that holds at least one record.
 		/// </summary>
 		bool ChangeToNextFile() {
-			string fileName = fs.Name.ToLower();
+			string fileName = fs.Name;
 			// Wenn die aktive Datei geöffnet ist.
-			if (fileName == archiveUri) {
+			if (string.Equals(fileName, archiveUri, StringComparison.OrdinalIgnoreCase)) {
 				// Nach einer neueren Datei nach dem aktuellen Datensatz suchen.
 				if (currentData != null && SeekFile(currentData.timeStamp.AddSeconds(1)))
 					return true;
@@ -391,7 +388,7 @@ namespace Velvibex.GaldaTia.Mds {
 			} else {
 				RefreshArchiveUris();
 				for (int i = 0; i < archiveUris.Length; i++) {
-					if (fileName == archiveUris[i]) {
+					if (string.Equals(fileName, archiveUris[i], StringComparison.OrdinalIgnoreCase)) {
 						// Die nächste Datei mit Daten öffnen.
 						for (int j = i + 1; j < archiveUris.Length; j++) {
 							try {

@@ -14,7 +14,7 @@ namespace VelvibexGaldaTiaMds.Tests
     /// </summary>
     public class ArchiveTests : IDisposable
     {
-        readonly string dir = Path.Combine(Path.GetTempPath(), "mdstest" + Guid.NewGuid().ToString("N"));
+        readonly string dir = Path.Combine(Path.GetTempPath(), "MdsTest" + Guid.NewGuid().ToString("N"));
 
         public ArchiveTests() { Directory.CreateDirectory(dir); }
         public void Dispose() { Directory.Delete(dir, true); }
