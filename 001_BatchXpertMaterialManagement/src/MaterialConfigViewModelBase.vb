@@ -27,11 +27,11 @@ Public MustInherit Class MaterialConfigViewModelBase(Of ModelType)
             ' default, reads TEXT_0.
             Select Case _MaterialConfig.LanguageID
                 Case EnumLanguageID.Lang1
-                    Return CStr(drModle("TEXT_1"))
+                    Return drModle("TEXT_1").ToString
                 Case EnumLanguageID.Lang2
-                    Return CStr(drModle("TEXT_2"))
+                    Return drModle("TEXT_2").ToString
                 Case Else
-                    Return CStr(drModle("TEXT_0"))
+                    Return drModle("TEXT_0").ToString
             End Select
         Else
             Return MyBase.ToString

@@ -75,9 +75,9 @@ Public Class MaterialDetailView
         ' A deleted row's current values cannot be read, so the name texts are copied only for
         ' rows that still exist.
         If ViewModel.TypedModel.RowState <> DataRowState.Deleted Then
-            Me.TextBoxText_0.Text = CStr(ViewModel.TypedModel("TEXT_0"))
-            Me.TextBoxText_1.Text = CStr(ViewModel.TypedModel("TEXT_1"))
-            Me.TextBoxText_2.Text = CStr(ViewModel.TypedModel("TEXT_2"))
+            Me.TextBoxText_0.Text = ViewModel.TypedModel.TEXT_0
+            Me.TextBoxText_1.Text = ViewModel.TypedModel.TEXT_1
+            Me.TextBoxText_2.Text = ViewModel.TypedModel.TEXT_2
         End If
     End Sub
 

@@ -129,6 +129,18 @@ Public Class MaterialManagementTests
     End Sub
 
     <Fact>
+    Public Sub MaterialWithoutTranslations_Opens()
+        _Db.Sql.Query("Material", "SET IDENTITY_INSERT M_MATERIAL ON; INSERT INTO M_MATERIAL (NO, M_MATERIAL_TYPE_NO, M_SUPPLIER_NO, M_STATUS_NO, TEXT_0, VAL, DELIVERY_QUANTITY, DELIVERY_DATE, EXPIRATION_DATE) " &
+                     "VALUES (102, 10, 1, 0, 'Munich malt', 500, 500, '2026-05-01', '2027-05-01')")
+        _Main.Dispose()
+        _Main = Start()
+
+        SelectNode("Munich malt")
+
+        Assert.Equal("", _Main.Controls.Find("TextBoxText_1", True).Single().Text)
+    End Sub
+
+    <Fact>
     Public Sub UserWithoutEditRight_CannotEdit()
         Assert.False(LoginManager.Instance.Login("viewer", "wrong"))
         Assert.True(LoginManager.Instance.Login("viewer", "viewer-pw"))
