@@ -85,7 +85,7 @@ Public Class MaterialListVM
         Dim Dialog = New DetailViewDialog(New MaterialVM(GetNewMaterialRow, MaterialConfig))
         ' The row reaches the table only when the dialog returns OK.
         If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            TypedModel.Table.Rows.Add(Dialog.ViewModel.Model)
+            TypedModel.Table.Rows.Add(DirectCast(Dialog.ViewModel.Model, DataRow))
         End If
 
     End Sub

@@ -35,11 +35,11 @@ Public Class SupplierListVM
     End Property
 
     Public Sub NewDialog() Implements INewDialog.NewDialog
-        Dim nvw = TypedModel.AddNew.Row
+        Dim nvw = TypedModel.Table.NewRow
         Dim Dialog = New DetailViewDialog(New SupplierVM(nvw, MaterialConfig))
         ' The row is added to the table only when the dialog returns OK.
         If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            TypedModel.Table.Rows.Add(Dialog.ViewModel.Model)
+            TypedModel.Table.Rows.Add(nvw)
         End If
     End Sub
 

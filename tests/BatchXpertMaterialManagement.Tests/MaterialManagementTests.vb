@@ -141,6 +141,24 @@ Public Class MaterialManagementTests
     End Sub
 
     <Fact>
+    Public Sub NewSupplier_IsSaved()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        SelectNode("Suppliers")
+        Answer(Of DetailViewDialog)(Sub(dlg)
+                                        For Each field In {"TextBoxName", "TextBoxCity"}
+                                            Dim box = CType(dlg.Controls.Find(field, True).Single(), TextBox)
+                                            box.Text = If(field = "TextBoxName", "Malt House Ltd", "Burton")
+                                            box.DataBindings("Text").WriteValue()
+                                        Next
+                                        CType(dlg.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
+                                    End Sub)
+        CType(CType(Tree.SelectedNode, TreeViewItemBase).ViewModel, INewDialog).NewDialog()
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+
+        Assert.Equal("Burton", _Db.Scalar("SELECT CITY FROM M_SUPPLIER WHERE NAME = 'Malt House Ltd'"))
+    End Sub
+
+    <Fact>
     Public Sub UserWithoutEditRight_CannotEdit()
         Assert.False(LoginManager.Instance.Login("viewer", "wrong"))
         Assert.True(LoginManager.Instance.Login("viewer", "viewer-pw"))
