@@ -1,4 +1,6 @@
 using System;
+using System.ComponentModel;
+using System.Data;
 using System.Drawing;
 using System.Windows.Forms;
 using SeldaRio.BatchXpert.User.Login;
@@ -30,8 +32,9 @@ namespace SeldaRio.BatchXpert.User.Administration
 
             _Users.DataSource = _UserConfig.DataSet;
             _Users.DataMember = "U_USER";
-            var userRoles = new BindingSource(_Users, "U_USER_U_USER_ROLE");
-            var roleColumn = new DataGridViewComboBoxColumn { DataPropertyName = "U_ROLE_ID", HeaderText = "Role", DataSource = _UserConfig.Roles, ValueMember = "ID", DisplayMember = "NAME", AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill };
+            // the DataSource property, not the constructor: only the property makes Mono's BindingSource follow the current user
+            var userRoles = new BindingSource { DataSource = _Users, DataMember = "U_USER_U_USER_ROLE" };
+            var roleColumn = new DataGridViewComboBoxColumn { CellTemplate = new RoleCell(), DataPropertyName = "U_ROLE_ID", HeaderText = "Role", DataSource = _UserConfig.Roles, ValueMember = "ID", DisplayMember = "NAME", AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill };
             var setPassword = new Button { Text = "Set password...", Dock = DockStyle.Bottom };
             setPassword.Click += (s, e) => SetPassword();
             _UserPage.Controls.Add(Split(Grid(_Users, new DataGridViewTextBoxColumn { DataPropertyName = "USER_NAME", HeaderText = "User name", AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill }),
@@ -40,7 +43,7 @@ namespace SeldaRio.BatchXpert.User.Administration
 
             _Roles.DataSource = _UserConfig.DataSet;
             _Roles.DataMember = "U_ROLE";
-            var roleRights = new BindingSource(_Roles, "U_ROLE_U_ROLE_RIGHT");
+            var roleRights = new BindingSource { DataSource = _Roles, DataMember = "U_ROLE_U_ROLE_RIGHT" };
             _RolePage.Controls.Add(Split(Grid(_Roles, new DataGridViewTextBoxColumn { DataPropertyName = "NAME", HeaderText = "Role", AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill }),
                 Grid(roleRights, new DataGridViewTextBoxColumn { DataPropertyName = "RIGHT_NAME", HeaderText = "Right", AutoSizeMode = DataGridViewAutoSizeColumnMode.Fill })));
 
@@ -56,11 +59,56 @@ namespace SeldaRio.BatchXpert.User.Administration
             CancelButton = cancel;
         }
 
-        private static DataGridView Grid(BindingSource Source, DataGridViewColumn Column)
+        private static Control Grid(BindingSource Source, DataGridViewColumn Column)
         {
-            var grid = new DataGridView { Dock = DockStyle.Fill, AutoGenerateColumns = false, DataSource = Source };
+            // New rows come from the navigator's add button, not from the grid's own new row: under Mono that row
+            // cancels a typed row as the next one starts and, in an empty list, adds a blank row besides.
+            var grid = new DataGridView { Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false, DataSource = Source };
+            // a new row joins its table when its cell is written (the dialog ends only the user and role lists' edits);
+            // Mono's list then reports it as added a second time, and its grid shows it once only after a reset
+            grid.CellEndEdit += (s, e) => { Source.EndEdit(); Source.ResetBindings(false); };
+            // a sorted list moves an edited row away, and Mono's grid then writes into the row that took its place
+            Column.SortMode = DataGridViewColumnSortMode.NotSortable;
             grid.Columns.Add(Column);
-            return grid;
+            // a role's rights or a user's roles start as an empty stand-in list while no role or user exists, and Mono's
+            // grid binds its column only when its data source is set
+            Source.ListChanged += (s, e) =>
+            {
+                if (e.ListChangedType == ListChangedType.PropertyDescriptorChanged)
+                {
+                    grid.DataSource = null;
+                    grid.DataSource = Source;
+                }
+            };
+            var panel = new Panel { Dock = DockStyle.Fill };
+            panel.Controls.Add(grid);
+            var navigator = new BindingNavigator(Source) { Dock = DockStyle.Top };
+            foreach (ToolStripItem item in navigator.Items)
+                item.Visible = item == navigator.AddNewItem || item == navigator.DeleteItem;
+            panel.Controls.Add(navigator);
+            return panel;
+        }
+
+        /// <summary>
+        /// A role chosen by its name: Mono's combo cell shows the stored ID and reads the chosen name back as an ID.
+        /// </summary>
+        private class RoleCell : DataGridViewComboBoxCell
+        {
+            protected override object GetFormattedValue(object value, int rowIndex, ref DataGridViewCellStyle cellStyle, TypeConverter valueTypeConverter, TypeConverter formattedValueTypeConverter, DataGridViewDataErrorContexts context)
+            {
+                foreach (DataRow role in ((DataTable)DataSource).Select())
+                    if (Equals(role["ID"], value))
+                        return role["NAME"];
+                return base.GetFormattedValue(value, rowIndex, ref cellStyle, valueTypeConverter, formattedValueTypeConverter, context);
+            }
+
+            public override object ParseFormattedValue(object formattedValue, DataGridViewCellStyle cellStyle, TypeConverter formattedValueTypeConverter, TypeConverter valueTypeConverter)
+            {
+                foreach (DataRow role in ((DataTable)DataSource).Select())
+                    if (Equals(role["NAME"], formattedValue))
+                        return role["ID"];
+                return base.ParseFormattedValue(formattedValue, cellStyle, formattedValueTypeConverter, valueTypeConverter);
+            }
         }
 
         private static SplitContainer Split(Control Left, Control Right)
