@@ -12,7 +12,7 @@ namespace WeldeNia
     public class DvGrid : DvBase
     {
         protected readonly BindingSource gridBindingSource = new BindingSource();
-        protected readonly DataGridView grid = new DataGridView { Dock = DockStyle.Fill, AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells };
+        protected readonly DataGridView grid = new DataGridView { Dock = DockStyle.Fill };
         private DataTable table;
 
         public DvGrid()
@@ -48,6 +48,13 @@ namespace WeldeNia
             gridBindingSource.Filter = Filter;
             table.TableNewRow += Table_TableNewRow;
             grid.AutoResizeColumns();
+        }
+
+        /// <summary>Sizes the columns to the shown cells once the grid shows its rows (before, Mono has no cells to measure).</summary>
+        protected override void OnLoad(System.EventArgs e)
+        {
+            base.OnLoad(e);
+            grid.AutoSizeColumnsMode = DataGridViewAutoSizeColumnsMode.DisplayedCells;
         }
 
         private void Table_TableNewRow(object sender, DataTableNewRowEventArgs e)
