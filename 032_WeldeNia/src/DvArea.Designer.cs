@@ -177,7 +177,6 @@ namespace WeldeNia {
             // 
             this.bC_CLASSESBindingSource.DataMember = "BC_CLASSES";
             this.bC_CLASSESBindingSource.DataSource = this.batchConfigDataSet;
-            this.bC_CLASSESBindingSource.Sort = "NO";
             // 
             // DvArea
             // 

@@ -39,6 +39,7 @@ namespace WeldeNia {
             base.Init(node);
             bC_AREASBindingSource.DataSource = node.Row;
             bC_CLASSESBindingSource.DataSource = batchConfigDataSet;
+            bC_CLASSESBindingSource.Sort = "NO";
             Node.ConfigDataSet.BC_CLASSES.TableNewRow += BC_CLASSES_TableNewRow;
             // Only classes of the shown area appear in the grid.
             bC_CLASSESBindingSource.Filter = string.Format("BC_AREA_NO = {0}", Node.Row["NO"]);

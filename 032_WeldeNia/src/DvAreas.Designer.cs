@@ -48,7 +48,6 @@ namespace WeldeNia {
             // 
             this.bC_AREASBindingSource.DataMember = "BC_AREAS";
             this.bC_AREASBindingSource.DataSource = this.batchConfigDataSet;
-            this.bC_AREASBindingSource.Sort = "NO";
             this.bC_AREASBindingSource.BindingComplete += new System.Windows.Forms.BindingCompleteEventHandler(this.bC_AREASBindingSource_BindingComplete);
             // 
             // bC_AREASDataGridView

@@ -56,6 +56,7 @@ namespace WeldeNia {
             base.Init(node);
 
             this.bC_AREASBindingSource.DataSource = this.batchConfigDataSet;
+            this.bC_AREASBindingSource.Sort = "NO";
             this.Node.ConfigDataSet.BC_AREAS.TableNewRow += new DataTableNewRowEventHandler(BC_AREAS_TableNewRow);
 
        }

@@ -101,6 +101,7 @@ namespace WeldeNia
       base.Init(node);
 
       bC_PHASESBindingSource.DataSource = batchConfigDataSet;
+      bC_PHASESBindingSource.Sort = "NO";
       Node.ConfigDataSet.BC_PHASES.TableNewRow += BC_PHASES_TableNewRow;
 
       bC_PHASESBindingSource.Filter = String.Format("BC_CLASS_NO = {0}", Node.Row["NO"]);
@@ -128,7 +129,6 @@ namespace WeldeNia
       // 
       this.bC_PHASESBindingSource.DataMember = "BC_PHASES";
       this.bC_PHASESBindingSource.DataSource = this.batchConfigDataSet;
-      this.bC_PHASESBindingSource.Sort = "NO";
       this.bC_PHASESBindingSource.BindingComplete += new System.Windows.Forms.BindingCompleteEventHandler(this.bC_PHASESBindingSource_BindingComplete);
       // 
       // bC_PHASESDataGridView
