@@ -379,12 +379,12 @@ namespace SeldaRio.BatchXpert.DataBase
         [Serializable]
         public partial class BC_ENUM_VALSDataTable : TypedDataTable<BC_ENUM_VALSRow>
         {
-            public BC_ENUM_VALSDataTable() : base("BC_ENUM_VALS", "BC_ENUM_NO int*, NO int*, TEXT_0 string, TEXT_1 string, TEXT_2 string") { }
+            public BC_ENUM_VALSDataTable() : base("BC_ENUM_VALS", "BC_ENUM_NO int*, NO int*, TEXT_0 string, TEXT_1 string, TEXT_2 string, VAL double") { }
             protected BC_ENUM_VALSDataTable(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context) { }
             public BC_ENUM_VALSRow NewBC_ENUM_VALSRow() { return (BC_ENUM_VALSRow)NewRow(); }
             public void AddBC_ENUM_VALSRow(BC_ENUM_VALSRow row) { Rows.Add(row); }
             public void RemoveBC_ENUM_VALSRow(BC_ENUM_VALSRow row) { Rows.Remove(row); }
-            public BC_ENUM_VALSRow AddBC_ENUM_VALSRow(int BC_ENUM_NO, int NO, string TEXT_0, string TEXT_1, string TEXT_2) { return AddRowValues(BC_ENUM_NO, NO, TEXT_0, TEXT_1, TEXT_2); }
+            public BC_ENUM_VALSRow AddBC_ENUM_VALSRow(int BC_ENUM_NO, int NO, string TEXT_0, string TEXT_1, string TEXT_2, double VAL) { return AddRowValues(BC_ENUM_NO, NO, TEXT_0, TEXT_1, TEXT_2, VAL); }
             public BC_ENUM_VALSRow FindByBC_ENUM_NONO(int BC_ENUM_NO, int NO) { return FindRow(BC_ENUM_NO, NO); }
         }
 
@@ -396,6 +396,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public string TEXT_0 { get { return this.Field<string>("TEXT_0"); } set { this["TEXT_0"] = value; } }
             public string TEXT_1 { get { return this.Field<string>("TEXT_1"); } set { this["TEXT_1"] = value; } }
             public string TEXT_2 { get { return this.Field<string>("TEXT_2"); } set { this["TEXT_2"] = value; } }
+            public double VAL { get { return this.Field<double>("VAL"); } set { this["VAL"] = value; } }
             public BC_ENUMSRow BC_ENUMSRow { get { return (BC_ENUMSRow)GetParentRow(Table.ParentRelations["FK_BC_ENUM_VALS_BC_ENUMS"]); } set { SetParentRow(value, Table.ParentRelations["FK_BC_ENUM_VALS_BC_ENUMS"]); } }
         }
 
@@ -654,12 +655,12 @@ namespace SeldaRio.BatchXpert.DataBase
         [Serializable]
         public partial class BC_PROPERTIESDataTable : TypedDataTable<BC_PROPERTIESRow>
         {
-            public BC_PROPERTIESDataTable() : base("BC_PROPERTIES", "ID int*, NO int, BC_CLASS_NO int, TEXT_0 string, TEXT_1 string, TEXT_2 string, VAL double, BC_ENG_UNIT_TEXT string, BC_ENUM_NO int") { }
+            public BC_PROPERTIESDataTable() : base("BC_PROPERTIES", "ID int*, NO int, BC_CLASS_NO int, TEXT_0 string, TEXT_1 string, TEXT_2 string, VAL double, BC_ENG_UNIT_TEXT string, BC_ENUM_NO int, COMMENT string") { }
             protected BC_PROPERTIESDataTable(System.Runtime.Serialization.SerializationInfo info, System.Runtime.Serialization.StreamingContext context) : base(info, context) { }
             public BC_PROPERTIESRow NewBC_PROPERTIESRow() { return (BC_PROPERTIESRow)NewRow(); }
             public void AddBC_PROPERTIESRow(BC_PROPERTIESRow row) { Rows.Add(row); }
             public void RemoveBC_PROPERTIESRow(BC_PROPERTIESRow row) { Rows.Remove(row); }
-            public BC_PROPERTIESRow AddBC_PROPERTIESRow(int ID, int NO, int BC_CLASS_NO, string TEXT_0, string TEXT_1, string TEXT_2, double VAL, string BC_ENG_UNIT_TEXT, int BC_ENUM_NO) { return AddRowValues(ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, VAL, BC_ENG_UNIT_TEXT, BC_ENUM_NO); }
+            public BC_PROPERTIESRow AddBC_PROPERTIESRow(int ID, int NO, int BC_CLASS_NO, string TEXT_0, string TEXT_1, string TEXT_2, double VAL, string BC_ENG_UNIT_TEXT, int BC_ENUM_NO, string COMMENT) { return AddRowValues(ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, VAL, BC_ENG_UNIT_TEXT, BC_ENUM_NO, COMMENT); }
             public BC_PROPERTIESRow FindByID(int ID) { return FindRow(ID); }
         }
 
@@ -675,6 +676,7 @@ namespace SeldaRio.BatchXpert.DataBase
             public double VAL { get { return this.Field<double>("VAL"); } set { this["VAL"] = value; } }
             public string BC_ENG_UNIT_TEXT { get { return this.Field<string>("BC_ENG_UNIT_TEXT"); } set { this["BC_ENG_UNIT_TEXT"] = value; } }
             public int BC_ENUM_NO { get { return this.Field<int>("BC_ENUM_NO"); } set { this["BC_ENUM_NO"] = value; } }
+            public string COMMENT { get { return this.Field<string>("COMMENT"); } set { this["COMMENT"] = value; } }
             public BC_CLASSESRow BC_CLASSESRow { get { return (BC_CLASSESRow)GetParentRow(Table.ParentRelations["FK_BC_PROPERTIES_BC_CLASSES"]); } set { SetParentRow(value, Table.ParentRelations["FK_BC_PROPERTIES_BC_CLASSES"]); } }
             public BC_ENG_UNITSRow BC_ENG_UNITSRow { get { return (BC_ENG_UNITSRow)GetParentRow(Table.ParentRelations["FK_BC_PROPERTIES_BC_ENG_UNITS"]); } set { SetParentRow(value, Table.ParentRelations["FK_BC_PROPERTIES_BC_ENG_UNITS"]); } }
             public BC_ENUMSRow BC_ENUMSRow { get { return (BC_ENUMSRow)GetParentRow(Table.ParentRelations["FK_BC_PROPERTIES_BC_ENUMS"]); } set { SetParentRow(value, Table.ParentRelations["FK_BC_PROPERTIES_BC_ENUMS"]); } }

@@ -128,6 +128,7 @@ CREATE TABLE [dbo].[BC_ENUM_VALS] (
     [TEXT_0] [nvarchar](255) NULL,
     [TEXT_1] [nvarchar](255) NULL,
     [TEXT_2] [nvarchar](255) NULL,
+    [VAL] [float] NULL,
     CONSTRAINT [PK_BC_ENUM_VALS] PRIMARY KEY CLUSTERED ([BC_ENUM_NO], [NO])
 )
 GO
@@ -303,6 +304,7 @@ CREATE TABLE [dbo].[BC_PROPERTIES] (
     [VAL] [float] NULL,
     [BC_ENG_UNIT_TEXT] [nvarchar](255) NULL,
     [BC_ENUM_NO] [int] NULL,
+    [COMMENT] [nvarchar](max) NULL,
     CONSTRAINT [PK_BC_PROPERTIES] PRIMARY KEY CLUSTERED ([ID])
 )
 GO
