@@ -45,6 +45,8 @@ namespace SeldaRio.BatchXpert.Forms
             Controls.Add(buttons);
             AcceptButton = buttonClose;
             buttonRepair.Click += ButtonRepair_Click;
+            // Shown non-modally (from Tools and after a save) the DialogResult alone does not close it.
+            buttonClose.Click += (s, e) => Close();
             buttonCheck.Click += (s, e) => ShowErrors(fastCheck ? BatchConfigConsistencyChecker.FastCheck(dataSet) : BatchConfigConsistencyChecker.DeepCheck(dataSet));
             ShowErrors(errors);
         }
