@@ -48,8 +48,9 @@ namespace WeldeNia.Tests
 
         /// <summary>
         /// One area "Production" with the class "Tank" (phase 1 "Dosing" with parameter 1 "Amount"), the recipe 5
-        /// "Tank recipe" (one step of that phase, setpoint 10), a controller with one unit, the defaults the fast
-        /// check asks for, and no users (the tests add theirs).
+        /// "Tank recipe" (one step of that phase, setpoint 10), the property 1 "Volume", a controller with one unit
+        /// and one control module of each kind, a station, a project entry, the defaults the fast check asks for, and
+        /// no users (the tests add theirs).
         /// </summary>
         private void Fill()
         {
@@ -72,6 +73,13 @@ namespace WeldeNia.Tests
             Insert("BC_UNITS (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO)", 1, 1, "T1", "Tank 1", "Tank 1", "Tank 1", "", 0, 1);
             Insert("BC_ACT (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, MAINT_SW, MAINT_RUNTIME, MAINT_SW_VAL, MAINT_RUNTIME_VAL, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FBA1_IO_ADRESS, FBA2_IO_ADRESS, IO_TYPE)",
                 1, 1, "V1", "Valve 1", "Ventil 1", "Valve 1", 0, 0, 0, 0, "", "E1.0", "1", "ET200", "", "", 0);
+            Insert("BC_ENUM_VALS (BC_ENUM_NO, NO, TEXT_0, TEXT_1, TEXT_2, VAL)", 1, 1, "On", "Ein", "On", 1.0);
+            Insert("BC_PROPERTIES (ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, VAL, BC_ENG_UNIT_TEXT, BC_ENUM_NO, COMMENT)", 1, 1, 1, "Volume", "Volumen", "Volume", 2.0, "kg", 1, "");
+            Insert("BC_STATIONS (ID, STATION_MASTER_NO, STATION_NAME, STATION_ADRESS)", 1, 1, "OS1", "1");
+            Insert("PROJECT_INFORMATION ([KEY], VALUE)", "Customer", "Test");
+            foreach (string table in new[] { "BC_AIN", "BC_DIN", "BC_SWITCH", "BC_COUNTER", "BC_PID", "BC_MSG", "BC_VALUES", "BC_FC", "BC_MODULX", "BC_MM", "BC_POLYGON" })
+                Insert(table + " (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FORMAT, BC_ENG_UNIT_TEXT)",
+                    1, 1, table.Substring(3) + "1", "Module 1", "Modul 1", "Module 1", "", "E2.0", "1", "ET200", "0.0", "kg");
         }
 
         public void Dispose()

@@ -1,9 +1,11 @@
 using System;
+using System.Collections.Generic;
 using System.Data;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
 using SeldaRio.BatchXpert.DataBase;
+using SeldaRio.BatchXpert.Forms;
 using Xunit;
 
 namespace WeldeNia.Tests
@@ -119,6 +121,106 @@ namespace WeldeNia.Tests
 
                 Assert.Equal(42.0, (double)_Db.Scalar("SELECT VAL FROM BC_PARAMS WHERE ID = 1"));
                 Assert.Equal(33.0, (double)_Db.Scalar("SELECT VAL FROM BC_STEP_SETPOINTS WHERE ID = 1"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        private static IEnumerable<CustomTreeNode> AllNodes(TreeNodeCollection nodes)
+        {
+            foreach (CustomTreeNode node in nodes)
+            {
+                yield return node;
+                foreach (CustomTreeNode child in AllNodes(node.Nodes)) yield return child;
+            }
+        }
+
+        [Fact]
+        public void EveryKindOfNodeOpensItsView()
+        {
+            AddUser(4, "viewer", "pw", 0x3);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "viewer", "pw");
+                form.tvMain.ExpandAll();
+                var opened = new HashSet<Type>();
+                foreach (CustomTreeNode node in AllNodes(form.tvMain.Nodes).ToArray())
+                {
+                    if (node.DetailViewType == null) continue;
+                    form.tvMain.SelectedNode = node;
+                    Application.DoEvents();
+                    Assert.IsType(node.DetailViewType, form.GetDetailView());
+                    opened.Add(node.DetailViewType);
+                }
+                foreach (Type view in new[] { typeof(DvArea), typeof(DvAreas), typeof(DvPhases), typeof(DvProperty), typeof(DvEnum), typeof(DvModuleList), typeof(DvAct), typeof(DvRecipes), typeof(DvBxStation), typeof(DvProjectInformation), typeof(DvDetailUnit) })
+                    Assert.Contains(view, opened);
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        private void EditAndSave(MainForm form, Type nodeType, DataRow row, string column, string value)
+        {
+            Select(form, nodeType, row);
+            DvBase view = form.GetDetailView();
+            TextBox text = BoundTextBox(view, column);
+            if (text != null)
+            {
+                text.Focus();
+                text.Text = value;
+            }
+            else
+            {
+                DataGridView grid = view.Controls.OfType<DataGridView>().Concat(view.Controls.Cast<Control>().SelectMany(c => c.Controls.OfType<DataGridView>())).First(g => g.Rows.Count > 0);
+                grid.Rows[0].Cells.Cast<DataGridViewCell>().Single(c => c.OwningColumn.DataPropertyName == column).Value = value;
+            }
+            Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+        }
+
+        [Fact]
+        public void EditsInAreaPhasePropertyAndModuleViewsAreSaved()
+        {
+            AddUser(5, "editor", "pw", 0x3);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "editor", "pw");
+                BatchConfigDataSet data = form.tvMain.Data;
+                EditAndSave(form, typeof(AreaTreeNode), data.BC_AREAS.FindByNO(1), "TEXT_2", "Production hall");
+                EditAndSave(form, typeof(PhasesTreeNode), data.BC_CLASSES.FindByNO(1), "COMMENT", "doses the batch");
+                EditAndSave(form, typeof(PropertyTreeNode), data.BC_PROPERTIES.FindByID(1), "COMMENT", "read daily");
+                EditAndSave(form, typeof(HwAInTreeNode), data.BC_PLCS.FindByNO(1), "COMMENT", "level probe");
+
+                Assert.Equal("Production hall", (string)_Db.Scalar("SELECT TEXT_2 FROM BC_AREAS WHERE NO = 1"));
+                Assert.Equal("doses the batch", (string)_Db.Scalar("SELECT COMMENT FROM BC_PHASES WHERE ID = 1"));
+                Assert.Equal("read daily", (string)_Db.Scalar("SELECT COMMENT FROM BC_PROPERTIES WHERE ID = 1"));
+                Assert.Equal("level probe", (string)_Db.Scalar("SELECT COMMENT FROM BC_AIN WHERE BC_PLC_NO = 1 AND NO = 1"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void ConfigurationCheckCloses()
+        {
+            AddUser(6, "checker", "pw", 0x3);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "checker", "pw");
+                Field<RibbonButton>(form, "ribbonButtonCheckConfiguration").PerformClick();
+                var check = Application.OpenForms.OfType<BatchConfigConsistencyDialog>().Single();
+                Field<Button>(check, "buttonClose").PerformClick();
+                Application.DoEvents();
+                Assert.False(check.Visible);
+                Assert.Empty(Application.OpenForms.OfType<BatchConfigConsistencyDialog>());
             }
             finally
             {
