@@ -47,10 +47,10 @@ namespace WeldeNia.Tests
         }
 
         /// <summary>
-        /// One area "Production" with the class "Tank" (phase 1 "Dosing" with parameter 1 "Amount"), the recipe 5
-        /// "Tank recipe" (one step of that phase, setpoint 10), the property 1 "Volume", a controller with one unit
-        /// and one control module of each kind, a station, a project entry, the defaults the fast check asks for, and
-        /// no users (the tests add theirs).
+        /// One area "Production" with the class "Tank" (phase 1 "Dosing" with parameter 1 "Amount" and the enumeration
+        /// parameter 2 "Stirrer"), the recipe 5 "Tank recipe" (one step of that phase, setpoints 10 and 1), the property
+        /// 1 "Volume", a controller with one unit and one control module of each kind, a station, a project entry, the
+        /// defaults the fast check asks for, and no users (the tests add theirs).
         /// </summary>
         private void Fill()
         {
@@ -69,6 +69,10 @@ namespace WeldeNia.Tests
             Insert("BC_RECIPES (ID, BC_RECIPE_NO, BC_CLASS_NO, VERSION, CHANGED_BY, COMMENT)", 1, 5, 1, "1", "test", "");
             Insert("BC_STEP_PHASES (ID, NO, BC_RECIPE_ID, BC_PHASE_ID)", 1, 1, 1, 1);
             Insert("BC_STEP_SETPOINTS (ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL)", 1, 1, 1, 10.0);
+            Insert("BC_PARAM_TYPES (NO, TEXT_0, TEXT_1, TEXT_2)", 4, "Enumeration", "Aufzaehlung", "Enumeration");
+            Insert("BC_PARAMS (ID, NO, BC_PHASE_ID, TEXT_0, TEXT_1, TEXT_2, VAL, MIN_VAL, MAX_VAL, FORMAT, BC_PARAM_TYPE, BC_PARAM_VISU, BC_ENG_UNIT_TEXT, BC_ENUM_NO, M_MATERIAL_BASIC, M_MATERIAL_TYPE, COMMENT)",
+                2, 2, 1, "Stirrer", "Ruehrer", "Stirrer", 1.0, 0.0, 1.0, "0", 4, 0, "", 1, 0, 0, "");
+            Insert("BC_STEP_SETPOINTS (ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL)", 2, 1, 2, 1.0);
             Insert("BC_PLCS (NO, TEXT_0, TEXT_1, TEXT_2, PLC_ADDRESS, PLC_TYPE, PLC_CONN_PARAMS)", 1, "PLC 1", "SPS 1", "PLC 1", "127.0.0.1", "S7", "");
             Insert("BC_UNITS (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO)", 1, 1, "T1", "Tank 1", "Tank 1", "Tank 1", "", 0, 1);
             Insert("BC_ACT (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, MAINT_SW, MAINT_RUNTIME, MAINT_SW_VAL, MAINT_RUNTIME_VAL, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FBA1_IO_ADRESS, FBA2_IO_ADRESS, IO_TYPE)",
