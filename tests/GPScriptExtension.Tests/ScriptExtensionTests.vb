@@ -22,6 +22,45 @@ Public Class ScriptExtensionTests
         End While
     End Sub
 
+    ''' <summary>
+    ''' Runs the command typed in the module's window, lets pick choose in the dialog it opens (on the dialog's thread)
+    ''' and returns the value the module then writes to the SCADA variable Plant:&lt;variable&gt; (0 before).
+    ''' </summary>
+    Private Shared Function RunSelection(Of T As Form)(command As String, variable As String, pick As Action(Of T)) As Object
+        Dim scada As New ApplicationIntf
+        scada.ConnectToGp("/N=Scada")
+        Dim plant As New ItemGroup With {.GroupName = "Plant"}
+        Dim target As New ValueItem With {.ItemName = variable}
+        plant.Items.Add(target)
+        scada.Groups.Add(plant)
+        target.Mode = ItemMode.Update
+        Dim main As New Main
+        main.Show()
+        WaitFor(Function() target.Value IsNot Nothing)
+        Control(Of TextBox)(main, "TextBoxRunCmd").Text = command
+        Control(Of Button)(main, "ButtonRun").PerformClick()
+        Dim dialog As T = Nothing
+        WaitFor(Function()
+                    dialog = Application.OpenForms.OfType(Of T)().FirstOrDefault()
+                    Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated
+                End Function)
+        dialog.Invoke(Sub() pick(dialog))
+        WaitFor(Function() Not Equals(target.Value, 0))
+        RunSelection = target.Value
+        main.Close()
+        scada.DisconnectFromGp()
+    End Function
+
+    <Fact>
+    Public Sub MaterialSelectionWritesThePickedMaterial()
+        Assert.Equal(2, RunSelection(Of SeldaRio.BatchXpert.Forms.MaterialConfiguration.MaterialTreeSelectionDialog)("ShowMaterialSelection(1, ""Plant:Material"")", "Material",
+            Sub(dialog)
+                Dim tree = dialog.Controls.OfType(Of TreeView)().Single()
+                tree.SelectedNode = tree.Nodes(0).Nodes(0).Nodes(1)   ' Grain / Flour / 2 Flour B
+                dialog.AcceptButton.PerformClick()
+            End Sub))
+    End Sub
+
     <Fact>
     Public Sub EnumerationSelectionWrittenToExecuteWritesTheChosenValue()
         Dim scada As New ApplicationIntf

@@ -1,40 +1,45 @@
-Imports System.Data.SqlClient
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Net
 Imports System.Net.Sockets
 
 ''' <summary>
-''' Starts the SQL Server stand-in with a BatchConfig database holding enumeration 5 "Colour" (1 Red, 2 Green,
-''' 3 Blue) and the SCADA runtime stand-in with the variable Plant:Colour (1), each on a free loopback port, and
-''' points the library's BatchConfig connection and the module's interface (GALDATIA_PORT) at them; stops both after.
+''' Starts the SQL Server stand-in with the shipped BatchConfig and Material schemas holding enumeration 5 "Colour"
+''' (1 Red, 2 Green, 3 Blue), unit 2 of PLC 1 in class "Mixer" with recipes 7 "Bread" and 8 "Cake" (no created or
+''' changed date) and the materials 1 "Flour A" and 2 "Flour B" of type 1, and the SCADA runtime stand-in with the
+''' variables Plant:Colour (1), Plant:Material and Plant:Program (0), each on a free loopback port, and points the
+''' library's connections and the module's interface (GALDATIA_PORT) at them; stops both after.
 ''' </summary>
 Public NotInheritable Class StandInsFixture
     Implements IDisposable
 
-    Private ReadOnly _Sql As Process
+    Private ReadOnly _Sql As New TestSupport.SqlStandIn()
     Private ReadOnly _Runtime As Process
     Private ReadOnly _DataFolder As String = Path.Combine(Path.GetTempPath(), "GPScriptExtensionTests." & Guid.NewGuid().ToString("N"))
 
     Public Sub New()
         Directory.CreateDirectory(_DataFolder)
-        Dim sqlPort As Integer = FreePort()
-        _Sql = Start("SqlServerStandIn.exe", sqlPort & " """ & Path.Combine(_DataFolder, "sql") & """")
-        _Sql.StandardOutput.ReadLine()
-        Dim connection As String = String.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=sa;Pooling=false", sqlPort, "{0}")
-        Execute(String.Format(connection, "master"), "CREATE DATABASE [BatchConfig]")
-        Dim batchConfig As String = String.Format(connection, "BatchConfig")
-        Execute(batchConfig, "CREATE TABLE [BC_ENUMS] ([NO] int NOT NULL, [TEXT_0] nvarchar(100) NULL, [TEXT_1] nvarchar(100) NULL, [TEXT_2] nvarchar(100) NULL, PRIMARY KEY ([NO]))")
-        Execute(batchConfig, "CREATE TABLE [BC_ENUM_VALS] ([BC_ENUM_NO] int NOT NULL, [NO] int NOT NULL, [TEXT_0] nvarchar(100) NULL, [TEXT_1] nvarchar(100) NULL, [TEXT_2] nvarchar(100) NULL, PRIMARY KEY ([BC_ENUM_NO], [NO]))")
-        Execute(batchConfig, "INSERT INTO BC_ENUMS (NO, TEXT_0) VALUES (5, 'Colour')")
+        _Sql.CreateDatabases("BatchConfig", "Material")
+        _Sql.Execute("BatchConfig", "INSERT INTO BC_ENUMS (NO, TEXT_0) VALUES (5, 'Colour')")
         For Each value In {"1, 'Red'", "2, 'Green'", "3, 'Blue'"}
-            Execute(batchConfig, "INSERT INTO BC_ENUM_VALS (BC_ENUM_NO, NO, TEXT_0) VALUES (5, " & value & ")")
+            _Sql.Execute("BatchConfig", "INSERT INTO BC_ENUM_VALS (BC_ENUM_NO, NO, TEXT_0) VALUES (5, " & value & ")")
         Next
-        SeldaRio.BatchXpert.Configuration.GeneralBatchXpertSettings.Instance.BatchConfigConnection = batchConfig
+        For Each statement In {"INSERT INTO BC_AREAS (NO, TEXT_0) VALUES (1, 'Bakery')", "INSERT INTO BC_CLASSES (NO, BC_AREA_NO, TEXT_0) VALUES (1, 1, 'Mixer')",
+                         "INSERT INTO BC_UNITS (BC_PLC_NO, NO, TEXT_0, BC_CLASS_NO) VALUES (1, 2, 'Mixer 2', 1)",
+                         "INSERT INTO BC_RECIPE_TEXT (ID, NO, BC_AREA_NO, TEXT_0, STATUS, TYPE) VALUES (1, 7, 1, 'Bread', 0, 0), (2, 8, 1, 'Cake', 0, 0)",
+                         "INSERT INTO BC_RECIPES (ID, BC_RECIPE_NO, BC_CLASS_NO) VALUES (1, 7, 1), (2, 8, 1)"}
+            _Sql.Execute("BatchConfig", statement)
+        Next
+        For Each statement In {"INSERT INTO M_MATERIAL_BASIC (TEXT_0) VALUES ('Grain')", "INSERT INTO M_MATERIAL_TYPE (M_MATERIAL_BASIC_NO, TEXT_0) VALUES (1, 'Flour')",
+                         "INSERT INTO M_MATERIAL (M_MATERIAL_TYPE_NO, TEXT_0) VALUES (1, 'Flour A'), (1, 'Flour B')"}
+            _Sql.Execute("Material", statement)
+        Next
+        SeldaRio.BatchXpert.Configuration.GeneralBatchXpertSettings.Instance.BatchConfigConnection = _Sql.ConnectionString("BatchConfig")
+        SeldaRio.BatchXpert.Configuration.GeneralBatchXpertSettings.Instance.MaterialConnection = _Sql.ConnectionString("Material")
 
         Dim runtimePort As Integer = FreePort()
         Dim project As String = Path.Combine(_DataFolder, "plant.gpp")
-        File.WriteAllLines(project, {"$ScriptExtension:Execute string", "SysIntern:Language int 0", "Plant:Colour int 1"})
+        File.WriteAllLines(project, {"$ScriptExtension:Execute string", "SysIntern:Language int 0", "Plant:Colour int 1", "Plant:Material int 0", "Plant:Program int 0"})
         Environment.SetEnvironmentVariable("GALDATIA_PORT", runtimePort.ToString())
         Environment.SetEnvironmentVariable("GALDATIA_MODULE", "ScriptExt")
         _Runtime = Start("Gp8Komm.exe", """" & project & """ /PORT=" & runtimePort)
@@ -55,18 +60,10 @@ Public NotInheritable Class StandInsFixture
             .UseShellExecute = False, .RedirectStandardOutput = True})
     End Function
 
-    Private Shared Sub Execute(connectionString As String, sql As String)
-        Using connection As New SqlConnection(connectionString)
-            connection.Open()
-            Call New SqlCommand(sql, connection).ExecuteNonQuery()
-        End Using
-    End Sub
-
     Public Sub Dispose() Implements IDisposable.Dispose
-        For Each server In {_Runtime, _Sql}
-            If Not server.HasExited Then server.Kill()
-            server.WaitForExit(5000)
-        Next
+        If Not _Runtime.HasExited Then _Runtime.Kill()
+        _Runtime.WaitForExit(5000)
+        _Sql.Dispose()
         Directory.Delete(_DataFolder, True)
     End Sub
 End Class

@@ -12,6 +12,7 @@ namespace SeldaRio.BatchXpert.Forms.MaterialConfiguration
     public class MaterialTreeSelectionDialog : Form
     {
         private readonly TreeView _TreeView = new TreeView { HideSelection = false };
+        private MaterialDataSet.M_MATERIALRow _SelectedMaterial;
 
         public MaterialTreeSelectionDialog(MaterialConfig MaterialConfig) : this(MaterialConfig, null)
         {
@@ -41,13 +42,15 @@ namespace SeldaRio.BatchXpert.Forms.MaterialConfiguration
                     _TreeView.Nodes.Add(basicNode);
             }
             _TreeView.ExpandAll();
+            // Kept while the dialog is open: Mono's tree has no selected node any more once the dialog is closed.
+            _TreeView.AfterSelect += (s, e) => _SelectedMaterial = e.Node.Tag as MaterialDataSet.M_MATERIALRow;
             SelectionDialogLayout.Arrange(this, _TreeView, "Material");
         }
 
         /// <summary>The chosen material, Nothing when no material (or a type or base material) is selected.</summary>
         public MaterialDataSet.M_MATERIALRow SelectedMaterial
         {
-            get { return _TreeView.SelectedNode == null ? null : _TreeView.SelectedNode.Tag as MaterialDataSet.M_MATERIALRow; }
+            get { return _SelectedMaterial; }
         }
 
         /// <summary>The chosen material's NO, 0 when none is selected; setting it selects that material.</summary>
