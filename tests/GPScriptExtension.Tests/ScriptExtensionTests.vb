@@ -62,6 +62,18 @@ Public Class ScriptExtensionTests
     End Sub
 
     <Fact>
+    Public Sub ProgramSelectionShowsRecipesWithoutDatesAndWritesThePickedProgram()
+        Assert.Equal(8, RunSelection(Of ProgramSelectionDialog)("ShowProgramSelection(1, 2, ""Plant:Program"")", "Program",
+            Sub(dialog)
+                Dim list = Control(Of ListView)(dialog, "ListView")
+                Assert.Equal({"Bread", "Cake"}, list.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(1).Text))
+                list.Items(1).Selected = True
+                Assert.Equal(": ", Control(Of TextBox)(dialog, "TextBoxChanged").Text)
+                Control(Of Button)(dialog, "ButtonOK").PerformClick()
+            End Sub))
+    End Sub
+
+    <Fact>
     Public Sub EnumerationSelectionWrittenToExecuteWritesTheChosenValue()
         Dim scada As New ApplicationIntf
         scada.ConnectToGp("/N=Scada")

@@ -91,16 +91,16 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
         /// <summary>
         /// Das Erstellungsdatum des Rezepts
         /// </summary>
-        public DateTime CreatedDate
+        public DateTime? CreatedDate
         {
             get
             {
-                DateTime r = _Data.CREATED_DATE;
+                DateTime? r = _Data.IsNull("CREATED_DATE") ? (DateTime?)null : _Data.CREATED_DATE;
                 return r;
             }
             set
             {
-                _Data.CREATED_DATE = value;
+                _Data["CREATED_DATE"] = (object)value ?? DBNull.Value;
             }
         }
 
@@ -123,16 +123,16 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration
         /// <summary>
         /// Datum der letzten Änderung des Rezepts
         /// </summary>
-        public DateTime ChangedDate
+        public DateTime? ChangedDate
         {
             get
             {
-                DateTime r = _Data.CHANGED_DATE;
+                DateTime? r = _Data.IsNull("CHANGED_DATE") ? (DateTime?)null : _Data.CHANGED_DATE;
                 return r;
             }
             set
             {
-                _Data.CHANGED_DATE = value;
+                _Data["CHANGED_DATE"] = (object)value ?? DBNull.Value;
             }
         }
 
