@@ -43,9 +43,10 @@ Public Class EnumerationSelectionDialog
     End Sub
 
     Public Sub SelectByValue(ByVal Value As Single)
-        If InvokeRequired Then
+        If InvokeRequired AndAlso IsHandleCreated Then
             ' From another thread the selection is posted to the UI thread and happens after this
-            ' call returns.
+            ' call returns. Before the dialog is shown it has no handle to post to (Mono asks for
+            ' Invoke all the same) and selects at once.
             BeginInvoke(New Action(Of Single)(AddressOf SelectByValue), New Object() {Value})
             Return
         End If

@@ -106,8 +106,10 @@ Public Class ProgramSelectionDialog
         ' Zero or negative numbers leave the current selection unchanged, which also covers the 0
         ' that SelectedValue returns when nothing is selected.
         If Value <= 0 Then Exit Sub
-        If Me.InvokeRequired Then
-            ' From another thread the selection is queued and happens after this call returns.
+        If Me.InvokeRequired AndAlso Me.IsHandleCreated Then
+            ' From another thread the selection is queued and happens after this call returns. Before
+            ' the dialog is shown it has no handle to queue on (Mono asks for Invoke all the same)
+            ' and selects at once.
             Me.BeginInvoke(New Action(Of Single)(AddressOf SelectByValue), Value)
             Exit Sub
         End If

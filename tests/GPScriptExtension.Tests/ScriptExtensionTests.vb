@@ -102,6 +102,7 @@ Public Class ScriptExtensionTests
                     dialog = Application.OpenForms.OfType(Of EnumerationSelectionDialog)().FirstOrDefault()
                     Return dialog IsNot Nothing AndAlso dialog.IsHandleCreated
                 End Function)
+        WaitFor(Function() Control(Of TextBox)(main, "TextBoxLastCmd").Text <> "")
         Assert.Equal("ShowEnumerationSelection(5, ""Plant:Colour"")", Control(Of TextBox)(main, "TextBoxLastCmd").Text)
         WaitFor(Function() Equals(execute.Value, ""))
         Assert.Equal("", execute.Value)

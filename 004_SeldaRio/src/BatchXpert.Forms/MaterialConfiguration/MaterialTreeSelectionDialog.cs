@@ -63,7 +63,8 @@ namespace SeldaRio.BatchXpert.Forms.MaterialConfiguration
         /// <summary>Selects the material with this NO (a number of no material leaves the selection as it is).</summary>
         public void SelectByValue(float Value)
         {
-            if (InvokeRequired)
+            // Before the dialog is shown it has no handle to post to (Mono asks for Invoke all the same): select at once.
+            if (InvokeRequired && IsHandleCreated)
             {
                 BeginInvoke(new Action<float>(SelectByValue), Value);
                 return;
