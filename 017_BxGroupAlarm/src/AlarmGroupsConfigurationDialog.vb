@@ -52,16 +52,33 @@ Public Class AlarmGroupsConfigurationDialog
 
     ''' <summary>
     ''' The designer bound both sources to its own data set instance. Replacing the field does not
-    ''' rebind them, so they are pointed at the shared tables below.
+    ''' rebind them, so they are pointed at the shared data set below (their DataMembers name the tables).
     ''' </summary>
     Private Sub ConfigureAlarmGroups_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         ' Copies the reference the configuration dataset (it will also be altered there)
         GroupAlarmsDataSet = GlobalAppStatus.Configuration
 
 
-        ' Connects the binding sources to the data set
-        BindingSourceAlarmGroups.DataSource = GroupAlarmsDataSet.AlarmGroup
-        BindingSourceGroupItems.DataSource = GroupAlarmsDataSet.AlarmGroupItems
+        ' Connects the binding sources to the data set (the items' first: the groups' source filters it
+        ' as soon as it has a current group)
+        BindingSourceGroupItems.DataSource = GroupAlarmsDataSet
+        BindingSourceAlarmGroups.DataSource = GroupAlarmsDataSet
+        ' Mono's binding source reports no change of the current item when it moves from none to the first or is
+        ' edited (its ID changed): a new position and an edit in the grid tell it as well.
+        AddHandler BindingSourceAlarmGroups.PositionChanged, AddressOf BindingSourceAlarmGroups_CurrentItemChanged
+        AddHandler DataGridViewAlarmGroups.CellValueChanged, AddressOf BindingSourceAlarmGroups_CurrentItemChanged
+
+        ' The navigators' images are blank placeholders: their buttons show their texts.
+        For Each Button In BindingNavigator1.Items.OfType(Of ToolStripButton).Concat(BindingNavigator2.Items.OfType(Of ToolStripButton))
+            Button.DisplayStyle = ToolStripItemDisplayStyle.Text
+        Next
+
+        ' Mono's grids add a second row when their new row is entered, and its binding sources take no row that
+        ' AddingNew puts into the table: the Add new buttons add rows to the tables themselves.
+        DataGridViewAlarmGroups.AllowUserToAddRows = False
+        DataGridViewAlarmGroupItems.AllowUserToAddRows = False
+        BindingNavigator1.AddNewItem = Nothing
+        BindingNavigator2.AddNewItem = Nothing
 
         ' Prepares the module type table and sets the data source
         SetupModuleTypeColumn()
@@ -136,13 +153,21 @@ Public Class AlarmGroupsConfigurationDialog
         Me.Show()
     End Sub
 
-    Private Sub BindingSourceGroupItems_AddingNew(sender As System.Object, e As System.ComponentModel.AddingNewEventArgs) Handles BindingSourceGroupItems.AddingNew
+    Private Sub BindingNavigatorAddNewItem_Click(sender As System.Object, e As System.EventArgs) Handles BindingNavigatorAddNewItem.Click
+        ' A new group gets the first free ID of AG1, AG2, ..., which the user may change in the grid.
+        Dim No As Integer = 1
+        While GroupAlarmsDataSet.AlarmGroup.Rows.Contains("AG" & No)
+            No += 1
+        End While
+        GroupAlarmsDataSet.AlarmGroup.AddAlarmGroupRow("AG" & No, "", "", "", "")
+        BindingSourceAlarmGroups.MoveLast()
+    End Sub
+
+    Private Sub ToolStripButton1_Click(sender As System.Object, e As System.EventArgs) Handles ToolStripButton1.Click
         If SelectedAG IsNot Nothing Then
             ' The row is added to the table at once with defaults and linked to the selected
             ' group, so it passes the group filter. "Act" matches a Key in the module type list.
-            ' Without a selected group, NewObject stays unset and the binding source creates its
-            ' default item.
-            e.NewObject = GroupAlarmsDataSet.AlarmGroupItems.AddAlarmGroupItemsRow(SelectedAG, 1, "Act", 1)
+            GroupAlarmsDataSet.AlarmGroupItems.AddAlarmGroupItemsRow(SelectedAG, 1, "Act", 1)
         End If
 
     End Sub

@@ -81,6 +81,32 @@ Public Class GroupAlarmTests
         Assert.Equal(2, configuration.AlarmGroup.Count)
         Assert.Equal(8, configuration.AlarmGroupItems.Count)
         Assert.Equal("AlarmGroups:AG2.St", configuration.AlarmGroup(1).GP_VAR)
+        ' The grids show both groups and the first group's four items.
+        Dim groups As DataGridView = editor.Controls.Find("DataGridViewAlarmGroups", True)(0)
+        Assert.Equal({"AG1", "AG2"}, groups.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value))
+        Assert.Equal(4, CType(editor.Controls.Find("DataGridViewAlarmGroupItems", True)(0), DataGridView).Rows.Count)
+        editor.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EditorAddsGroupsWithTheirItems()
+        Dim editor As New BxGroupAlarm.AlarmGroupsConfigurationDialog
+        editor.Show()
+        Application.DoEvents()
+        Dim configuration = BxGroupAlarm.GlobalAppStatus.Configuration
+        configuration.AlarmGroupItems.Clear()
+        configuration.AlarmGroup.Clear()
+        Dim addGroup = CType(editor.Controls.Find("BindingNavigator1", True)(0), BindingNavigator).Items("BindingNavigatorAddNewItem")
+        Dim addItem = CType(editor.Controls.Find("BindingNavigator2", True)(0), BindingNavigator).Items("ToolStripButton1")
+
+        addGroup.PerformClick()
+        addItem.PerformClick()
+        addGroup.PerformClick()
+        addItem.PerformClick()
+        addItem.PerformClick()
+        Assert.Equal({"AG1", "AG2"}, configuration.AlarmGroup.Select(Function(g) g.ID))
+        Assert.Equal({1, 2}, configuration.AlarmGroup.Select(Function(g) g.GetAlarmGroupItemsRows().Length))
+        Assert.Equal(2, CType(editor.Controls.Find("DataGridViewAlarmGroups", True)(0), DataGridView).Rows.Count)
         editor.Close()
     End Sub
 End Class
