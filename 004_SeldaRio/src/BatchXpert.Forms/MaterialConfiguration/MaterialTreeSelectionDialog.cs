@@ -12,6 +12,7 @@ namespace SeldaRio.BatchXpert.Forms.MaterialConfiguration
     public class MaterialTreeSelectionDialog : Form
     {
         private readonly TreeView _TreeView = new TreeView { HideSelection = false };
+        private MaterialDataSet.M_MATERIALRow _SelectedMaterial;
 
         public MaterialTreeSelectionDialog(MaterialConfig MaterialConfig) : this(MaterialConfig, null)
         {
@@ -41,13 +42,15 @@ namespace SeldaRio.BatchXpert.Forms.MaterialConfiguration
                     _TreeView.Nodes.Add(basicNode);
             }
             _TreeView.ExpandAll();
+            // Kept while the dialog is open: Mono's tree has no selected node any more once the dialog is closed.
+            _TreeView.AfterSelect += (s, e) => _SelectedMaterial = e.Node.Tag as MaterialDataSet.M_MATERIALRow;
             SelectionDialogLayout.Arrange(this, _TreeView, "Material");
         }
 
         /// <summary>The chosen material, Nothing when no material (or a type or base material) is selected.</summary>
         public MaterialDataSet.M_MATERIALRow SelectedMaterial
         {
-            get { return _TreeView.SelectedNode == null ? null : _TreeView.SelectedNode.Tag as MaterialDataSet.M_MATERIALRow; }
+            get { return _SelectedMaterial; }
         }
 
         /// <summary>The chosen material's NO, 0 when none is selected; setting it selects that material.</summary>
@@ -60,7 +63,8 @@ namespace SeldaRio.BatchXpert.Forms.MaterialConfiguration
         /// <summary>Selects the material with this NO (a number of no material leaves the selection as it is).</summary>
         public void SelectByValue(float Value)
         {
-            if (InvokeRequired)
+            // Before the dialog is shown it has no handle to post to (Mono asks for Invoke all the same): select at once.
+            if (InvokeRequired && IsHandleCreated)
             {
                 BeginInvoke(new Action<float>(SelectByValue), Value);
                 return;
