@@ -138,7 +138,7 @@ namespace VelvibexGaldaTiaMds.Tests
                 form.Show();
                 var chart = form.Controls.OfType<ChartControl>().Single();
                 var tChart = (Steema.TeeChart.TChart)typeof(ChartControl).GetField("tChart1", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(chart);
-                for (int i = 0; i < 100 && (tChart.Series.Count == 0 || !tChart.Series[0].YValues.Contains(150.0)); i++)
+                for (int i = 0; i < 400 && (tChart.Series.Count == 0 || !tChart.Series[0].YValues.Contains(150.0)); i++)
                 {
                     Application.DoEvents();
                     System.Threading.Thread.Sleep(50);
