@@ -1,9 +1,12 @@
 using System;
 using System.Data;
+using System.IO;
 using System.Linq;
 using System.Reflection;
 using System.Windows.Forms;
+using OfficeOpenXml;
 using SeldaRio.BatchXpert.DataBase;
+using WeldeNia.UI;
 using Xunit;
 
 namespace WeldeNia.Tests
@@ -171,6 +174,40 @@ namespace WeldeNia.Tests
             finally
             {
                 form.Dispose();
+            }
+        }
+
+        private static int ChangedRows(DataSet data)
+        {
+            return data.Tables.Cast<DataTable>().Sum(t => t.Rows.Cast<DataRow>().Count(r => r.RowState != DataRowState.Unchanged));
+        }
+
+        [Fact]
+        public void ExportedWorkbookIsImportedUnchangedAndChanged()
+        {
+            var config = new BatchConfig();
+            config.Load();
+            string file = Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N") + ".xlsx");
+            try
+            {
+                ImportExportDialog.Export(config.DataSet, file);
+                ImportExportDialog.Import(config.DataSet, file);
+                Assert.Equal(0, ChangedRows(config.DataSet));
+
+                using (var package = new ExcelPackage(new FileInfo(file)))
+                {
+                    ExcelWorksheet sheet = package.Workbook.Worksheets["BC_PHASES"];
+                    sheet.Cells[2, Enumerable.Range(1, sheet.Dimension.End.Column).Single(c => sheet.Cells[1, c].Text == "TEXT_1")].Value = "Abfüllen";
+                    package.Save();
+                }
+                ImportExportDialog.Import(config.DataSet, file);
+
+                Assert.Equal("Abfüllen", config.DataSet.BC_PHASES.FindByID(1).TEXT_1);
+                Assert.Equal(1, ChangedRows(config.DataSet));
+            }
+            finally
+            {
+                File.Delete(file);
             }
         }
     }

@@ -1,7 +1,10 @@
 using System;
 using System.Data;
 using System.Drawing;
+using System.Globalization;
+using System.IO;
 using System.Windows.Forms;
+using OfficeOpenXml;
 using SeldaRio.BatchXpert.DataBase;
 
 namespace WeldeNia.UI
@@ -95,8 +98,9 @@ namespace WeldeNia.UI
     }
 
     /// <summary>
-    /// Exports the loaded configuration to an XML file and imports one: the imported rows are merged into the
-    /// loaded configuration and reach the database with the next save.
+    /// Exports the loaded configuration to an Excel workbook, one worksheet per table with the column names in its
+    /// first row, and imports one: the imported rows are merged into the loaded configuration (by their keys) and
+    /// reach the database with the next save.
     /// </summary>
     public class ImportExportDialog : Form
     {
@@ -124,27 +128,50 @@ namespace WeldeNia.UI
 
         public static void Export(BatchConfigDataSet data, string fileName)
         {
-            data.WriteXml(fileName, XmlWriteMode.WriteSchema);
+            using (var package = new ExcelPackage())
+            {
+                foreach (DataTable table in data.Tables)
+                {
+                    ExcelWorksheet sheet = package.Workbook.Worksheets.Add(table.TableName);
+                    for (int c = 0; c < table.Columns.Count; c++)
+                    {
+                        sheet.Cells[1, c + 1].Value = table.Columns[c].ColumnName;
+                        if (table.Columns[c].DataType == typeof(DateTime)) sheet.Column(c + 1).Style.Numberformat.Format = "yyyy-mm-dd hh:mm:ss";
+                    }
+                    DataRow[] rows = table.Select();
+                    for (int r = 0; r < rows.Length; r++)
+                        for (int c = 0; c < table.Columns.Count; c++)
+                            sheet.Cells[r + 2, c + 1].Value = rows[r].IsNull(c) ? null : rows[r][c];
+                }
+                package.SaveAs(new FileInfo(fileName));
+            }
         }
 
         public static void Import(BatchConfigDataSet data, string fileName)
         {
-            var imported = new BatchConfigDataSet();
-            imported.ReadXml(fileName, XmlReadMode.ReadSchema);
             bool limits = data.LimitValidationDisabled;
             data.LimitValidationDisabled = true;
             try
             {
-                foreach (DataTable table in imported.Tables)
-                {
-                    DataTable target = data.Tables[table.TableName];
-                    foreach (DataRow row in table.Rows)
+                using (var package = new ExcelPackage(new FileInfo(fileName)))
+                    foreach (ExcelWorksheet sheet in package.Workbook.Worksheets)
                     {
-                        DataRow existing = target.PrimaryKey.Length > 0 ? target.Rows.Find(Array.ConvertAll(target.PrimaryKey, c => row[c.ColumnName])) : null;
-                        if (existing == null) target.Rows.Add(row.ItemArray);
-                        else if (!Equals(string.Join("\u0001", existing.ItemArray), string.Join("\u0001", row.ItemArray))) existing.ItemArray = row.ItemArray;
+                        DataTable target = data.Tables[sheet.Name];
+                        if (target == null || sheet.Dimension == null) continue;
+                        var columns = new DataColumn[sheet.Dimension.End.Column];
+                        for (int c = 0; c < columns.Length; c++) columns[c] = target.Columns[sheet.Cells[1, c + 1].Text];
+                        for (int r = 2; r <= sheet.Dimension.End.Row; r++)
+                        {
+                            var values = new object[target.Columns.Count];
+                            for (int c = 0; c < columns.Length; c++)
+                                if (columns[c] != null) values[columns[c].Ordinal] = CellValue(sheet.Cells[r, c + 1].Value, columns[c].DataType);
+                            DataRow existing = target.Rows.Find(Array.ConvertAll(target.PrimaryKey, k => values[k.Ordinal]));
+                            DataRow row = existing ?? target.NewRow();
+                            foreach (DataColumn column in columns)
+                                if (column != null && !Same(row[column], values[column.Ordinal])) row[column] = values[column.Ordinal];
+                            if (existing == null) target.Rows.Add(row);
+                        }
                     }
-                }
             }
             finally
             {
@@ -152,15 +179,30 @@ namespace WeldeNia.UI
             }
         }
 
+        /// <summary>A cell's value as the column's type; Excel keeps dates and all numbers as doubles.</summary>
+        private static object CellValue(object value, Type type)
+        {
+            if (value == null || value is string && ((string)value).Length == 0 && type != typeof(string)) return DBNull.Value;
+            if (type == typeof(DateTime) && value is double) return DateTime.FromOADate((double)value);
+            return Convert.ChangeType(value, type, CultureInfo.InvariantCulture);
+        }
+
+        /// <summary>Whether an imported value is the row's: an empty cell is an empty text, a date counts to the second.</summary>
+        private static bool Same(object current, object imported)
+        {
+            if (current is DateTime && imported is DateTime) return Math.Abs(((DateTime)current - (DateTime)imported).TotalSeconds) < 1;
+            return Equals(current, imported) || (current is string || imported is string) && Convert.ToString(current) == Convert.ToString(imported);
+        }
+
         private void Export()
         {
-            using (var dlg = new SaveFileDialog { Filter = "XML|*.xml" })
+            using (var dlg = new SaveFileDialog { Filter = "Excel|*.xlsx" })
                 if (dlg.ShowDialog(this) == DialogResult.OK) Export(ConfigDataSetHelper.batchConfigDataSet, dlg.FileName);
         }
 
         private void Import()
         {
-            using (var dlg = new OpenFileDialog { Filter = "XML|*.xml" })
+            using (var dlg = new OpenFileDialog { Filter = "Excel|*.xlsx" })
                 if (dlg.ShowDialog(this) == DialogResult.OK) Import(ConfigDataSetHelper.batchConfigDataSet, dlg.FileName);
         }
     }
