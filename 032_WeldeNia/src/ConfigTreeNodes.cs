@@ -44,7 +44,7 @@ namespace WeldeNia
         public override void Init(string Text, DataRow Row)
         {
             base.Init(Text, Row);
-            DetailViewType = typeof(DvRecipeBase);
+            DetailViewType = typeof(DvRecipe);
         }
     }
 

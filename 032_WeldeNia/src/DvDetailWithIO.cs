@@ -7,6 +7,7 @@ namespace WeldeNia
     internal class IoAddressBox : GroupBox
     {
         private static readonly string[] Columns = { "IO_ADRESS", "STATION_ADRESS", "STATION_NAME" };
+        private static readonly string[] Captions = { "IO address", "Station address", "Station name" };
         private readonly BindingSource bindingSource = new BindingSource();
 
         public IoAddressBox()
@@ -20,12 +21,13 @@ namespace WeldeNia
         {
             bindingSource.DataSource = row;
             var table = new TableLayoutPanel { ColumnCount = 2, Dock = DockStyle.Left, AutoSize = true };
-            foreach (string column in Columns)
+            for (int i = 0; i < Columns.Length; i++)
             {
+                string column = Columns[i];
                 if (!row.Table.Columns.Contains(column)) continue;
                 var text = new TextBox { Width = 200, ReadOnly = readOnly };
                 text.DataBindings.Add("Text", bindingSource, column, true);
-                table.Controls.Add(new Label { Text = column, AutoSize = true, Anchor = AnchorStyles.Left });
+                table.Controls.Add(new Label { Text = Captions[i], AutoSize = true, Anchor = AnchorStyles.Left });
                 table.Controls.Add(text);
             }
             Controls.Add(table);

@@ -2,7 +2,10 @@ using System.Windows.Forms;
 
 namespace WeldeNia
 {
-    /// <summary>A recipe (BC_RECIPES row): its steps (BC_STEP_PHASES) in a grid, with the recipe ribbon.</summary>
+    /// <summary>
+    /// A recipe of a class (BC_RECIPES row): its steps (BC_STEP_PHASES) in a grid, with the recipe ribbon; a recipe of an
+    /// area (BC_RECIPE_TEXT row): its number, texts, version, status and type.
+    /// </summary>
     public class DvRecipe : DvRecipeBase
     {
         private readonly BindingSource stepsBindingSource = new BindingSource();
@@ -23,10 +26,18 @@ namespace WeldeNia
         {
             base.Init(node);
             stepsBindingSource.DataSource = batchConfigDataSet;
-            stepsBindingSource.DataMember = "BC_STEP_PHASES";
-            stepsBindingSource.Filter = "BC_RECIPE_ID = " + node.Row["ID"];
+            bool recipeText = node.Row is SeldaRio.BatchXpert.DataBase.BatchConfigDataSet.BC_RECIPE_TEXTRow;
+            stepsBindingSource.DataMember = recipeText ? "BC_RECIPE_TEXT" : "BC_STEP_PHASES";
+            stepsBindingSource.Filter = (recipeText ? "ID = " : "BC_RECIPE_ID = ") + node.Row["ID"];
             grid.AllowUserToAddRows = false;
             if (ReadOnly) grid.ReadOnly = true;
+        }
+
+        public override void SaveChanges()
+        {
+            base.SaveChanges();
+            grid.EndEdit();
+            stepsBindingSource.EndEdit();
         }
     }
 
