@@ -411,7 +411,9 @@ Public Class FileSyncManager
             Return Nothing
         End If
 
-        Return tmp.LastWriteTimeUtc
+        ' Whole microseconds: a write time that Mono sets on a copy keeps no more, while the peer's file may keep
+        ' nanoseconds, which would make the peer's copy look newer in every round.
+        Return tmp.LastWriteTimeUtc.AddTicks(-(tmp.LastWriteTimeUtc.Ticks Mod 10))
 
     End Function
 
@@ -428,7 +430,8 @@ Public Class FileSyncManager
             End If
         Next
 
-        Return maxDate
+        ' Whole microseconds, as in GetLastFileChange.
+        Return maxDate.AddTicks(-(maxDate.Ticks Mod 10))
 
     End Function
 

@@ -38,8 +38,9 @@ Public Class SyncServiceTests
     Public Sub ReportOfOneNodeReachesTheOther()
         Dim report As String = Path.Combine(F.A.Reports, "Batch 4711.txt")
         Assert.True(SyncFixture.WaitFor(Function() File.Exists(report) AndAlso File.ReadAllText(report) = "Batch 4711 report", 75), "the report did not reach A")
-        ' The copy takes the peer's write time, so that the next round finds it up to date.
-        Assert.InRange((File.GetLastWriteTimeUtc(report) - File.GetLastWriteTimeUtc(Path.Combine(F.B.Reports, "Batch 4711.txt"))).Duration(), TimeSpan.Zero, TimeSpan.FromMilliseconds(1))
+        ' The copy takes the peer's write time, so that the next round finds B's folder no newer than A's.
+        Dim peer = F.Service.Servers.First(Function(s) s.Settings.EndpointAddress = F.B.Uri).SyncServer.GetLastDirectoryChange("<BxProjDir>\Reports")
+        Assert.True(SyncFixture.WaitFor(Function() peer = F.Service.GetLastDirectoryChange("<BxProjDir>\Reports"), 10), "B's folder stays newer than A's copy")
     End Sub
 
     <Fact>
