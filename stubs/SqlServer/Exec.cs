@@ -1,5 +1,5 @@
 // SQL Server stand-in: runs one T-SQL statement. Database statements (USE, CREATE/DROP/ALTER DATABASE,
-// BACKUP/RESTORE, attach/detach, DBCC CHECKDB), variables (DECLARE, SET, SELECT @v =), stored procedures (kept in the
+// BACKUP/RESTORE, attach/detach, DBCC CHECKDB and SHRINKDATABASE), variables (DECLARE, SET, SELECT @v =), stored procedures (kept in the
 // table __procedures of their database and run statement by statement), triggers (as SQLite row triggers),
 // table-valued functions (their SELECT put in place of the call) and everything else through SQLite.
 using System;
@@ -47,7 +47,9 @@ namespace SqlServerStandIn
                     Done(ctx); return;
                 case "DECLARE": Declare(s, ctx); Done(ctx); return;
                 case "DBCC" when k2 == "CHECKDB": CheckDb(s, ctx); Done(ctx); return;
-                case "PRINT": case "DBCC": case "CHECKPOINT": case "GRANT": case "DENY": case "REVOKE": Done(ctx); return;
+                case "DBCC" when k2 == "SHRINKDATABASE": ShrinkDb(s); Done(ctx); return;
+                case "DBCC": throw new SqlError(2526, $"Incorrect DBCC statement: DBCC {k2} is not known to this SQL Server stand-in.");
+                case "PRINT": case "CHECKPOINT": case "GRANT": case "DENY": case "REVOKE": Done(ctx); return;
                 case "RETURN": ctx.Return = s.Count > 1 ? Convert.ToInt32(Evaluate(s.Skip(1).ToList(), ctx)) : 0; return;
                 case "CREATE": case "ALTER": case "DROP": Ddl(s, ctx); return;
                 case "EXEC": case "EXECUTE": ExecStatement(s, ctx); return;
@@ -331,6 +333,15 @@ namespace SqlServerStandIn
             if (found.Count > 0 || infoMsgs) Message($"CHECKDB found 0 allocation errors and {found.Count} consistency errors in database '{db.Name}'.");
             if (found.Count > 0) Message($"repair_allow_data_loss is the minimum repair level for the errors found by DBCC CHECKDB ({db.Name}).");
             else if (repair != null) db.State = 0;
+        }
+
+        /// <summary>DBCC SHRINKDATABASE ({0 | 'name'}[, ...]): the database's SQLite file rewritten without its free pages (VACUUM).</summary>
+        void ShrinkDb(List<Tok> s)
+        {
+            var db = s.Count > 3 && s[2].Is("(") && s[3].Text != "0" ? Catalog.Get(s[3].Text) : Db;
+            if (db.Path == null) return;
+            CheckAccess(db);
+            using (var c = OpenFile(db.Path)) using (var cmd = new SqliteCommand("VACUUM", c)) cmd.ExecuteNonQuery();
         }
 
         // ---------------------------------------------------------------- DDL

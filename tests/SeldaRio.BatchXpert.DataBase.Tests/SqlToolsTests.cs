@@ -42,5 +42,23 @@ namespace SeldaRio.BatchXpert.DataBase.Tests
                 File.Delete(backup);
             }
         }
+
+        [Fact]
+        public void SQLTools_ShrinkDatabaseGivesBackTheSpaceOfDeletedRows()
+        {
+            string con = _sql.ConnectionString("ShrinkTest");
+            SQLTools.CreateDatabase(con);
+            _sql.Execute("ShrinkTest", "CREATE TABLE T (TXT nvarchar(max))");
+            _sql.Execute("ShrinkTest", "INSERT INTO T (TXT) VALUES (@t)", "@t", new string('x', 4000));
+            for (int i = 0; i < 8; i++) _sql.Execute("ShrinkTest", "INSERT INTO T (TXT) SELECT TXT FROM T");
+            _sql.Execute("ShrinkTest", "DELETE FROM T");
+            string before = SQLTools.GetDatabaseSize(con);
+
+            SQLTools.ShrinkDatabase(con);
+
+            Assert.True(double.Parse(SQLTools.GetDatabaseSize(con).Split(' ')[0], System.Globalization.CultureInfo.InvariantCulture) <
+                        double.Parse(before.Split(' ')[0], System.Globalization.CultureInfo.InvariantCulture), before + " stayed");
+            SQLTools.DropDatabase(new SqlConnection(con));
+        }
     }
 }
