@@ -56,7 +56,7 @@ Public Class CommandLineHandler
     pArser.Arguments.Add(SilentCmdArg)
 
     Try
-      pArser.DefaultCmdLineHandling()
+      pArser.Parse(Environment.GetCommandLineArgs().Skip(1))
       Dim Action As EnumAction = EnumAction.None
       Dim sqlstring As String = ""
       ' Each action check throws if an earlier one already set Action, so any two action flags
@@ -102,8 +102,8 @@ Public Class CommandLineHandler
         Case EnumAction.Backup
           If Not FilenameCmdArg.wasPresent Then Throw New ArgumentException("You must specify an .bak for where the backup will be stored")
           Dim FileName As String = FilenameCmdArg.Value.FullName
-          ' Inserts " yyyy.MM.dd hh_mm" before the extension. Here hh is the 12-hour hour.
-          If DateCmdArg.wasPresent Then FileName = FileTools.ApendFileNameWithoutExtension(FileName, " " + DateTime.Now.ToString("yyyy.MM.dd hh_mm"))
+          ' Inserts " yyyy.MM.dd HH_mm" before the extension.
+          If DateCmdArg.wasPresent Then FileName = FileTools.ApendFileNameWithoutExtension(FileName, " " + DateTime.Now.ToString("yyyy.MM.dd HH_mm"))
           DoBackup(FileName, sqlstring)
         Case EnumAction.BackupAll
           DoBackupAllDatabases(sqlstring)

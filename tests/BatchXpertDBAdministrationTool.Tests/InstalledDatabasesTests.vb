@@ -16,13 +16,28 @@ Public Class InstalledDatabasesTests
     <Fact>
     Public Sub BackupThenRestoreBringsBackRowsDeletedInBetween()
         _Sql.Scalar("BDE", "INSERT INTO BDE_MANUAL_OP (TELEGR_NO, TIME_ID) VALUES (7, GETDATE())")
-        Dim backup As String = SqlStandInFixture.Quoted(Path.Combine(_Sql.Folder, "BDE.bak"))
+        Dim backup As String = SqlStandInFixture.Quoted(Path.Combine(_Sql.Folder, "BDE with space.bak"))
         Dim bde As String = SqlStandInFixture.Quoted(_Sql.ConnectionString("BDE"))
         Assert.Equal(0, _Sql.RunTool("-backup", "-f=" & backup, "-sql=" & bde))
         _Sql.Scalar("BDE", "DELETE FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")
 
         Assert.Equal(0, _Sql.RunTool("-restore", "-f=" & backup, "-sql=" & bde))
         Assert.Equal(1, CInt(_Sql.Scalar("BDE", "SELECT COUNT(*) FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")))
+    End Sub
+
+    <Fact>
+    Public Sub BackupWithDateNamesTheFileAfterThe24HourClock()
+        ' The tool runs in the time zone (Etc/GMT-14 … Etc/GMT+12) where it is now about a quarter past three in the afternoon.
+        Dim offset As Integer = CInt(Math.Round(15.25 - DateTime.UtcNow.TimeOfDay.TotalHours + 24)) Mod 24
+        If offset > 14 Then offset -= 24
+        Dim folder As String = Directory.CreateDirectory(Path.Combine(_Sql.Folder, "dated")).FullName
+        Environment.SetEnvironmentVariable("TZ", "Etc/GMT" & If(offset > 0, "-", "+") & Math.Abs(offset))
+        Try
+            Assert.Equal(0, _Sql.RunTool("-backup", "-date", "-f=" & SqlStandInFixture.Quoted(Path.Combine(folder, "BDE.bak")), "-sql=" & SqlStandInFixture.Quoted(_Sql.ConnectionString("BDE"))))
+        Finally
+            Environment.SetEnvironmentVariable("TZ", Nothing)
+        End Try
+        Assert.Matches(" 1[45]_\d\d\.bak$", Directory.GetFiles(folder).Single())
     End Sub
 
     <Fact>

@@ -10,11 +10,6 @@ Public Class SqlStandInFixture
         MyBase.New(Path.Combine(Path.GetTempPath(), "DBAdministrationTool.Tests." & Guid.NewGuid().ToString("N")), "sql")
     End Sub
 
-    ''' <summary>A connection string without blanks: the tool's command-line parser takes a quoted value only where the shell leaves the quotes.</summary>
-    Public Overrides Function ConnectionString(database As String) As String
-        Return String.Format("Server=127.0.0.1,{0};Database={1};UID=sa;PWD=sa;Pooling=false", Port, database)
-    End Function
-
     ''' <summary>Writes a BatchXpert.config into the folder that points the suite's connections at the stand-in; its path.</summary>
     Public Overloads Function WriteBatchXpertConfig(folder As String) As String
         Dim config As String = Path.Combine(folder, "BatchXpert.config")
@@ -26,9 +21,9 @@ Public Class SqlStandInFixture
         Return config
     End Function
 
-    ''' <summary>A value for the tool's command line, in quotes that reach it (paths here hold no blanks).</summary>
+    ''' <summary>A value for the tool's command line, in quotes, so that it reaches the tool whole also with a blank.</summary>
     Public Shared Function Quoted(value As String) As String
-        Return "\""" & value & "\"""
+        Return """" & value & """"
     End Function
 
     ''' <summary>Runs the tool's command line; its exit code (-1 reads 255 under Mono).</summary>
@@ -41,7 +36,10 @@ Public Class SqlStandInFixture
         ' The installation is the tool's own folder (the window test points this process elsewhere).
         info.EnvironmentVariables.Remove("BX_INSTALLATION_PATH")
         Using tool As Process = Process.Start(info)
-            tool.WaitForExit()
+            If Not tool.WaitForExit(60000) Then
+                tool.Kill()
+                Throw New TimeoutException("the tool did not end within a minute (its window opened?): " & line)
+            End If
             Return If(tool.ExitCode = 255, -1, tool.ExitCode)
         End Using
     End Function
