@@ -398,7 +398,7 @@ Public Class FileSyncManager
 
         'in directories the fileDate is appended to the folder not to the file. 
         'this prevents broken paths. Creating file name breaks when the filenames length gets to long
-        fname &= " " & fileDate.ToString("yyyy.MM.dd hh_mm_ss")
+        fname &= " " & fileDate.ToString("yyyy.MM.dd HH_mm_ss")
         ' One folder per directory snapshot date. An existing folder with the same name is reused
         ' as it is.
         Return New DirectoryInfo(Path.Combine(SyncDirectory.FullName, fname))

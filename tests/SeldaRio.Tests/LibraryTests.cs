@@ -151,6 +151,12 @@ namespace SeldaRio.Tests
         }
 
         [Fact]
+        public void FileTools_names_a_dated_copy_on_the_24_hour_clock()
+        {
+            Assert.Equal("GpUsers 2026.12.15 13_05_09.XML", SeldaRio.FileSystem.FileTools.ApendFileNameDate("GpUsers.XML", new DateTime(2026, 12, 15, 13, 5, 9)));
+        }
+
+        [Fact]
         public void CSV_written_from_a_table_reads_back_and_reports_surplus_fields()
         {
             var table = new DataTable();

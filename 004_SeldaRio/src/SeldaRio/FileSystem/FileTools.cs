@@ -52,9 +52,8 @@ namespace SeldaRio.FileSystem
 
         public static String ApendFileNameDate(String filename, DateTime d)
         {
-            // "hh" is the 12-hour clock without AM/PM, so 01:00 and 13:00 give the same name;
             // underscores replace colons, which are not allowed in file names.
-            return ApendFileNameWithoutExtension(filename, " " + d.ToString("yyyy.MM.dd hh_mm_ss"));
+            return ApendFileNameWithoutExtension(filename, " " + d.ToString("yyyy.MM.dd HH_mm_ss"));
         }
 
         public static String ApendFileNameDate(String filename)
