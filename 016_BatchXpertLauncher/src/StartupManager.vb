@@ -748,9 +748,16 @@ Public Class StartupManager
             Dim LauncherName As String = Process.GetCurrentProcess.ProcessName
 
             For Each CurrentProcess As Process In System.Diagnostics.Process.GetProcesses ' to get All processes running
+                ' A process that ended since the list was taken has no name any more and is skipped.
+                Dim ProcessName As String
+                Try
+                    ProcessName = CurrentProcess.ProcessName
+                Catch ex As InvalidOperationException
+                    Continue For
+                End Try
                 ' The launcher itself and the four named tools are left running. A process
                 ' matches only when its name equals an executable's base name.
-                If Not CurrentProcess.ProcessName = LauncherName Then 'do not close myself
+                If Not ProcessName = LauncherName Then 'do not close myself
                     If Not CurrentProcess.ProcessName = "BatchXpert Project Administration Tool" Then
                         If Not CurrentProcess.ProcessName = "BatchXpert SyncService" Then
                             If Not CurrentProcess.ProcessName = "BatchXpert Management Console" Then

@@ -11,9 +11,9 @@ Imports SeldaRio.BatchXpert.Configuration
 ''' free loopback port; a project folder "Plant" with its three database files (made with the shipped scripts, then
 ''' detached), PROJECT_INFORMATION naming the plant, the visualisation project plant.gpp (with its folder) and the
 ''' project file; the installation folder with BatchXpert.config pointing at both. The SCADA runtime stand-in
-''' (Gp8Komm.exe beside the tests) is the visualisation the launcher starts, on a free port (GALDATIA_PORT). Two
-''' programs of the installation are small shell scripts that note their start: "BxUpdateReportTokens.exe" (a tool not
-''' in this repository) and "BatchXpert Management Console.exe".
+''' (Gp8Komm.exe beside the tests) is the visualisation the launcher starts, on a free port (GALDATIA_PORT). The
+''' installation's "Tools/Commandline Tools" is the folder of the tests, which holds BxUpdateReportTokens.exe.
+''' "BatchXpert Management Console.exe" is a small shell script that notes its start.
 ''' </summary>
 Public NotInheritable Class LauncherFixture
     Implements IDisposable
@@ -71,7 +71,8 @@ Public NotInheritable Class LauncherFixture
             settings.ProjectFileName = ProjectFileName
             settings.Save()
 
-            Script("BxUpdateReportTokens.exe")
+            Directory.CreateDirectory(Path.Combine(Installation, "Tools"))
+            Process.Start("ln", "-s """ & TestFolder & """ """ & Path.Combine(Installation, "Tools", "Commandline Tools") & """").WaitForExit(10000)
             Script("BatchXpert Management Console.exe")
         Catch
             Dispose()
@@ -83,7 +84,7 @@ Public NotInheritable Class LauncherFixture
         Return String.Format("Data Source=127.0.0.1,{0};Initial Catalog={1};User ID=sa;Password=sa;Pooling=false", SqlPort, catalog)
     End Function
 
-    ''' <summary>the arguments of each start of one of the two script programs, one line a start</summary>
+    ''' <summary>the arguments of each start of the script program, one line a start</summary>
     Public Function Starts(program As String) As String()
         Dim record As String = Path.Combine(Installation, program & ".starts")
         Return If(File.Exists(record), File.ReadAllLines(record), {})
@@ -108,7 +109,7 @@ Public NotInheritable Class LauncherFixture
     Private Sub Script(program As String)
         Dim file As String = Path.Combine(Installation, program)
         IO.File.WriteAllText(file, "#!/bin/sh" & vbLf & "echo ""$@"" >> ""$0.starts""" & vbLf)
-        Process.Start("chmod", "+x """ & file & """").WaitForExit()
+        Process.Start("chmod", "+x """ & file & """").WaitForExit(10000)
     End Sub
 
     Private Shared Function RepositoryRoot() As String

@@ -37,7 +37,7 @@ Public Class LauncherTests
                                  End Sub)
             _Thread.SetApartmentState(ApartmentState.STA)
             _Thread.Start()
-            created.Wait()
+            Assert.True(created.Wait(30000), "Main was not created")
         End Sub
 
         Public ReadOnly Property Ended As Boolean
@@ -52,13 +52,14 @@ Public Class LauncherTests
             While Not condition()
                 If DateTime.Now > deadline Then Return False
                 Try
+                    ' Under Mono, Invoke waits for ever when Main closes before the call has run; this wait is bounded.
                     If Form.IsHandleCreated AndAlso Not Form.IsDisposed Then
-                        Form.Invoke(Sub()
-                                        For Each dialog In Application.OpenForms.OfType(Of SeldaRio.Forms.ExceptionDialog)().ToList()
-                                            dialog.Close()
-                                            ErrorDialogsClosed += 1
-                                        Next
-                                    End Sub)
+                        Form.BeginInvoke(Sub()
+                                             For Each dialog In Application.OpenForms.OfType(Of SeldaRio.Forms.ExceptionDialog)().ToList()
+                                                 dialog.Close()
+                                                 ErrorDialogsClosed += 1
+                                             Next
+                                         End Sub).AsyncWaitHandle.WaitOne(10000)
                     End If
                 Catch ex As Exception When TypeOf ex Is ObjectDisposedException OrElse TypeOf ex Is InvalidOperationException
                 End Try
@@ -74,7 +75,7 @@ Public Class LauncherTests
 
         ''' <summary>shuts the system down from this process (as the tray menu does after its warning); Main closes</summary>
         Public Sub ShutDown()
-            StartupManager.Instance.ShutDown()
+            StartupManager.Instance.BeginShutdown()
             Assert.True(WaitFor(Function() Ended, 30), "Main did not close after the shutdown")
         End Sub
     End Class
@@ -88,8 +89,8 @@ Public Class LauncherTests
             Assert.Equal("Test plant", StartupManager.Instance.CurrentProject.ProjectName)
             Assert.Equal("P-16", StartupManager.Instance.CurrentProject.ProjectID)
             Assert.True(SQLTools.DatabaseExists(_Plant.ConnectionString("Material")))
-            ' The report tokens were updated for the project's report folder.
-            Assert.Contains("-dir=" & _Plant.ProjectFolder & "\Reports", _Plant.Starts("BxUpdateReportTokens.exe"))
+            ' The default report templates were written to the project's report folder.
+            Assert.True(File.Exists(Path.Combine(_Plant.ProjectFolder, "Reports", "BatchTrace", "Default.rtf")))
             ' The visualisation settings were written beside the visualisation project, which runs.
             Assert.Contains("BatchConfig", File.ReadAllText(Path.Combine(_Plant.ProjectFolder, "plant", "BX.ini")))
             Assert.True(_Plant.RuntimeAnswers())
