@@ -30,6 +30,14 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub BackupWithAnUnknownTemplateLogsTheError()
+        Dim backup As String = Path.Combine(_Project.Folder, "out", "Bogus.bxbak")
+        Assert.Equal(-1, _Project.RunTool("-backup", "-template=bogus", "-dest=""" & backup & """", "-silent"))
+        Dim log As String = Path.Combine(_Project.Folder, "data", "Log", "BatchXpert Project Administration Tool.log")
+        Assert.Contains("Selected Template not found", File.ReadAllText(log))
+    End Sub
+
+    <Fact>
     Public Sub RestoreBringsBackDeletedFilesAndRows()
         Dim backup As String = Path.Combine(_Project.Folder, "out", "Restore.bxbak")
         Assert.Equal(0, _Project.RunTool("-backup", "-template=full", "-dest=""" & backup & """", "-silent"))

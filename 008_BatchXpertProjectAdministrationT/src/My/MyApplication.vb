@@ -14,6 +14,10 @@ Namespace My
             Me.ShutDownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterAllFormsClose
         End Sub
 
+        Private Sub MyApplication_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
+            SeldaRio.BatchXpert.Environment.BxApplicationBase.Init()
+        End Sub
+
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.BatchXpert_Project_Administration_Tool.AppStartupHandler
         End Sub

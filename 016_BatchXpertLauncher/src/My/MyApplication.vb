@@ -5,6 +5,10 @@ Namespace My
     ''' </summary>
     Partial Friend Class MyApplication
 
+        Private Sub MyApplication_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
+            SeldaRio.BatchXpert.Environment.BxApplicationBase.Init()
+        End Sub
+
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = New Global.BatchXpert_Launcher.Main
         End Sub

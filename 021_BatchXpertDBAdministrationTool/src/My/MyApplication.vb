@@ -13,6 +13,10 @@ Namespace My
             Me.ShutDownStyle = Global.Microsoft.VisualBasic.ApplicationServices.ShutdownMode.AfterMainFormCloses
         End Sub
 
+        Private Sub MyApplication_Startup(sender As Object, e As ApplicationServices.StartupEventArgs) Handles Me.Startup
+            SeldaRio.BatchXpert.Environment.BxApplicationBase.Init()
+        End Sub
+
         Protected Overrides Sub OnCreateMainForm()
             Me.MainForm = Global.BatchXpert_DB_Administration_Tool.Main
         End Sub
