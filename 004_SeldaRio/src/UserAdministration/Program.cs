@@ -1,0 +1,21 @@
+using System;
+using System.Windows.Forms;
+using SeldaRio.BatchXpert.Environment;
+using SeldaRio.BatchXpert.User.Administration;
+
+namespace BatchXpert_User_Administration
+{
+    /// <summary>
+    /// Start of the program: the user administration dialog on the user database of BatchXpert.config.
+    /// </summary>
+    internal static class Program
+    {
+        [STAThread]
+        public static void Main()
+        {
+            BxApplicationBase.Init();
+            Application.EnableVisualStyles();
+            Application.Run(new UserAdministationDialog(new UserConfig()));
+        }
+    }
+}
