@@ -35,8 +35,7 @@ Public Class BatchReportView
     Private Sub SetupSettingsBindings()
         With UnitsTreeView
             Dim tmpBinding As New Binding("IconSize", My.Settings, "TreeViewImageSize", True)
-            ' The setting's value is turned into IconSizeType by name. A value that names no
-            ' member makes Enum.Parse throw.
+            ' The setting's index is turned into IconSizeType.
             AddHandler tmpBinding.Format, Sub(sender As Object, args As ConvertEventArgs)
                                               args.Value = [Enum].Parse(GetType(SeldaRio.BatchXpert.Forms.IconSizeType), CStr(My.Settings.TreeViewImageSize))
                                           End Sub

@@ -240,9 +240,8 @@ Public Class ManualOperationsView
 
         Dim iconSizeBinding As New System.Windows.Forms.Binding("IconSize", My.Settings, "TreeViewImageSize", True)
         AddHandler iconSizeBinding.Format, Sub(mySender As Object, ConvertArgs As System.Windows.Forms.ConvertEventArgs)
-                                               ' The setting is stored as a string and parsed into
-                                               ' IconSizeType here, so a value that is not a member
-                                               ' name throws during formatting.
+                                               ' The setting holds the index of IconSizeType, as
+                                               ' the settings dialog stores it.
                                                ConvertArgs.Value = [Enum].Parse(GetType(IconSizeType), My.Settings.TreeViewImageSize)
                                            End Sub
         Me.ManOpGroupTreeView.DataBindings.Add(iconSizeBinding)

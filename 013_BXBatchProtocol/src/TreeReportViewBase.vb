@@ -180,8 +180,8 @@ Partial Public Class TreeReportViewBase
     Private Shared Function SetUpTreeView() As BatchTreeView
         Dim treeview As New BatchTreeView
         Dim iconBinding As New Binding("IconSize", My.Settings, "TreeViewImageSize", True)
-        ' The setting holds an enum name as a string. Enum.Parse turns it into IconSizeType and
-        ' throws if the name is not a member.
+        ' The setting holds the index of IconSizeType, as the settings dialog stores it; Enum.Parse
+        ' turns it into the member of that value.
         AddHandler iconBinding.Format, Sub(sender, ev)
                                            ev.Value = [Enum].Parse(GetType(IconSizeType), My.Settings.TreeViewImageSize)
                                        End Sub

@@ -263,4 +263,31 @@ Public Class ProtocolTests
         view.Save()
         Assert.True(New FileInfo(file).Length > 1000)
     End Sub
+
+    <Fact>
+    Public Sub SettingsDialogSetsTheViewsIconSizeAndSavesEverySetting()
+        Activate(Of ManualOperationsView)("_ManualOperations")
+        Dim tree = Activate(Of BatchReportView)("_BatchReport").BatchTreeView
+        ' the views write their icon size back, as when they are left
+        tree.DataBindings("IconSize").WriteValue()
+        Dim dialog As New SettingsForm
+        dialog.Show()
+        Assert.Equal(0, Member(Of ComboBox)(dialog, "comboBoxTVIconSize").SelectedIndex)
+        Member(Of NumericUpDown)(dialog, "numericUpDownTVFontSize").Value = 12
+        Member(Of ComboBox)(dialog, "comboBoxTVIconSize").SelectedIndex = 1
+        Member(Of Button)(dialog, "buttonOK").PerformClick()
+        Assert.Equal(IconSizeType.Medium, tree.IconSize)
+        Assert.Equal(12, tree.Font.Size)
+
+        ' the next start reads what was saved
+        Dim settings = CType(GetType(SettingsForm).Assembly.GetType("BXBatchProtocol.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+        settings.Reload()
+        Assert.Equal("Time", settings("BatchTreeOrderBy"))
+        Assert.Equal("byTime", settings("ManOpOrderBy"))
+        dialog = New SettingsForm
+        dialog.Show()
+        Assert.Equal(1, Member(Of ComboBox)(dialog, "comboBoxTVIconSize").SelectedIndex)
+        Assert.Equal(12D, Member(Of NumericUpDown)(dialog, "numericUpDownTVFontSize").Value)
+        Member(Of Button)(dialog, "buttonDefault").PerformClick()
+    End Sub
 End Class

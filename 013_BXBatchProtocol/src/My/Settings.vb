@@ -18,6 +18,37 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>
+        ''' Mono writes a setting that was not set in this run as an empty value, which a String setting reads back as
+        ''' "" (Enum.Parse of BatchTreeOrderBy then fails at the next start); so each one is given its value first.
+        ''' </summary>
+        Private Sub MySettings_SettingsSaving(sender As Object, e As Global.System.ComponentModel.CancelEventArgs) Handles Me.SettingsSaving
+            For Each value As Global.System.Configuration.SettingsPropertyValue In PropertyValues
+                value.PropertyValue = value.PropertyValue
+            Next
+        End Sub
+
+        ''' <summary>
+        ''' Mono's data bindings follow a "&lt;setting&gt;Changed" event of their source, not PropertyChanged: so the
+        ''' views bound to the fonts and the icon size take a change from the settings dialog at once.
+        ''' </summary>
+        Public Event TreeViewImageSizeChanged As EventHandler
+        Public Event TreeViewFontChanged As EventHandler
+        Public Event DetailViewFontChanged As EventHandler
+        Public Event RibbonFontChanged As EventHandler
+        Public Event RibbonTabFontChanged As EventHandler
+
+        Protected Overrides Sub OnPropertyChanged(sender As Object, e As Global.System.ComponentModel.PropertyChangedEventArgs)
+            MyBase.OnPropertyChanged(sender, e)
+            Select Case e.PropertyName
+                Case "TreeViewImageSize" : RaiseEvent TreeViewImageSizeChanged(Me, EventArgs.Empty)
+                Case "TreeViewFont" : RaiseEvent TreeViewFontChanged(Me, EventArgs.Empty)
+                Case "DetailViewFont" : RaiseEvent DetailViewFontChanged(Me, EventArgs.Empty)
+                Case "RibbonFont" : RaiseEvent RibbonFontChanged(Me, EventArgs.Empty)
+                Case "RibbonTabFont" : RaiseEvent RibbonTabFontChanged(Me, EventArgs.Empty)
+            End Select
+        End Sub
+
         <Global.System.Configuration.UserScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("False")>
         Public Property Maximized() As Boolean
@@ -96,15 +127,15 @@ Namespace My
         End Property
 
         ''' <summary>
-        ''' The icon size (IconSizeType) as text; the settings dialog stores the index of its choice.
+        ''' The icon size as the index of IconSizeType, the index of the settings dialog's choice.
         ''' </summary>
         <Global.System.Configuration.UserScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("0")>
-        Public Property TreeViewImageSize() As String
+        Public Property TreeViewImageSize() As Integer
             Get
-                Return CType(Me("TreeViewImageSize"), String)
+                Return CType(Me("TreeViewImageSize"), Integer)
             End Get
-            Set(ByVal value As String)
+            Set(ByVal value As Integer)
                 Me("TreeViewImageSize") = value
             End Set
         End Property
