@@ -1,10 +1,17 @@
 #!/usr/bin/env bash
-# Installs what is missing (Mono, Xvfb, gcc), builds every project of BatchXpert.sln into bin/ and runs every test
-# project under tests/ with xunit's console runner under Mono. Ends on the line "N passed, N failed".
+# Installs what is missing (Mono, Xvfb, gcc, CUPS with a PDF printer), builds every project of BatchXpert.sln into
+# bin/ and runs every test project under tests/ with xunit's console runner under Mono. Ends on the line
+# "N passed, N failed".
 set -u
 cd "$(dirname "$0")"
-if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v gcc >/dev/null; then
-  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb gcc >/dev/null || exit 1
+if ! command -v mono >/dev/null || ! command -v xvfb-run >/dev/null || ! command -v gcc >/dev/null || ! command -v cupsd >/dev/null; then
+  apt-get update -qq && DEBIAN_FRONTEND=noninteractive apt-get install -y -qq mono-complete xvfb gcc cups printer-driver-cups-pdf >/dev/null || exit 1
+fi
+# the printer stand-in: CUPS with one PDF printer "PDF" as the default (its files land in ~/PDF)
+if ! lpstat -p PDF >/dev/null 2>&1; then
+  lpstat -r 2>/dev/null | grep -q 'is running' || cupsd
+  for i in $(seq 40); do lpstat -r 2>/dev/null | grep -q 'is running' && break; sleep 0.5; done
+  lpadmin -p PDF -v cups-pdf:/ -E -P /usr/share/ppd/cups-pdf/CUPS-PDF_opt.ppd 2>/dev/null && lpoptions -d PDF >/dev/null
 fi
 export MONO_IOMAP=all
 dotnet build BatchXpert.sln -nologo -v q -clp:ErrorsOnly || { echo "0 passed, 1 failed"; exit 1; }

@@ -78,10 +78,10 @@ Public Class ProtocolTests
     End Function
 
     ''' <summary>
-    ''' Lets the next modal dialog that opens be handled by the given action (a timer on this thread). Mono's print
-    ''' preview reports in a message box that it found no printer; unless a message box is awaited, such a box is closed.
+    ''' Lets the next modal dialog that opens be handled by the given action (a timer on this thread); unless a message
+    ''' box is awaited, one that comes up is closed.
     ''' </summary>
-    Private Sub OnDialog(handler As Action(Of Form), Optional messageBox As Boolean = False)
+    Private Function OnDialog(handler As Action(Of Form), Optional messageBox As Boolean = False) As Timer
         Dim timer As New Timer With {.Interval = 200}
         AddHandler timer.Tick, Sub()
                                    Dim dialog = Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot _Main AndAlso f.Modal)
@@ -94,7 +94,8 @@ Public Class ProtocolTests
                                    handler(dialog)
                                End Sub
         timer.Start()
-    End Sub
+        Return timer
+    End Function
 
     ''' <summary>answers the next file dialog with the given file name</summary>
     Private Sub SaveAs(fileName As String)
@@ -219,7 +220,15 @@ Public Class ProtocolTests
         view.SelectedBatch = GetBatch(102)
         WaitFor(Function() Not worker.isBusy)
         view.SelectedBatch = GetBatch(101)
-        WaitFor(Function() Not worker.isBusy AndAlso Member(Of SeldaRio.Forms.Printing.AdvancedPrintPreviewControl)(view, "PrintPreviewControl").Document IsNot Nothing)
+        Dim preview = Member(Of SeldaRio.Forms.Printing.AdvancedPrintPreviewControl)(view, "PrintPreviewControl")
+        WaitFor(Function() Not worker.isBusy AndAlso preview.Document IsNot Nothing)
+        ' the preview lays the summary out on the printer's page: a white page on its grey ground
+        Using image As New System.Drawing.Bitmap(preview.Width, preview.Height)
+            Dim noPrinterBox = OnDialog(Sub(box) box.Close(), True)
+            preview.DrawToBitmap(image, New System.Drawing.Rectangle(System.Drawing.Point.Empty, image.Size))
+            noPrinterBox.Stop()
+            Assert.True(Enumerable.Range(0, image.Height).Count(Function(y) image.GetPixel(image.Width \ 2, y).ToArgb() = System.Drawing.Color.White.ToArgb()) > image.Height \ 4)
+        End Using
         Dim file = OutputFile("Summary 4711.rtf")
         SaveAs(file)
         view.Save()
