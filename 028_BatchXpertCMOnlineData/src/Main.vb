@@ -707,7 +707,7 @@ Public Class Main
 
     Private Sub RibbonButtonPrint_Click(sender As System.Object, e As System.EventArgs) Handles RibbonButtonPrint.Click
         Dim Dialog As New System.Windows.Forms.PrintDialog With {.Document = SeldaRio.Forms.Printing.PrintHelper.PrintListView(Me.CmListView.ListView, "Tag values")}
-        Dialog.ShowDialog()
+        If Dialog.ShowDialog() = DialogResult.OK Then Dialog.Document.Print()
     End Sub
 
     Private Sub RibbonOrbMenuItemExit_Click(sender As System.Object, e As System.EventArgs) Handles RibbonOrbMenuItemExit.Click

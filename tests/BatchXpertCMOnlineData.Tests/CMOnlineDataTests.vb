@@ -126,7 +126,27 @@ Public Class CMOnlineDataTests
                     Return preview IsNot Nothing
                 End Function)
         Assert.Equal("Tag values", CStr(window.Invoke(Function() preview.Document.DocumentName)))
-        window.Invoke(Sub() preview.Close())
+        ' the dialog's result ends its modal loop also where the loop has not yet begun (Close would be lost)
+        window.Invoke(Sub() preview.DialogResult = DialogResult.Cancel)
+        Close(window, ui)
+    End Sub
+
+    <Fact>
+    Public Sub PrintSendsTheListToThePrinter()
+        ' the printer stand-in (CUPS' PDF printer) writes each job into the folder PDF of the user's home
+        Dim folder As String = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.UserProfile), "PDF")
+        Dim before As Integer = If(Directory.Exists(folder), Directory.GetFiles(folder).Length, 0)
+        Dim ui As Thread = Nothing
+        Dim window As Main = Open(ui)
+        ' Print, the second button of the Print panel on the Export tab; its print dialog is modal.
+        window.BeginInvoke(Sub() Find(Of Ribbon)(window).Tabs(1).Panels(2).Items(1).PerformClick())
+        Dim dialog As Form = Nothing
+        WaitFor(Function()
+                    dialog = CType(window.Invoke(Function() Application.OpenForms.Cast(Of Form)().FirstOrDefault(Function(f) f IsNot window)), Form)
+                    Return dialog IsNot Nothing
+                End Function)
+        window.Invoke(Sub() dialog.AcceptButton.PerformClick())
+        WaitFor(Function() Directory.Exists(folder) AndAlso Directory.GetFiles(folder).Length > before)
         Close(window, ui)
     End Sub
 
