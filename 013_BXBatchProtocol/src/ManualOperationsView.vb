@@ -224,11 +224,7 @@ Public Class ManualOperationsView
         Me.ManOpListView.ShowStationColumn = My.Settings.ShowManOpStation
     End Sub
 
-    ''' <summary>
-    ''' Shadows hides the base member, so a call made through a ReportViewBase reference does not
-    ''' reach this method.
-    ''' </summary>
-    Public Shadows Sub SaveSettings()
+    Public Overrides Sub SaveSettings()
         My.MySettings.Default.ManOpOrderBy = Me.ManOpGroupTreeView.GroupBy.ToString()
         ' Only the length of the range is stored, not its dates, so the next start shows a range
         ' of the same length ending at that start's toDate.

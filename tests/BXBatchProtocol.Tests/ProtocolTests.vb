@@ -173,6 +173,21 @@ Public Class ProtocolTests
     End Sub
 
     <Fact>
+    Public Sub ClosingTheWindowKeepsTheManualOperationsGrouping()
+        Dim view = Activate(Of ManualOperationsView)("_ManualOperations")
+        Dim closed = GetType(Main).GetMethod("Main_FormClosed", BindingFlags.Instance Or BindingFlags.NonPublic)
+        Try
+            view.GroupBy = SeldaRio.BatchXpert.DataBase.ManOpReader.EnumManOpGroupBy.byObject
+            closed.Invoke(_Main, {_Main, New FormClosedEventArgs(CloseReason.UserClosing)})
+            Dim settings = CType(GetType(Main).Assembly.GetType("BXBatchProtocol.My.MySettings").GetProperty("Default").GetValue(Nothing), Configuration.ApplicationSettingsBase)
+            Assert.Equal("byObject", settings("ManOpOrderBy"))
+        Finally
+            view.GroupBy = SeldaRio.BatchXpert.DataBase.ManOpReader.EnumManOpGroupBy.byTime
+            closed.Invoke(_Main, {_Main, New FormClosedEventArgs(CloseReason.UserClosing)})
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub ExportWritesRtfDirectlyAndXlsxThroughTheExportTool()
         Dim export As New ExportManOps(101)
         export.Show()
