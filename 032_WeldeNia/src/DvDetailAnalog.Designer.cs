@@ -49,8 +49,8 @@ namespace WeldeNia
       // comboBox1
       // 
       this.comboBox1.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bc_BindingSource, "BC_ENG_UNIT_TEXT", true));
-      this.comboBox1.DataSource = this.batchConfigDataSet;
-      this.comboBox1.DisplayMember = "BC_ENG_UNITS.TEXT_0";
+      this.comboBox1.DataSource = this.bCENGUNITSBindingSource;
+      this.comboBox1.DisplayMember = "TEXT_0";
       this.comboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;
       this.comboBox1.FormattingEnabled = true;
       resources.ApplyResources(this.comboBox1, "comboBox1");
@@ -59,6 +59,7 @@ namespace WeldeNia
       // 
       // bCENGUNITSBindingSource
       // 
+      this.bCENGUNITSBindingSource.DataMember = "BC_ENG_UNITS";
       this.bCENGUNITSBindingSource.DataSource = this.batchConfigDataSet;
       this.bCENGUNITSBindingSource.Position = 0;
       // 

@@ -20,17 +20,19 @@ namespace WeldeNia
         public void Bind(DataRow row, bool readOnly)
         {
             bindingSource.DataSource = row;
+            // The boxes are placed before they are bound: Mono binds a box when the binding is added or when its parent
+            // gets a binding context, and this group may have its context already (the actuator view's designer).
             var table = new TableLayoutPanel { ColumnCount = 2, Dock = DockStyle.Left, AutoSize = true };
+            Controls.Add(table);
             for (int i = 0; i < Columns.Length; i++)
             {
                 string column = Columns[i];
                 if (!row.Table.Columns.Contains(column)) continue;
                 var text = new TextBox { Width = 200, ReadOnly = readOnly };
-                text.DataBindings.Add("Text", bindingSource, column, true);
                 table.Controls.Add(new Label { Text = Captions[i], AutoSize = true, Anchor = AnchorStyles.Left });
                 table.Controls.Add(text);
+                text.DataBindings.Add("Text", bindingSource, column, true);
             }
-            Controls.Add(table);
         }
 
         public void EndEdit()

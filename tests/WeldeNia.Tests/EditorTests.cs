@@ -211,6 +211,27 @@ namespace WeldeNia.Tests
         }
 
         [Fact]
+        public void ModuleViewsShowTheRowsIoAddressAndUnit()
+        {
+            AddUser(7, "looker", "pw", 0x3);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "looker", "pw");
+                BatchConfigDataSet data = form.tvMain.Data;
+                Select(form, typeof(HwControlModuleTreeNode), data.BC_ACT.FindByBC_PLC_NONO(1, 1));
+                Assert.Equal("E1.0", BoundTextBox(form.GetDetailView(), "IO_ADRESS").Text);
+                Select(form, typeof(HwControlModuleTreeNode), data.BC_AIN.FindByBC_PLC_NONO(1, 1));
+                var unit = (ComboBox)typeof(DvDetailAnalog).GetField("comboBox1", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form.GetDetailView());
+                Assert.Equal("kg", unit.Text);
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
         public void ConfigurationCheckCloses()
         {
             AddUser(6, "checker", "pw", 0x3);
