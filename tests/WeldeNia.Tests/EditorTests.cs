@@ -188,7 +188,7 @@ namespace WeldeNia.Tests
         [Fact]
         public void EditsInAreaPhasePropertyAndModuleViewsAreSaved()
         {
-            AddUser(5, "editor", "pw", 0x3);
+            AddUser(5, "editor", "pw", 0xB);
             MainForm form = StartEditor();
             try
             {
