@@ -188,7 +188,7 @@ namespace WeldeNia.Tests
         [Fact]
         public void EditsInAreaPhasePropertyAndModuleViewsAreSaved()
         {
-            AddUser(5, "editor", "pw", 0x3);
+            AddUser(5, "editor", "pw", 0xB);
             MainForm form = StartEditor();
             try
             {
@@ -203,6 +203,27 @@ namespace WeldeNia.Tests
                 Assert.Equal("doses the batch", (string)_Db.Scalar("SELECT COMMENT FROM BC_PHASES WHERE ID = 1"));
                 Assert.Equal("read daily", (string)_Db.Scalar("SELECT COMMENT FROM BC_PROPERTIES WHERE ID = 1"));
                 Assert.Equal("level probe", (string)_Db.Scalar("SELECT COMMENT FROM BC_AIN WHERE BC_PLC_NO = 1 AND NO = 1"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void ModuleViewsShowTheRowsIoAddressAndUnit()
+        {
+            AddUser(7, "looker", "pw", 0x3);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "looker", "pw");
+                BatchConfigDataSet data = form.tvMain.Data;
+                Select(form, typeof(HwControlModuleTreeNode), data.BC_ACT.FindByBC_PLC_NONO(1, 1));
+                Assert.Equal("E1.0", BoundTextBox(form.GetDetailView(), "IO_ADRESS").Text);
+                Select(form, typeof(HwControlModuleTreeNode), data.BC_AIN.FindByBC_PLC_NONO(1, 1));
+                var unit = (ComboBox)typeof(DvDetailAnalog).GetField("comboBox1", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form.GetDetailView());
+                Assert.Equal("kg", unit.Text);
             }
             finally
             {
