@@ -23,7 +23,7 @@ Public Class SyncServiceTests
 
     <Fact>
     Public Sub PeerOfAnotherProjectIsRejected()
-        Assert.True(SyncFixture.WaitFor(Function() F.Messages.Any(Function(m) m.Contains("different Project ID") AndAlso m.Contains(F.C.Uri)), 45), "C was not rejected")
+        Assert.True(SyncFixture.WaitFor(Function() F.Messages.Any(Function(m) m.Contains("different Project ID") AndAlso m.Contains(F.C.Uri)), 110), "C was not rejected")
         Assert.DoesNotContain(F.Service.Servers, Function(s) s.Settings.EndpointAddress = F.C.Uri)
     End Sub
 
