@@ -15,7 +15,8 @@ namespace BatchXpert_User_Administration
         {
             BxApplicationBase.Init();
             Application.EnableVisualStyles();
-            Application.Run(new UserAdministationDialog(new UserConfig()));
+            // shown as a dialog: its OK and Cancel end it through DialogResult
+            new UserAdministationDialog(new UserConfig()).ShowDialog();
         }
     }
 }
