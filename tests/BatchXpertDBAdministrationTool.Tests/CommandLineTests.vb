@@ -22,7 +22,7 @@ Public Class CommandLineTests
             File.Delete(config)
         End Try
         Assert.Equal(3, CInt(_Sql.Scalar("master", "SELECT COUNT(*) FROM sys.databases WHERE name IN ('BDE', 'BatchConfig', 'Material')")))
-        Assert.Equal("1.0.0.0", _Sql.Scalar("BDE", "SELECT MAX(VERSION) FROM BDE_VERSION"))
+        Assert.Equal("1.6.0.0", _Sql.Scalar("BDE", "SELECT MAX(VERSION) FROM BDE_VERSION"))
     End Sub
 
     <Fact>

@@ -51,7 +51,7 @@ Public Class InstalledDatabasesTests
             Dim batches As Control = window.Controls.Find("TextBoxBatchCount", True).Single()
             Assert.Equal("2", WaitFor(Function() batches.Text, "2"))
             Dim administration As Control = batches.Parent.Parent
-            Assert.Equal("1.0.0.0", administration.Controls.Find("TextBoxBDEVersion", True).Single().Text)
+            Assert.Equal("1.6.0.0", administration.Controls.Find("TextBoxVersion", True).Single().Text)
 
             ' The age dialog opens modally: a timer answers it with one year.
             Dim answer As New System.Windows.Forms.Timer With {.Interval = 100}

@@ -132,7 +132,7 @@ Public Class LauncherTests
                 Assert.False(SQLTools.DatabaseExists(_Plant.ConnectionString(database)), database & " is still attached")
             Next
             Dim project As BatchXpertProjectFile = BatchXpertProjectFile.LoadNew(_Plant.ProjectFileName)
-            Assert.Equal("1.0.0.0", project.DataBaseVersion)
+            Assert.Equal("1.6.0.0", project.DataBaseVersion)
             Assert.Equal(project.LastStartedSQLServerVersion, project.DataBaseFileVersion)
         Finally
             run.ShutDown()
