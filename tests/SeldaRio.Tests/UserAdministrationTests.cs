@@ -68,5 +68,25 @@ namespace SeldaRio.Tests
             Assert.Equal("Brewers", _Sql.Scalar("Material", "SELECT NAME FROM U_ROLE WHERE ID = (SELECT U_ROLE_ID FROM U_USER_ROLE WHERE U_USER_ID = (SELECT ID FROM U_USER WHERE USER_NAME = @p0))", "carol"));
             Assert.Equal(2, Convert.ToInt32(_Sql.Scalar("Material", "SELECT COUNT(*) FROM U_ROLE_RIGHT WHERE U_ROLE_ID = (SELECT ID FROM U_ROLE WHERE NAME = @p0)", "Brewers")));
         }
+
+        [Fact]
+        public void RoleThatIsNotTheLast_IsRenamedAsTheGridMovesOn()
+        {
+            _Sql.CreateDatabases("Material");
+            _Sql.Execute("Material", "INSERT INTO U_ROLE (ID, NAME) VALUES (1, 'Keepers'), (2, 'Viewers')");
+            using (var dialog = new UserAdministationDialog(new UserConfig(_Sql.ConnectionString("Material"))))
+            {
+                dialog.ShowRoleEditor();
+                dialog.Show();
+                DataGridView grid = Grid(dialog, "U_ROLE");
+                grid.CurrentCell = grid.Rows[0].Cells[0];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = "KeepersZ";
+                grid.CurrentCell = grid.Rows[1].Cells[0]; // on to the next row, as Enter or Tab moves
+                dialog.Controls.OfType<FlowLayoutPanel>().Single().Controls.OfType<Button>().Single(b => b.Text == "OK").PerformClick();
+            }
+
+            Assert.Equal("KeepersZ", _Sql.Scalar("Material", "SELECT NAME FROM U_ROLE WHERE ID = @p0", 1));
+        }
     }
 }

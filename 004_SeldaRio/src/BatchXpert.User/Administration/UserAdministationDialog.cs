@@ -65,8 +65,9 @@ namespace SeldaRio.BatchXpert.User.Administration
             // cancels a typed row as the next one starts and, in an empty list, adds a blank row besides.
             var grid = new DataGridView { Dock = DockStyle.Fill, AutoGenerateColumns = false, AllowUserToAddRows = false, DataSource = Source };
             // a new row joins its table when its cell is written (the dialog ends only the user and role lists' edits);
-            // Mono's list then reports it as added a second time, and its grid shows it once only after a reset
-            grid.CellEndEdit += (s, e) => { Source.EndEdit(); Source.ResetBindings(false); };
+            // Mono's list then reports it as added a second time, and its grid shows it once only after a reset (a new
+            // row's only: a reset while Enter or Tab moves on to the next row throws in Mono's grid)
+            grid.CellEndEdit += (s, e) => { bool added = ((DataRowView)Source.Current).IsNew; Source.EndEdit(); if (added) Source.ResetBindings(false); };
             // a sorted list moves an edited row away, and Mono's grid then writes into the row that took its place
             Column.SortMode = DataGridViewColumnSortMode.NotSortable;
             grid.Columns.Add(Column);
