@@ -728,6 +728,9 @@ namespace Velvibex.GaldaTia.Mrs.Gui
             this.dataGridViewDetails.Columns["Record"].Visible = false;
             this.dataGridViewDetails.Columns["Hysteresis"].Visible = false;
             this.dataGridViewDetails.Columns["PreprocessingExpression"].Visible = false;
+            // Mono's grid adds a blank row when its own new row is entered, and a row typed there would be no
+            // channel of the recorder: channels are added with Channel > Add.
+            this.dataGridViewDetails.AllowUserToAddRows = false;
 
         }
 

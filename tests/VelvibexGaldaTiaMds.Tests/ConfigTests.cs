@@ -102,6 +102,47 @@ namespace VelvibexGaldaTiaMds.Tests
         }
 
         [Fact]
+        public void EnterOnTheLastChannelOfTheRecorderEditorsDetailsGridAddsNoChannel()
+        {
+            string folder = Path.Combine(runtime.Folder, "mrsd");
+            Directory.CreateDirectory(folder);
+            var saved = new Mrs.MeasurementRecordingSystem(folder, null, true);
+            var ring = saved.CreateRingBuffer("Archive", "", Path.Combine(folder, "Archive.gdf"), TimeSpan.FromSeconds(1), 1073741824);
+            saved.AddVariable(ring, "Plant:Temp", typeof(double));
+            saved.AddVariable(ring, "Plant:Level", typeof(int));
+            saved.SaveCurrentConfig();
+            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
+            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
+            string cwd = Environment.CurrentDirectory;
+            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
+            Type type = Assembly.Load("gp10mrsd").GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm");
+            var form = (Form)Activator.CreateInstance(type);
+            Func<string, object> field = name => type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+            try
+            {
+                form.Show();
+                ((TabControl)field("tabControl1")).SelectedTab = (TabPage)field("tabPageDetails");
+                var grid = (DataGridView)field("dataGridViewDetails");
+                grid.Focus();
+                grid.CurrentCell = grid.Rows[1].Cells["Unit"];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = "K";
+                typeof(DataGridView).GetMethod("ProcessDialogKey", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grid, new object[] { Keys.Enter });
+                Application.DoEvents();
+                var mrs = (Mrs.MeasurementRecordingSystem)field("mrs");
+                Assert.Equal("K", mrs.Variables[1].Unit);
+                Assert.Equal(2, grid.Rows.Count);
+            }
+            finally
+            {
+                form.Dispose();
+                Environment.CurrentDirectory = cwd;
+                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
+                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
+            }
+        }
+
+        [Fact]
         public void MeasurementViewOpensItsLayoutWithAChartOfTheArchive()
         {
             string meas = Path.Combine(runtime.Folder, "meas");
