@@ -80,6 +80,9 @@ Public Class BaseMaterialListView
         ' separately, so a user may add through the dialog without editing.
         DataGridView.Enabled = Globals.LoginManager.CurrentUserHasRight("MAT.EDIT_MATERIAL_BASIC")
         BindingSource.AllowNew = Globals.LoginManager.CurrentUserHasRight("MAT.ADD_MATERIAL_BASIC")
+        ' Base materials are added with the navigator's add button: Mono's grid stores a blank row
+        ' when its own new row is entered and leaves the typed one unsaved.
+        DataGridView.AllowUserToAddRows = False
         DataGridView.AllowUserToDeleteRows = Globals.LoginManager.CurrentUserHasRight("MAT.REMOVE_MATERIAL_BASIC")
         BindingNavigatorDeleteItem.Enabled = Globals.LoginManager.CurrentUserHasRight("MAT.REMOVE_MATERIAL_BASIC")
         BindingNavigatorAddNewItem.Enabled = Globals.LoginManager.CurrentUserHasRight("MAT.ADD_MATERIAL_BASIC")

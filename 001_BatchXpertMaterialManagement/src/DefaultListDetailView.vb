@@ -20,6 +20,9 @@ Partial Public Class DefaultListDetailView
 
         Label1.Text = ViewModel.ToString
         DataGridView.DataSource = List
+        ' Rows are added with the ribbon's New: Mono's grid stores a blank row when its own new row
+        ' is entered and leaves the typed one unsaved.
+        DataGridView.AllowUserToAddRows = False
         DataGridView.DataBindings.Add(New System.Windows.Forms.Binding("ReadOnly", ViewModel, "ReadOnly"))
 
         'Handle UI CultureChanges/ Update ToString Methods

@@ -61,8 +61,10 @@ Public Class MaterialListView
     ' Without the edit right the whole grid is disabled and takes no input at all.
     Me.DataGridView.Enabled = Globals.LoginManager.CurrentUserHasRight("MAT.EDIT_MATERIAL")
     ' The navigator has no AddNewItem, so its add button only opens the dialog in the click
-    ' handler. AllowNew governs the grid's own new row.
+    ' handler. The grid keeps no new row of its own: Mono's grid stores a blank row when its new
+    ' row is entered and leaves the typed one unsaved.
     Me.BindingSource.AllowNew = Globals.LoginManager.CurrentUserHasRight("MAT.ADD_MATERIAL")
+    Me.DataGridView.AllowUserToAddRows = False
     Me.DataGridView.AllowUserToDeleteRows = Globals.LoginManager.CurrentUserHasRight("MAT.REMOVE_MATERIAL")
     Me.BindingNavigatorDeleteItem.Enabled = Globals.LoginManager.CurrentUserHasRight("MAT.REMOVE_MATERIAL")
     Me.BindingNavigatorAddNewItem.Enabled = Globals.LoginManager.CurrentUserHasRight("MAT.ADD_MATERIAL")

@@ -80,6 +80,9 @@ Public Class MaterialTypeListView
         DataGridView.Enabled = LoginManager.CurrentUserHasRight("MAT.EDIT_MATERIAL_TYPE")
 
         BindingSource.AllowNew = LoginManager.CurrentUserHasRight("MAT.ADD_MATERIAL_TYPE")
+        ' Types are added with the navigator's add button: Mono's grid stores a blank row when its
+        ' own new row is entered and leaves the typed one unsaved.
+        DataGridView.AllowUserToAddRows = False
         DataGridView.AllowUserToDeleteRows = LoginManager.CurrentUserHasRight("MAT.REMOVE_MATERIAL_TYPE")
         BindingNavigatorDeleteItem.Enabled = LoginManager.CurrentUserHasRight("MAT.REMOVE_MATERIAL_TYPE")
         BindingNavigatorAddNewItem.Enabled = LoginManager.CurrentUserHasRight("MAT.ADD_MATERIAL_TYPE")

@@ -48,6 +48,9 @@ Public Class SupplierDetailView
 
     BindingSourceContacts.DataSource = dvSupplierContacts
     DataGridViewContacts.DataSource = BindingSourceContacts
+    ' Contacts are added with the navigator's add button: Mono's grid stores a blank row when its
+    ' own new row is entered and leaves the typed one unsaved.
+    DataGridViewContacts.AllowUserToAddRows = False
 
     'Datenbankrechte abfragen und Formularfelder entsprechend setzen
     RefreshContactsUserRights()

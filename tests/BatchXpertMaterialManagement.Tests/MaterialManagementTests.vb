@@ -98,6 +98,21 @@ Public Class MaterialManagementTests
     End Sub
 
     <Fact>
+    Public Sub MaterialGrid_DownIntoItsLastRowStoresNoBlankMaterial()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        SelectNode("Pale malt")
+        CType(_Main.Controls.Find("TabControlMain", True).Single(), TabControl).SelectedIndex = 1
+        Application.DoEvents()
+        Dim grid = CType(_Main.Controls.Find("DataGridView", True).Single(), DataGridView)
+        Dim count = _Db.Scalar("SELECT COUNT(*) FROM M_MATERIAL")
+        grid.CurrentCell = grid.Rows(CType(grid.DataSource, BindingSource).Count - 1).Cells(1)
+        GetType(Control).GetMethod("OnKeyDown", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(grid, {New KeyEventArgs(Keys.Down)})
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+
+        Assert.Equal(count, _Db.Scalar("SELECT COUNT(*) FROM M_MATERIAL"))
+    End Sub
+
+    <Fact>
     Public Sub Delete_IsRefusedWhileChildRowsExist()
         Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
         SelectNode("Pale malt")
