@@ -97,7 +97,7 @@ Public Class BaseMaterialListView
         ' reaches the list.
         Dim dialog As New DetailViewDialog(New BaseMaterialVM(TypedViewModel.TypedModel.NewM_MATERIAL_BASICRow, TypedViewModel.MaterialConfig))
         If dialog.ShowDialog = DialogResult.OK Then
-            BindingSource.Add(dialog.ViewModel.Model)
+            TypedViewModel.TypedModel.Rows.Add(DirectCast(dialog.ViewModel.Model, DataRow))
         End If
     End Sub
 

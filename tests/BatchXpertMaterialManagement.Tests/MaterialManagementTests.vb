@@ -98,6 +98,23 @@ Public Class MaterialManagementTests
     End Sub
 
     <Fact>
+    Public Sub BaseMaterial_AddedWithTheNavigatorIsSaved()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        SelectNode("Base materials")
+        Answer(Of DetailViewDialog)(Sub(dlg)
+                                        Dim name = CType(dlg.Controls.Find("TextBoxText_0", True).Single(), TextBox)
+                                        name.Text = "Yeast"
+                                        name.DataBindings("Text").WriteValue()
+                                        CType(dlg.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
+                                    End Sub)
+        Dim navigator = _Main.Controls.Find("BindingNavigator", True).OfType(Of BindingNavigator)().First(Function(n) n.Parent.Name = "TabPageBaseMaterials")
+        navigator.AddNewItem.PerformClick()
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+
+        Assert.Equal(1, CInt(_Db.Scalar("SELECT COUNT(*) FROM M_MATERIAL_BASIC WHERE TEXT_0 = 'Yeast'")))
+    End Sub
+
+    <Fact>
     Public Sub MaterialGrid_DownIntoItsLastRowStoresNoBlankMaterial()
         Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
         SelectNode("Pale malt")
