@@ -1,4 +1,5 @@
 using System;
+using System.ComponentModel;
 using System.Data;
 using System.Drawing.Printing;
 using System.Reflection;
@@ -49,6 +50,7 @@ namespace WeldeNia
             {
                 if (bs.DataSource == designerDataSet) bs.DataSource = batchConfigDataSet;
             }
+            UseNavigatorForNewRows(this);
             ReadOnly = !node.CanEdit();
             if (ReadOnly)
             {
@@ -74,6 +76,33 @@ namespace WeldeNia
             {
                 foreach (Control child in c.Controls) Lock(child);
                 c.ControlAdded += (s, e) => Lock(e.Control);
+            }
+        }
+
+        /// <summary>
+        /// Mono's grid stores a blank row when its own new row is entered and leaves the typed one unsaved: a grid
+        /// that would have one gets the navigator, bound to its rows, whose Add new adds the row to type into.
+        /// </summary>
+        private void UseNavigatorForNewRows(Control parent)
+        {
+            foreach (Control c in parent.Controls)
+            {
+                var grid = c as DataGridView;
+                if (grid == null) UseNavigatorForNewRows(c);
+                else if (grid.AllowUserToAddRows && grid.DataSource is BindingSource)
+                {
+                    var bs = (BindingSource)grid.DataSource;
+                    grid.AllowUserToAddRows = false;
+                    Navigator.BindingSource = bs;
+                    Navigator.Visible = true;
+                    // Mono's list reports an added row a second time once it is ended, and the grid then shows an
+                    // extra empty row until it is reset
+                    bs.ListChanged += (s, e) =>
+                    {
+                        if (e.ListChangedType == ListChangedType.ItemAdded && grid.IsHandleCreated && bs[e.NewIndex] is DataRowView && !((DataRowView)bs[e.NewIndex]).IsNew)
+                            grid.BeginInvoke((MethodInvoker)(() => bs.ResetBindings(false)));
+                    };
+                }
             }
         }
 

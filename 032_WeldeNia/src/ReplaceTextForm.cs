@@ -30,9 +30,9 @@ namespace WeldeNia
                 this.Checked = true;
 
 
-                this.Text = (string)_dr["TEXT_0"];
-                this.SubItems.Add((string)_dr["TEXT_1"]);
-                this.SubItems.Add((string)_dr["TEXT_2"]);
+                this.Text = _dr["TEXT_0"].ToString();
+                this.SubItems.Add(_dr["TEXT_1"].ToString());
+                this.SubItems.Add(_dr["TEXT_2"].ToString());
 
                 // Not every table has a COMMENT column, so an empty cell keeps the column count,
                 // and the type and path columns, aligned.
@@ -236,11 +236,11 @@ namespace WeldeNia
                 {
                     string s;
                     if (this.rbFindText0.Checked)
-                        s = (string)dr["TEXT_0"];
+                        s = dr["TEXT_0"].ToString();
                     else if (this.rbFindText1.Checked)
-                        s = (string)dr["TEXT_1"];
+                        s = dr["TEXT_1"].ToString();
                     else if (this.rbFindText2.Checked)
-                        s = (string)dr["TEXT_2"];
+                        s = dr["TEXT_2"].ToString();
                     else
                         return;
 

@@ -211,6 +211,35 @@ namespace WeldeNia.Tests
         }
 
         [Fact]
+        public void PhasesGridAddsARowThroughTheNavigatorOnly()
+        {
+            AddUser(8, "adder", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "adder", "pw");
+                Select(form, typeof(PhasesTreeNode), form.tvMain.Data.BC_CLASSES.FindByNO(1));
+                Control view = form.GetDetailView();
+                DataGridView grid = view.Controls.OfType<DataGridView>().Single();
+                int phases = (int)_Db.Scalar("SELECT COUNT(*) FROM BC_PHASES");
+                grid.CurrentCell = grid[0, grid.Rows.Count - 1];
+                typeof(Control).GetMethod("OnKeyDown", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(grid, new object[] { new KeyEventArgs(Keys.Down) });
+                view.Controls.OfType<BindingNavigator>().Single().AddNewItem.PerformClick();
+                grid.CurrentCell = grid.Rows[grid.Rows.Count - 1].Cells.Cast<DataGridViewCell>().Single(c => c.OwningColumn.DataPropertyName == "TEXT_0");
+                grid.CurrentCell.Value = "Stirring";
+                grid.CurrentCell = grid[0, 0];
+                Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+
+                Assert.Equal(phases + 1, (int)_Db.Scalar("SELECT COUNT(*) FROM BC_PHASES"));
+                Assert.Equal("Stirring", (string)_Db.Scalar("SELECT TEXT_0 FROM BC_PHASES WHERE ID = (SELECT MAX(ID) FROM BC_PHASES)"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
         public void ModuleViewsShowTheRowsIoAddressAndUnit()
         {
             AddUser(7, "looker", "pw", 0x3);
