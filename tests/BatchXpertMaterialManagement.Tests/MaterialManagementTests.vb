@@ -71,6 +71,16 @@ Public Class MaterialManagementTests
         AddHandler Application.Idle, handler
     End Sub
 
+    ''' <summary>Answers the New dialog that opens next with this English name and OK.</summary>
+    Private Shared Sub AnswerNewDialog(text As String)
+        Answer(Of DetailViewDialog)(Sub(dlg)
+                                        Dim name = CType(dlg.Controls.Find("TextBoxText_0", True).Single(), TextBox)
+                                        name.Text = text
+                                        name.DataBindings("Text").WriteValue()
+                                        CType(dlg.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
+                                    End Sub)
+    End Sub
+
     <Fact>
     Public Sub Tree_ShowsTheDatabaseRows()
         For Each name In {"Pale malt", "Bittering hops", "Pilsner malt", "Magnum pellets", "Northern Maltings", "Hop Farm"}
@@ -82,12 +92,7 @@ Public Class MaterialManagementTests
     Public Sub NewMaterial_IsSavedAndReadBackAfterRestart()
         Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
         SelectNode("Pale malt")
-        Answer(Of DetailViewDialog)(Sub(dlg)
-                                        Dim name = CType(dlg.Controls.Find("TextBoxText_0", True).Single(), TextBox)
-                                        name.Text = "Vienna malt"
-                                        name.DataBindings("Text").WriteValue()
-                                        CType(dlg.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
-                                    End Sub)
+        AnswerNewDialog("Vienna malt")
         Item(Of RibbonButton)("RibbonButtonNew").PerformClick()
         Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
         _Main.Dispose()
@@ -101,12 +106,7 @@ Public Class MaterialManagementTests
     Public Sub BaseMaterial_AddedWithTheNavigatorIsSaved()
         Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
         SelectNode("Base materials")
-        Answer(Of DetailViewDialog)(Sub(dlg)
-                                        Dim name = CType(dlg.Controls.Find("TextBoxText_0", True).Single(), TextBox)
-                                        name.Text = "Yeast"
-                                        name.DataBindings("Text").WriteValue()
-                                        CType(dlg.Controls.Find("ButtonOK", True).Single(), Button).PerformClick()
-                                    End Sub)
+        AnswerNewDialog("Yeast")
         Dim navigator = _Main.Controls.Find("BindingNavigator", True).OfType(Of BindingNavigator)().First(Function(n) n.Parent.Name = "TabPageBaseMaterials")
         navigator.AddNewItem.PerformClick()
         Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
