@@ -95,12 +95,15 @@ namespace WeldeNia
                     grid.AllowUserToAddRows = false;
                     Navigator.BindingSource = bs;
                     Navigator.Visible = true;
+                    // an added row joins its table as soon as a cell of it is written, not only once it is left: until
+                    // then the data set has no changes, so Commit stays disabled
+                    grid.CellEndEdit += (s, e) => { if (bs.Current is DataRowView && ((DataRowView)bs.Current).IsNew) bs.EndEdit(); };
                     // Mono's list reports an added row a second time once it is ended, and the grid then shows an
-                    // extra empty row until it is reset
+                    // extra empty row until it is reset (which moves its current cell to the first column: it is put back)
                     bs.ListChanged += (s, e) =>
                     {
                         if (e.ListChangedType == ListChangedType.ItemAdded && grid.IsHandleCreated && bs[e.NewIndex] is DataRowView && !((DataRowView)bs[e.NewIndex]).IsNew)
-                            grid.BeginInvoke((MethodInvoker)(() => bs.ResetBindings(false)));
+                            grid.BeginInvoke((MethodInvoker)(() => { var cell = grid.CurrentCellAddress; bs.ResetBindings(false); if (cell.Y >= 0) grid.CurrentCell = grid[cell.X, cell.Y]; }));
                     };
                 }
             }

@@ -240,6 +240,32 @@ namespace WeldeNia.Tests
         }
 
         [Fact]
+        public void UnitAddedWithTheNavigatorIsCommittedAtOnce()
+        {
+            AddUser(9, "unitadder", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "unitadder", "pw");
+                Select(form, typeof(EngUnitsTreeNode), null);
+                Control view = form.GetDetailView();
+                DataGridView grid = view.Controls.OfType<DataGridView>().Single();
+                view.Controls.OfType<BindingNavigator>().Single().AddNewItem.PerformClick();
+                grid.CurrentCell = grid[0, grid.Rows.Count - 1];
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = "bar";
+                grid.EndEdit();
+                Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+
+                Assert.Equal(1, (int)_Db.Scalar("SELECT COUNT(*) FROM BC_ENG_UNITS WHERE TEXT_0 = 'bar'"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
         public void ModuleViewsShowTheRowsIoAddressAndUnit()
         {
             AddUser(7, "looker", "pw", 0x3);
