@@ -38,14 +38,14 @@ Public Class BaseMaterialListView
         ' This call is required by the designer.
         InitializeComponent()
 
+        ' Bound before the view joins the window: Mono's grid matches its columns to the list's
+        ' properties when it joins, not when its binding source gets another list later.
+        SetUpViewModelBinding()
     End Sub
 #End Region
 
 #Region "Event Handler"
     Private Sub BaseMaterialsView_Load(sender As Object, e As System.EventArgs) Handles MyBase.Load
-        ' The constructor taking a view model skips the property setter, so binding must also
-        ' happen here.
-        SetUpViewModelBinding()
         RefreshUserRights()
 
         RefreshNameTexts()

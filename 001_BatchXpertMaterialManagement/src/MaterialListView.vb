@@ -43,6 +43,8 @@ Public Class MaterialListView
 
   Private Sub SetUpViewModelBinding()
     If Me.TypedViewModel IsNot Nothing Then
+      ' Mono's binding source writes its own filter into the view it is given: it gets the view's.
+      BindingSource.Filter = Me.TypedViewModel.Model.RowFilter
       BindingSource.DataSource = Me.TypedViewModel.Model
       ' The model column follows the configured language, e.g. LanguageID 1 gives "TEXT_1"; the
       ' designer default "TEXT_0" applies until a model is bound.

@@ -62,6 +62,8 @@ Public Class MaterialTypeListView
             ' The base material lookup is filled before the type rows are bound, so each combo
             ' cell can find its display text.
             MMATERIALBASICBindingSource.DataSource = TypedViewModel.MaterialConfig.DataSet.M_MATERIAL_BASIC
+            ' Mono's binding source writes its own filter into the view it is given: it gets the view's.
+            BindingSource.Filter = TypedViewModel.Model.RowFilter
             BindingSource.DataSource = TypedViewModel.Model
 
             ' This guard covers every delete on the type table, including the grid's Delete key,

@@ -44,13 +44,16 @@ Public Class SupplierDetailView
       ' The filter keeps only this supplier's contacts, e.g. NO 42 gives "M_SUPPLIER_NO=42";
       ' CurrentRows also hides contacts already deleted.
       dvSupplierContacts = New DataView(TypedViewModel.MaterialConfig.DataSet.M_SUPPLIER_CONTACT, "M_SUPPLIER_NO=" & TypedViewModel.TypedModel.NO, "", DataViewRowState.CurrentRows)
+      ' Mono's binding source writes its own filter into the view it is given: it gets the view's.
+      BindingSourceContacts.Filter = dvSupplierContacts.RowFilter
     End If
 
+    ' Contacts are added with the navigator's add button: Mono's grid stores a blank row when its
+    ' own new row is entered and leaves the typed one unsaved. Turned off before the contacts are
+    ' bound, as Mono's grid enters its new row when the binding source gets them.
+    DataGridViewContacts.AllowUserToAddRows = False
     BindingSourceContacts.DataSource = dvSupplierContacts
     DataGridViewContacts.DataSource = BindingSourceContacts
-    ' Contacts are added with the navigator's add button: Mono's grid stores a blank row when its
-    ' own new row is entered and leaves the typed one unsaved.
-    DataGridViewContacts.AllowUserToAddRows = False
 
     'Datenbankrechte abfragen und Formularfelder entsprechend setzen
     RefreshContactsUserRights()

@@ -130,6 +130,16 @@ Public Class MaterialManagementTests
     End Sub
 
     <Fact>
+    Public Sub MaterialTypeTab_ListsOnlyThatTypesMaterials()
+        SelectNode("Bittering hops")
+        CType(_Main.Controls.Find("TabControlMain", True).Single(), TabControl).SelectedIndex = 1
+        Application.DoEvents()
+        Dim grid = CType(_Main.Controls.Find("DataGridView", True).Single(), DataGridView)
+
+        Assert.All(CType(grid.DataSource, BindingSource).Cast(Of DataRowView)(), Sub(row) Assert.Equal(11, CInt(row("M_MATERIAL_TYPE_NO"))))
+    End Sub
+
+    <Fact>
     Public Sub Delete_IsRefusedWhileChildRowsExist()
         Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
         SelectNode("Pale malt")
