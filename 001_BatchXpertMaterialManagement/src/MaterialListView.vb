@@ -25,11 +25,12 @@ Public Class MaterialListView
   Public Sub New(ByVal viewModel As MaterialListVM)
     MyBase.New(viewModel)
     Me.InitializeComponent()
+    ' Bound before the view joins the window: Mono's grid matches its columns to the list's
+    ' properties when it joins, not when its binding source gets another list later.
+    Me.SetUpViewModelBinding()
   End Sub
 
   Private Sub MaterialsView_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-    ' The constructor that takes a model does not set up binding, so it happens here.
-    Me.SetUpViewModelBinding()
     Me.RefreshUserRights()
     Me.RefreshNameTexts()
     AddHandler Globals.LoginManager.CurrentUserChanged, AddressOf Me.LoginManager_CurrentUserChanged
