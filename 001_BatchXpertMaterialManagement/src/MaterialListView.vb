@@ -25,11 +25,12 @@ Public Class MaterialListView
   Public Sub New(ByVal viewModel As MaterialListVM)
     MyBase.New(viewModel)
     Me.InitializeComponent()
+    ' Bound before the view joins the window: Mono's grid matches its columns to the list's
+    ' properties when it joins, not when its binding source gets another list later.
+    Me.SetUpViewModelBinding()
   End Sub
 
   Private Sub MaterialsView_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-    ' The constructor that takes a model does not set up binding, so it happens here.
-    Me.SetUpViewModelBinding()
     Me.RefreshUserRights()
     Me.RefreshNameTexts()
     AddHandler Globals.LoginManager.CurrentUserChanged, AddressOf Me.LoginManager_CurrentUserChanged
@@ -43,6 +44,8 @@ Public Class MaterialListView
 
   Private Sub SetUpViewModelBinding()
     If Me.TypedViewModel IsNot Nothing Then
+      ' Mono's binding source writes its own filter into the view it is given: it gets the view's.
+      BindingSource.Filter = Me.TypedViewModel.Model.RowFilter
       BindingSource.DataSource = Me.TypedViewModel.Model
       ' The model column follows the configured language, e.g. LanguageID 1 gives "TEXT_1"; the
       ' designer default "TEXT_0" applies until a model is bound.
