@@ -171,7 +171,7 @@ Partial Class MaterialListView
     '
     'ColumnID
     '
-    Me.ColumnID.DataPropertyName = "ID"
+    Me.ColumnID.DataPropertyName = "NO"
     resources.ApplyResources(Me.ColumnID, "ColumnID")
     Me.ColumnID.Name = "ColumnID"
     '

@@ -44,7 +44,7 @@ Partial Class SupplierContactDetailView
         '
         resources.ApplyResources(Me.TableLayoutPanel1, "TableLayoutPanel1")
         Me.TableLayoutPanel1.Controls.Add(Me.Label2, 0, 7)
-        Me.TableLayoutPanel1.Controls.Add(Me.TextBoxRemark, 0, 7)
+        Me.TableLayoutPanel1.Controls.Add(Me.TextBoxRemark, 1, 7)
         Me.TableLayoutPanel1.Controls.Add(Me.Label1, 0, 6)
         Me.TableLayoutPanel1.Controls.Add(Me.TextBoxMobile, 1, 5)
         Me.TableLayoutPanel1.Controls.Add(Me.TextBoxPhone, 1, 4)
@@ -52,7 +52,7 @@ Partial Class SupplierContactDetailView
         Me.TableLayoutPanel1.Controls.Add(Me.TextBoxTitle, 1, 2)
         Me.TableLayoutPanel1.Controls.Add(Me.TextBoxFirstName, 1, 1)
         Me.TableLayoutPanel1.Controls.Add(Me.Label3, 0, 0)
-        Me.TableLayoutPanel1.Controls.Add(Me.TextBoxFax, 0, 6)
+        Me.TableLayoutPanel1.Controls.Add(Me.TextBoxFax, 1, 6)
         Me.TableLayoutPanel1.Controls.Add(Me.Label4, 0, 1)
         Me.TableLayoutPanel1.Controls.Add(Me.Label5, 0, 2)
         Me.TableLayoutPanel1.Controls.Add(Me.Label6, 0, 3)
@@ -70,7 +70,7 @@ Partial Class SupplierContactDetailView
         '
         'TextBoxRemark
         '
-        Me.TextBoxRemark.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BindingSourceSupplierContact, "FAX", True))
+        Me.TextBoxRemark.DataBindings.Add(New System.Windows.Forms.Binding("Text", Me.BindingSourceSupplierContact, "REMARK", True))
         resources.ApplyResources(Me.TextBoxRemark, "TextBoxRemark")
         Me.TextBoxRemark.Name = "TextBoxRemark"
         '

@@ -37,7 +37,7 @@ Public NotInheritable Class MaterialFixture
 
         Dim users As New UserConfig(Sql.ConnectionString("Material"))
         users.Load()
-        AddUser(users, "editor", "Editors", {"MAT.EDIT_MATERIAL", "MAT.EDIT_MATERIAL_TYPE", "MAT.ADD_MATERIAL", "MAT.ADD_MATERIAL_BASIC", "MAT.EDIT_SUPPLIER", "MAT.ADD_SUPPLIER"})
+        AddUser(users, "editor", "Editors", {"MAT.EDIT_MATERIAL", "MAT.EDIT_MATERIAL_TYPE", "MAT.ADD_MATERIAL", "MAT.ADD_MATERIAL_BASIC", "MAT.EDIT_SUPPLIER", "MAT.ADD_SUPPLIER", "MAT.EDIT_SUPPLIER_CONTACT"})
         AddUser(users, "viewer", "Viewers", {})
         users.Save()
 

@@ -201,6 +201,23 @@ Public Class MaterialManagementTests
     End Sub
 
     <Fact>
+    Public Sub ContactRemark_IsSavedAsRemarkNotFax()
+        _Db.Sql.Query("Material", "INSERT INTO M_SUPPLIER_CONTACT (M_SUPPLIER_NO, FIRSTNAME, NAME, FAX, REMARK) VALUES (1, 'Ann', 'Baker', '0711-1', 'call mornings')")
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        _Main.Dispose()
+        _Main = Start()
+        SelectNode("Ann Baker")
+
+        Dim remark = CType(_Main.Controls.Find("TextBoxRemark", True).Single(), TextBox)
+        remark.Text = "ring first"
+        remark.DataBindings("Text").WriteValue()
+        Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
+
+        Assert.Equal("ring first", _Db.Scalar("SELECT REMARK FROM M_SUPPLIER_CONTACT WHERE NAME = 'Baker'"))
+        Assert.Equal("0711-1", _Db.Scalar("SELECT FAX FROM M_SUPPLIER_CONTACT WHERE NAME = 'Baker'"))
+    End Sub
+
+    <Fact>
     Public Sub UserWithoutEditRight_CannotEdit()
         Assert.False(LoginManager.Instance.Login("viewer", "wrong"))
         Assert.True(LoginManager.Instance.Login("viewer", "viewer-pw"))
