@@ -12,7 +12,7 @@ namespace WeldeNia
     {
         #region members
         /// <summary>
-        /// Row this panel edits. VAL holds the selected material ID stored as a float.
+        /// Row this panel edits. VAL holds the selected material NO stored as a float.
         /// </summary>
         private DataRow _Row = null;
         #endregion
@@ -53,8 +53,8 @@ namespace WeldeNia
 		#region -Functions-
 		private void RefreshMaterialTexts()
         {
-            // VAL is converted to an integer, so a stored 7.0 gives the filter "ID = 7".
-            var foundRows = ConfigDataSetHelper.MaterialConfig.DataSet.M_MATERIAL.Select("ID = " + Convert.ToInt32(this._Row["VAL"]));
+            // VAL is converted to an integer, so a stored 7.0 gives the filter "NO = 7".
+            var foundRows = ConfigDataSetHelper.MaterialConfig.DataSet.M_MATERIAL.Select("NO = " + Convert.ToInt32(this._Row["VAL"]));
             if (foundRows.Length == 0)
             {
                 this.textBoxBaseMaterial.Text = "";

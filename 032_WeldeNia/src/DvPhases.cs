@@ -68,7 +68,7 @@ namespace WeldeNia
       // class.
       e.Row["ID"] = ConfigDataSetHelper.GetNextNumber(Node.ConfigDataSet.BC_PHASES, "ID");
       // The new row must carry the class NO or the filter set in Init would hide it.
-      e.Row["BC_CLASS_NO"] = Node.Row["NO"];
+      e.Row["BC_CLASS_NO"] = Node is PhaseTreeNode ? Node.Row["BC_CLASS_NO"] : Node.Row["NO"];
       e.Row["NO"] = ConfigDataSetHelper.GetNextNumber(bC_PHASESBindingSource, "NO");
     }
 
@@ -104,7 +104,8 @@ namespace WeldeNia
       bC_PHASESBindingSource.Sort = "NO";
       Node.ConfigDataSet.BC_PHASES.TableNewRow += BC_PHASES_TableNewRow;
 
-      bC_PHASESBindingSource.Filter = String.Format("BC_CLASS_NO = {0}", Node.Row["NO"]);
+      // a phase's node lists the phases of its own class
+      bC_PHASESBindingSource.Filter = String.Format("BC_CLASS_NO = {0}", Node is PhaseTreeNode ? Node.Row["BC_CLASS_NO"] : Node.Row["NO"]);
     }
 
     #endregion Methods

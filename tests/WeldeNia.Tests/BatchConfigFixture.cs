@@ -50,7 +50,10 @@ namespace WeldeNia.Tests
         /// One area "Production" with the class "Tank" (phase 1 "Dosing" with parameter 1 "Amount" and the enumeration
         /// parameter 2 "Stirrer"), the recipe 5 "Tank recipe" (one step of that phase, setpoints 10 and 1), the property
         /// 1 "Volume", a controller with one unit and one control module of each kind, a station, a project entry, the
-        /// defaults the fast check asks for, and no users (the tests add theirs).
+        /// defaults the fast check asks for, and no users (the tests add theirs). The class has a second phase, 2 "Heating",
+        /// with the material parameter 3 "Malt" (VAL 2, material 2 "Dark malt" of the Material catalog, whose materials are
+        /// 1 "Pale malt" and 2 "Dark malt" of type 1 "Barley malt" of base material 1 "Grain", and 3 "Soft water" of type 2
+        /// "Brewing water" of base material 2 "Water").
         /// </summary>
         private void Fill()
         {
@@ -73,6 +76,15 @@ namespace WeldeNia.Tests
             Insert("BC_PARAMS (ID, NO, BC_PHASE_ID, TEXT_0, TEXT_1, TEXT_2, VAL, MIN_VAL, MAX_VAL, FORMAT, BC_PARAM_TYPE, BC_PARAM_VISU, BC_ENG_UNIT_TEXT, BC_ENUM_NO, M_MATERIAL_BASIC, M_MATERIAL_TYPE, COMMENT)",
                 2, 2, 1, "Stirrer", "Ruehrer", "Stirrer", 1.0, 0.0, 1.0, "0", 4, 0, "", 1, 0, 0, "");
             Insert("BC_STEP_SETPOINTS (ID, BC_STEP_PHASE_ID, BC_PARAM_ID, VAL)", 2, 1, 2, 1.0);
+            Insert("BC_PHASES (ID, NO, BC_CLASS_NO, TEXT_0, TEXT_1, TEXT_2, COMMENT)", 2, 2, 1, "Heating", "Heizen", "Heating", "");
+            Insert("BC_PARAM_TYPES (NO, TEXT_0, TEXT_1, TEXT_2)", 129, "Material", "Material", "Material");
+            Insert("BC_PARAMS (ID, NO, BC_PHASE_ID, TEXT_0, TEXT_1, TEXT_2, VAL, MIN_VAL, MAX_VAL, FORMAT, BC_PARAM_TYPE, BC_PARAM_VISU, BC_ENG_UNIT_TEXT, BC_ENUM_NO, M_MATERIAL_BASIC, M_MATERIAL_TYPE, COMMENT)",
+                3, 1, 2, "Malt", "Malz", "Malt", 2.0, 0.0, 0.0, "0", 129, 0, "", 1, 1, 1, "");
+            foreach (string basic in new[] { "Grain", "Water" }) Execute("Material", "INSERT INTO M_MATERIAL_BASIC (TEXT_0, TEXT_1, TEXT_2) VALUES (@p0, @p0, @p0)", basic);
+            Execute("Material", "INSERT INTO M_MATERIAL_TYPE (M_MATERIAL_BASIC_NO, TEXT_0, TEXT_1, TEXT_2) VALUES (@p0, @p1, @p1, @p1)", 1, "Barley malt");
+            Execute("Material", "INSERT INTO M_MATERIAL_TYPE (M_MATERIAL_BASIC_NO, TEXT_0, TEXT_1, TEXT_2) VALUES (@p0, @p1, @p1, @p1)", 2, "Brewing water");
+            foreach (object[] material in new[] { new object[] { 1, "Pale malt" }, new object[] { 1, "Dark malt" }, new object[] { 2, "Soft water" } })
+                Execute("Material", "INSERT INTO M_MATERIAL (M_MATERIAL_TYPE_NO, TEXT_0, TEXT_1, TEXT_2) VALUES (@p0, @p1, @p1, @p1)", material);
             Insert("BC_PLCS (NO, TEXT_0, TEXT_1, TEXT_2, PLC_ADDRESS, PLC_TYPE, PLC_CONN_PARAMS)", 1, "PLC 1", "SPS 1", "PLC 1", "127.0.0.1", "S7", "");
             Insert("BC_UNITS (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO)", 1, 1, "T1", "Tank 1", "Tank 1", "Tank 1", "", 0, 1);
             Insert("BC_ACT (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, MAINT_SW, MAINT_RUNTIME, MAINT_SW_VAL, MAINT_RUNTIME_VAL, COMMENT, IO_ADRESS, STATION_ADRESS, STATION_NAME, FBA1_IO_ADRESS, FBA2_IO_ADRESS, IO_TYPE)",

@@ -8,6 +8,7 @@ using System.Windows.Forms;
 using OfficeOpenXml;
 using SeldaRio.BatchXpert.DataBase;
 using SeldaRio.BatchXpert.Forms;
+using SeldaRio.BatchXpert.Forms.MaterialConfiguration;
 using WeldeNia.UI;
 using Xunit;
 
@@ -232,6 +233,65 @@ namespace WeldeNia.Tests
 
                 Assert.Equal(phases + 1, (int)_Db.Scalar("SELECT COUNT(*) FROM BC_PHASES"));
                 Assert.Equal("Stirring", (string)_Db.Scalar("SELECT TEXT_0 FROM BC_PHASES WHERE ID = (SELECT MAX(ID) FROM BC_PHASES)"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void PhaseNodeListsAndAddsThePhasesOfItsClass()
+        {
+            AddUser(20, "phaser", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "phaser", "pw");
+                Select(form, typeof(PhaseTreeNode), form.tvMain.Data.BC_PHASES.FindByID(2));
+                Control view = form.GetDetailView();
+                DataGridView grid = view.Controls.OfType<DataGridView>().Single();
+                Assert.Equal((int)_Db.Scalar("SELECT COUNT(*) FROM BC_PHASES WHERE BC_CLASS_NO = 1"), grid.Rows.Count);
+                view.Controls.OfType<BindingNavigator>().Single().AddNewItem.PerformClick();
+                grid.CurrentCell = grid.Rows[grid.Rows.Count - 1].Cells.Cast<DataGridViewCell>().Single(c => c.OwningColumn.DataPropertyName == "TEXT_0");
+                grid.CurrentCell.Value = "Cooling";
+                grid.CurrentCell = grid[0, 0];
+                Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+
+                Assert.Equal(1, (int)_Db.Scalar("SELECT BC_CLASS_NO FROM BC_PHASES WHERE TEXT_0 = 'Cooling'"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void MaterialParameterShowsItsMaterialAndStoresTheOneBrowsedFor()
+        {
+            AddUser(21, "brewer", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "brewer", "pw");
+                Select(form, typeof(ParamTreeNode), form.tvMain.Data.BC_PARAMS.FindByID(3));
+                DvParam_Material material = Field<Panel>(form.GetDetailView(), "panelValueControl").Controls.OfType<DvParam_Material>().Single();
+                Assert.Equal("Dark malt", Field<TextBox>(material, "textBoxMaterial").Text);
+                Assert.Equal("Barley malt", Field<TextBox>(material, "textBoxMaterialType").Text);
+                Assert.Equal("Grain", Field<TextBox>(material, "textBoxBaseMaterial").Text);
+
+                WhenShown<MaterialTreeSelectionDialog>(dialog =>
+                {
+                    dialog.SelectByValue(3);
+                    ((Button)dialog.AcceptButton).PerformClick();
+                });
+                Field<Button>(material, "buttonBrowse").PerformClick();
+                Assert.Equal("Soft water", Field<TextBox>(material, "textBoxMaterial").Text);
+                Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
+
+                Assert.Equal(3.0, (double)_Db.Scalar("SELECT VAL FROM BC_PARAMS WHERE ID = 3"));
+                Assert.Equal(2, (int)_Db.Scalar("SELECT M_MATERIAL_TYPE FROM BC_PARAMS WHERE ID = 3"));
+                Assert.Equal(2, (int)_Db.Scalar("SELECT M_MATERIAL_BASIC FROM BC_PARAMS WHERE ID = 3"));
             }
             finally
             {
