@@ -48,7 +48,6 @@ namespace WeldeNia
       // 
       // comboBox1
       // 
-      this.comboBox1.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bc_BindingSource, "BC_ENG_UNIT_TEXT", true));
       this.comboBox1.DataSource = this.bCENGUNITSBindingSource;
       this.comboBox1.DisplayMember = "TEXT_0";
       this.comboBox1.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList;

@@ -41,6 +41,8 @@ namespace WeldeNia
       // Replaces the designer's whole BC_AIN table with this node's row, so unit and format edit
       // only this input.
       bc_BindingSource.DataSource = node.Row;
+      // The unit is bound here, once the list is set, as the property view's lists are.
+      this.comboBox1.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bc_BindingSource, "BC_ENG_UNIT_TEXT", true));
     }
   }
 }

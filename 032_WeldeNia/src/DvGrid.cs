@@ -135,8 +135,8 @@ namespace WeldeNia
         protected override string Filter { get { return string.Format("BC_PLC_NO = {0} AND NO = {1}", Node.Row["BC_PLC_NO"], Node.Row["NO"]); } }
         public override void Init(CustomTreeNode node)
         {
+            grid.AllowUserToAddRows = false; // before base.Init, which gives a grid that adds rows the navigator's Add new
             base.Init(node);
-            grid.AllowUserToAddRows = false;
         }
     }
 }

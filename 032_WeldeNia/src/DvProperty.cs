@@ -76,6 +76,11 @@ namespace WeldeNia
             // Binds the panel to the node's single row instead of the whole BC_PROPERTIES table,
             // so every field edits only that record.
             bC_PROPERTIESBindingSource.DataSource = node.Row;
+            // The lists' values are bound here, once the lists are set, as the parameter view's enumeration list is:
+            // bound in the designer, Mono sets them when the view is shown, before it fills the lists, which then show
+            // their first entries.
+            this.bC_ENG_UNIT_TEXTComboBox.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bC_PROPERTIESBindingSource, "BC_ENG_UNIT_TEXT", true));
+            this.bC_ENUM_NOComboBox.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bC_PROPERTIESBindingSource, "BC_ENUM_NO", true));
         }
 
         #endregion
@@ -146,7 +151,6 @@ namespace WeldeNia
             // 
             // bC_ENG_UNIT_TEXTComboBox
             // 
-            this.bC_ENG_UNIT_TEXTComboBox.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bC_PROPERTIESBindingSource, "BC_ENG_UNIT_TEXT", true));
             this.bC_ENG_UNIT_TEXTComboBox.DataSource = this.bCENGUNITSBindingSource;
             this.bC_ENG_UNIT_TEXTComboBox.DisplayMember = "TEXT_0";
             this.bC_ENG_UNIT_TEXTComboBox.FormattingEnabled = true;
@@ -161,7 +165,6 @@ namespace WeldeNia
             // 
             // bC_ENUM_NOComboBox
             // 
-            this.bC_ENUM_NOComboBox.DataBindings.Add(new System.Windows.Forms.Binding("SelectedValue", this.bC_PROPERTIESBindingSource, "BC_ENUM_NO", true));
             this.bC_ENUM_NOComboBox.DataSource = this.bCENUMSBindingSource;
             this.bC_ENUM_NOComboBox.DisplayMember = "TEXT_0";
             this.bC_ENUM_NOComboBox.FormattingEnabled = true;

@@ -60,11 +60,11 @@ namespace WeldeNia
 
         public override void Init(CustomTreeNode node)
         {
+            grid.AllowUserToAddRows = false; // before base.Init, which gives a grid that adds rows the navigator's Add new
             base.Init(node);
             setpointsBindingSource.DataSource = batchConfigDataSet;
             setpointsBindingSource.DataMember = "BC_STEP_SETPOINTS";
             setpointsBindingSource.Filter = "BC_STEP_PHASE_ID = " + node.Row["ID"];
-            grid.AllowUserToAddRows = false;
             grid.AllowUserToDeleteRows = false;
             foreach (DataGridViewColumn c in grid.Columns) c.ReadOnly = c.DataPropertyName != "VAL";
             if (ReadOnly) grid.ReadOnly = true;
