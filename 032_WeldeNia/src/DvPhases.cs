@@ -43,7 +43,7 @@ namespace WeldeNia
 
     #endregion Constructors
 
-    #region Properties (2)
+    #region Properties (3)
 
     public override Boolean CanPrint
     {
@@ -53,6 +53,12 @@ namespace WeldeNia
     public override PrintDocument PrintDocument
     {
       get { return PrintHelper.PrintDataGridView(bC_PHASESDataGridView, Node.Text); }
+    }
+
+    // The class whose phases are listed: a phase's node lists the phases of its own class.
+    private object ClassNo
+    {
+      get { return Node is PhaseTreeNode ? Node.Row["BC_CLASS_NO"] : Node.Row["NO"]; }
     }
 
     #endregion Properties
@@ -68,7 +74,7 @@ namespace WeldeNia
       // class.
       e.Row["ID"] = ConfigDataSetHelper.GetNextNumber(Node.ConfigDataSet.BC_PHASES, "ID");
       // The new row must carry the class NO or the filter set in Init would hide it.
-      e.Row["BC_CLASS_NO"] = Node is PhaseTreeNode ? Node.Row["BC_CLASS_NO"] : Node.Row["NO"];
+      e.Row["BC_CLASS_NO"] = ClassNo;
       e.Row["NO"] = ConfigDataSetHelper.GetNextNumber(bC_PHASESBindingSource, "NO");
     }
 
@@ -104,8 +110,7 @@ namespace WeldeNia
       bC_PHASESBindingSource.Sort = "NO";
       Node.ConfigDataSet.BC_PHASES.TableNewRow += BC_PHASES_TableNewRow;
 
-      // a phase's node lists the phases of its own class
-      bC_PHASESBindingSource.Filter = String.Format("BC_CLASS_NO = {0}", Node is PhaseTreeNode ? Node.Row["BC_CLASS_NO"] : Node.Row["NO"]);
+      bC_PHASESBindingSource.Filter = String.Format("BC_CLASS_NO = {0}", ClassNo);
     }
 
     #endregion Methods
