@@ -32,16 +32,18 @@ Public Class CMOnlineDataTests
         End While
     End Sub
 
-    ''' <summary>Main on its own thread, once it shows the tree.</summary>
+    ''' <summary>Main on its own thread, once it is shown (its Load, which selects the node All, has ended) with the tree.</summary>
     Private Shared Function Open(ByRef ui As Thread) As Main
         Dim window As Main = Nothing
+        Dim shown As Boolean = False
         ui = New Thread(Sub()
                             window = New Main()
+                            AddHandler window.Shown, Sub() shown = True
                             Application.Run(window)
                         End Sub)
         ui.SetApartmentState(ApartmentState.STA)
         ui.Start()
-        WaitFor(Function() window IsNot Nothing AndAlso window.IsHandleCreated)
+        WaitFor(Function() shown)
         WaitFor(Function() CInt(window.Invoke(Function() Find(Of TreeView)(window).Nodes.Count)) = 3)
         Return window
     End Function
@@ -126,8 +128,10 @@ Public Class CMOnlineDataTests
                     Return preview IsNot Nothing
                 End Function)
         Assert.Equal("Tag values", CStr(window.Invoke(Function() preview.Document.DocumentName)))
-        ' the dialog's result ends its modal loop also where the loop has not yet begun (Close would be lost)
+        ' the dialog's result ends its modal loop also where the loop has not yet begun; the window's Close is lost
+        ' while the loop runs
         window.Invoke(Sub() preview.DialogResult = DialogResult.Cancel)
+        WaitFor(Function() Not CBool(window.Invoke(Function() preview.Visible)))
         Close(window, ui)
     End Sub
 
