@@ -65,10 +65,14 @@ namespace GaldaTia.Tests
 
         private void Watch()
         {
+            // Both variables start at 0 (the runtime keeps what a test before wrote), taken by the runtime before the
+            // module registers them: a connection's requests are answered in order.
+            plc.GetItemByNameGp("Msg", "Door").Value = 0;
+            plc.GetItemByNameGp("Msg", "Faults").Value = 0;
+            plc.VariableExists("Msg", "Faults");
             reporting.AskForGpVariables(reporting.GetConfigRows(gp.ConfigPath + reporting.configFile));
             // The first value of each variable arrives once it is registered; the changes below come after it.
-            WaitForRecords(1);
-            Thread.Sleep(300);
+            gp.VariableExists("Msg", "Door");
         }
 
         [Fact]
