@@ -131,7 +131,7 @@ namespace SeldaRio.BatchXpert.Environment
 
       public static string ConstructArguments(string directory)
       {
-        return "-dir=\"" + directory + "\"";
+        return "-dir=\"" + directory + new string('\\', (directory ?? "").Length - (directory ?? "").TrimEnd('\\').Length) + "\"";
       }
     }
   }
