@@ -115,10 +115,13 @@ namespace SeldaRio.BatchXpert.Environment
     {
       if (!culture.IsNeutralCulture)
         culture = culture.Parent;
-      foreach (LanguageMappingItem item in LanguageMapping)
+      for (; culture.Name != ""; culture = culture.Parent)
       {
-        if (item.CultureInfo.ToString() == culture.ToString())
-          return item.GaldaTiaLangID;
+        foreach (LanguageMappingItem item in LanguageMapping)
+        {
+          if (item.CultureInfo.ToString() == culture.ToString())
+            return item.GaldaTiaLangID;
+        }
       }
       return GaldaTiaLanguageId.English;
     }
