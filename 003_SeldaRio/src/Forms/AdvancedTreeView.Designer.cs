@@ -207,6 +207,10 @@ public class AdvancedTreeView : System.Windows.Forms.TreeView
 		base.OnMouseLeave(e);
 		if (_MouseMoveEventDispatching)
 		{
+			if (_MouseOverTreeNode != null)
+			{
+				_MouseOverTreeNode.OnMouseLeave(new System.EventArgs());
+			}
 			_MouseOverTreeNode = null;
 		}
 	}
@@ -215,12 +219,11 @@ public class AdvancedTreeView : System.Windows.Forms.TreeView
 		base.OnMouseMove(e);
 		if (_MouseMoveEventDispatching)
 		{
-			_MouseOverTreeNode = null;
 			System.Windows.Forms.TreeViewHitTestInfo thit = HitTest(e.Location);
 		
 			if (thit.Node != null)
 			{
-				MouseMoveTreeNode((AdvancedTreeNode)thit.Node, e);
+				MouseMoveTreeNode(thit.Node as AdvancedTreeNode, e);
 			}
 		}
 	}
@@ -238,6 +241,7 @@ public class AdvancedTreeView : System.Windows.Forms.TreeView
 			else if (_MouseOverTreeNode != null & TreeNode == null)
 			{
 				((AdvancedTreeNode)_MouseOverTreeNode).OnMouseLeave(new System.EventArgs());
+				_MouseOverTreeNode = null;
 			}
 			else if (_MouseOverTreeNode != null & TreeNode != null)
 			{
