@@ -70,6 +70,7 @@ namespace SeldaRio.Forms
         protected override void OnSizeChanged(EventArgs e)
         {
             base.OnSizeChanged(e);
+            this.Invalidate();
         }
 
         /// <summary>
