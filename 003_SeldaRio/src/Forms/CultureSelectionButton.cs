@@ -110,6 +110,7 @@ namespace SeldaRio.Forms
         private void CultureSelectionButton_Load(object sender, EventArgs e)
         {
             UICultureChanger.UICultureChanged += this.OnUICultureChanged;
+            this.Disposed += (disposedSender, disposedArgs) => UICultureChanger.UICultureChanged -= this.OnUICultureChanged;
             this.RefreshImage();
         }
 
