@@ -67,7 +67,7 @@ namespace SeldaRio.Forms {
                 else
                     _Control.Width = Width;
                 _Control.Top = DataGridView.ColumnHeadersHeight;
-                _Control.Height = DataGridView.Height - DataGridView.Top;
+                _Control.Height = DataGridView.Height - DataGridView.ColumnHeadersHeight;
                 _Control.Visible = true;
                 _Control.Invalidate();
             } else {
