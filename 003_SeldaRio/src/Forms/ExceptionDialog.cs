@@ -164,7 +164,7 @@ namespace SeldaRio.Forms
                 sf.LineAlignment = System.Drawing.StringAlignment.Center;
                 sf.Alignment = System.Drawing.StringAlignment.Near;
                 sf.Trimming = System.Drawing.StringTrimming.EllipsisCharacter;
-                sf.FormatFlags = System.Drawing.StringFormatFlags.DirectionVertical;
+                sf.FormatFlags = System.Drawing.StringFormatFlags.NoWrap;
                 g.MeasureString(textToFit, font, rec.Size, sf, out charFitted, out linesFitted);
             }
 
