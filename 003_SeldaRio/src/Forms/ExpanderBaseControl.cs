@@ -181,7 +181,7 @@ namespace SeldaRio.Forms
                     }
                     else
                     {
-                        topLevelControl.Height = checked(topLevelControl.Height + _OriginalHeight);
+                        topLevelControl.Height = checked(topLevelControl.Height + (_OriginalHeight - _ExtenderControl.Height));
                     }
                 }
                 else
