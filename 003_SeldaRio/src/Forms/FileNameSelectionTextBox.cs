@@ -39,9 +39,9 @@ namespace SeldaRio.Forms
 
             set
             {
-                // The colour is not re-evaluated here; it follows the new type from the next text
-                // change.
+                // The colour is re-evaluated at once for the new type.
                 _SelectionType = value;
+                this.ApplyColor();
             }
         }
 
