@@ -400,6 +400,10 @@ namespace SeldaRio.Forms
 		/// message skips the loop.
 		/// </summary>
 		public void LogMessageRange(IList<MessageLogViewEvent> messages) {
+			if (base.InvokeRequired) {
+				base.BeginInvoke(new LogMessagesDelegate(LogMessageRange), new object[] { messages });
+				return;
+			}
 			if (messages.Count <= 0) {
 				return;
 			}
