@@ -87,10 +87,7 @@ public partial class PrivilegeElevationButton
 	/// </summary>
 	private void PrivilegeElevationButton_Load(object sender, EventArgs e)
 	{
-		if (!DesignMode)
-		{
-			Visible = !SeldaRio.Security.UAC.IsElevatedProcess();
-		}
+		RefreshVisible();
 		
 	}
 }
