@@ -31,11 +31,11 @@ public partial class SQLConnectionSettingDialog
 
     private void Init(SqlConnection SQL)
     {
-        _SQL = SQL;
         // With null, the control keeps its designer defaults: integrated security, empty server
         // and catalog.
-        if (_SQL == null)
+        if (SQL == null)
             return;
+        _SQL = SQL;
 
         SqlDatabaseSelection.ConnectionString = _SQL.ConnectionString;
     }
