@@ -26,6 +26,9 @@ namespace SeldaRio.Forms
         private bool _enableCredencialSelectoin;
         private bool _enableServerSelection;
 
+        // Whether the logon rows are shown. Visible cannot be relied on while a parent is hidden.
+        private bool _logonControlsShown = true;
+
         public string ConnectionString
         {
             // Built fresh on every read from the current control values, so it always reflects
@@ -258,23 +261,25 @@ namespace SeldaRio.Forms
         }
 
         /// <summary>
-        /// The Visible checks keep the height change from being applied twice. Each hide takes off
+        /// The _logonControlsShown checks keep the height change from being applied twice. Each hide takes off
         /// exactly what a show added, as long as the panel's height does not change in between.
         /// </summary>
         private void ShowLogonControls()
         {
             if (sqlAuthenticationRadioButton.Checked)
             {
-                if (!loginTableLayoutPanel.Visible)
+                if (!_logonControlsShown)
                 {
+                    _logonControlsShown = true;
                     loginTableLayoutPanel.Visible = true;
                     logonGroupBox.Height += loginTableLayoutPanel.Height;
                 }
             }
             else
             {
-                if (loginTableLayoutPanel.Visible)
+                if (_logonControlsShown)
                 {
+                    _logonControlsShown = false;
                     loginTableLayoutPanel.Visible = false;
                     logonGroupBox.Height -= loginTableLayoutPanel.Height;
                 }
