@@ -68,6 +68,14 @@ namespace SeldaRio.Forms
         {
             RefreshImage();
         }
+        protected override void Dispose(bool disposing)
+        {
+            if (disposing)
+            {
+                UICultureChanger.UICultureChanged -= OnUICultureChanged;
+            }
+            base.Dispose(disposing);
+        }
         private void RefreshImage()
         {
             try
