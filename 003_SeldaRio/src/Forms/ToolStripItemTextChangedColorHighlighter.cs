@@ -94,6 +94,12 @@ namespace SeldaRio.Forms
 
         private void OnTextChanged(object sender, System.EventArgs e)
         {
+            // The timer must be started on the toolstrip's UI thread so that it ticks.
+            if (_Control != null && _Control.Owner != null && _Control.Owner.InvokeRequired)
+            {
+                _Control.Owner.Invoke(new EventHandler(OnTextChanged), sender, e);
+                return;
+            }
             SetColor();
             // Start on a running timer restarts the period, so quick edits keep the item
             // highlighted until 500 ms after the last change.
