@@ -81,7 +81,7 @@ namespace SeldaRio.Forms
                     while (enumerator.MoveNext())
                     {
                         TreeGridNode item2 = enumerator.Current;
-                        this.Remove(item2);
+                        this.DetachRows(item2);
                     }
                 }
                 item.TreeGridView = null;
@@ -94,6 +94,15 @@ namespace SeldaRio.Forms
             }
             return result;
         }
+        private void DetachRows(TreeGridNode node)
+        {
+            foreach (TreeGridNode child in node.Nodes)
+            {
+                this.DetachRows(child);
+            }
+            node.TreeGridView = null;
+        }
+
         [DebuggerStepThrough]
         public IEnumerator<TreeGridNode> GetEnumerator()
         {
