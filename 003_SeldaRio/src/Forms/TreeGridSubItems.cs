@@ -63,7 +63,10 @@ namespace SeldaRio.Forms
                 base.Selected = value;
                 // Selecting the row also selects its node; this throws if the row has no node or
                 // the node is not in a TreeView.
-                this._TreeNode.TreeView.SelectedNode = this._TreeNode;
+                if (value)
+                {
+                    this._TreeNode.TreeView.SelectedNode = this._TreeNode;
+                }
             }
         }
     }
