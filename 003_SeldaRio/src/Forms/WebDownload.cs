@@ -206,10 +206,10 @@ namespace SeldaRio.Forms
             // This is the remaining kilobytes, not seconds. Dividing it by the kilobyte rate below
             // yields seconds: 2,000 KB left at 500 KB/s gives 4 s.
             int SecsToGo = Convert.ToInt32(Math.Round((e.TotalBytesToReceive - e.BytesReceived) / 1024d));
-            var TimeToGoMin = new TimeSpan(0, 0, 0, Convert.ToInt32(Math.Round(Convert.ToDouble(SecsToGo / MBytesPerSecond))));
+            var TimeToGoMin = MBytesPerSecond > 0f ? new TimeSpan(0, 0, 0, Convert.ToInt32(Math.Round(Convert.ToDouble(SecsToGo / MBytesPerSecond)))) : TimeSpan.Zero;
             LabelBytes.Visible = true;
             LabelTime.Visible = true;
-            LabelBytes.Text = checked(FormatBytesToMb((int)e.BytesReceived) + " / " + FormatBytesToMb((int)e.TotalBytesToReceive));
+            LabelBytes.Text = FormatBytesToMb(e.BytesReceived) + " / " + FormatBytesToMb(e.TotalBytesToReceive);
             // Speed and ETA show only after more than 10 s with over 10 percent done, or after 30
             // s in any case. The & binds before the ||.
             if (_StopWatch.Elapsed.TotalSeconds > 10d & e.ProgressPercentage > 10 || _StopWatch.Elapsed.TotalSeconds > 30d)
@@ -249,7 +249,7 @@ namespace SeldaRio.Forms
             }
         }
 
-        private string FormatBytesToMb(int bytes)
+        private string FormatBytesToMb(long bytes)
         {
             // 1,048,576 bytes make one MB, so 5,242,880 bytes show as "5.00 MB".
             float mBytes = Convert.ToSingle(bytes / 1048576.0d);
