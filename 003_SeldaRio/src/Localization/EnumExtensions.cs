@@ -16,7 +16,7 @@ namespace SeldaRio.Localization
 		{
 			var fi = e.GetType().GetField(e.ToString());
 
-			var attributes = (DescriptionAttribute[])fi.GetCustomAttributes(typeof(DescriptionAttribute), false);
+			var attributes = fi == null ? null : (DescriptionAttribute[])fi.GetCustomAttributes(typeof(DescriptionAttribute), false);
 			if ((attributes != null && attributes.Length > 0))
 			{
 				return attributes[0].Description;
@@ -42,7 +42,7 @@ namespace SeldaRio.Localization
 		{
 			var fi = e.GetType().GetField(e.ToString());
 
-			var attributes = (DisplayNameAttribute[])fi.GetCustomAttributes(typeof(DisplayNameAttribute), false);
+			var attributes = fi == null ? null : (DisplayNameAttribute[])fi.GetCustomAttributes(typeof(DisplayNameAttribute), false);
 			if (attributes != null && attributes.Length > 0)
 			{
 				return attributes[0].DisplayName;
