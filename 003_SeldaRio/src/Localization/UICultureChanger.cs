@@ -238,9 +238,14 @@ namespace SeldaRio.Localization
 
         public static void ApplyCultureToControl(Control Control)
         {
-            // FindForm returns null for a control not sited on a form, which makes the next line
-            // throw.
+            // FindForm returns null for a control not sited on a form; such a control is read
+            // from its own type's resources.
             Form Form = Control.FindForm();
+            if (Form == null)
+            {
+                ApplyCultureToControl(Control, Control.GetType(), new InternalComponentResourceManager(Control.GetType()));
+                return;
+            }
 
             var Resources = new InternalComponentResourceManager(Form.GetType());
             // The whole form is reapplied first, then the given control with the form's resources.
