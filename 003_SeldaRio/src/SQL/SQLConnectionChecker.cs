@@ -41,6 +41,7 @@ namespace SeldaRio.SQL
             {
                 System.Data.SqlClient.SqlConnectionStringBuilder csb = new System.Data.SqlClient.SqlConnectionStringBuilder(ConnectionString);
                 csb.ApplicationName = System.Guid.NewGuid().ToString();
+                conn.ConnectionString = csb.ConnectionString;
                 conn.Open();
                 System.Data.SqlClient.SqlCommand cmd = new System.Data.SqlClient.SqlCommand("Select Count(dbid) from Sys.sysprocesses WHERE(dbid > 0) AND db_name(dbid) = @DBName AND program_name = @AppName", conn);
                 cmd.Parameters.Add("@DBName", System.Data.SqlDbType.NVarChar).Value = DatabaseName;
