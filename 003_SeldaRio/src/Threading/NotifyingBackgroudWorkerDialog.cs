@@ -268,10 +268,17 @@ namespace SeldaRio.Threading
         }
 
         /// <summary>
-        /// The form closes on every outcome. The completion arguments are not examined here.
+        /// The form closes on every outcome. An error raised by the work is shown before closing.
         /// </summary>
         private void Worker_WorkCompleted(object sender, RunWorkerCompletedEventArgs e)
         {
+            if (e.Error != null)
+            {
+                if (this.InvokeRequired == true)
+                    this.Invoke(new Action<Exception>(ErrorHandler), e.Error);
+                else
+                    ErrorHandler(e.Error);
+            }
             OnCloseForm();
         }
 
