@@ -96,7 +96,7 @@ namespace SeldaRio.Threading
             CloseForm();
             EventHandler<RunWorkerCompletedEventArgs> handler = WorkCompleted;
             if (handler != null)
-                handler(this, new RunWorkerCompletedEventArgs(e.Result, _error, e.Cancelled));
+                handler(this, new RunWorkerCompletedEventArgs(e.Cancelled ? null : e.Result, _error, e.Cancelled));
         }
 
         private void CloseForm()
