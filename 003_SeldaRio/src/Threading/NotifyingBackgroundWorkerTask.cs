@@ -101,9 +101,15 @@ namespace SeldaRio.Threading
             // exit to release waiters.
             _Canceling = false;
             _CancelHandle.Set();
-            OnDoWork(e);
-            _Canceling = false;
-            _CancelHandle.Set();
+            try
+            {
+                OnDoWork(e);
+            }
+            finally
+            {
+                _Canceling = false;
+                _CancelHandle.Set();
+            }
         }
 
         public abstract void OnDoWork(System.ComponentModel.DoWorkEventArgs e);
