@@ -94,27 +94,27 @@ namespace SeldaRio.Tools
             // Just in case, set the limits to R,B,Gs
             if (checked(r - 255) > 0)
             {
-                r = checked(r - 255);
+                r = 255;
             }
             else if (r < 0)
             {
-                r = checked(r + 255);
+                r = 0;
             }
             if (checked(G - 255) > 0)
             {
-                G = checked(G - 255);
+                G = 255;
             }
             else if (G < 0)
             {
-                G = checked(G + 255);
+                G = 0;
             }
             if (checked(B - 255) > 0)
             {
-                B = checked(B - 255);
+                B = 255;
             }
             else if (B < 0)
             {
-                B = checked(B + 255);
+                B = 0;
             }
 
             return System.Drawing.Color.FromArgb(r, G, B);
