@@ -24,7 +24,7 @@ namespace SeldaRio.CommandLine
         public static void WriteApplicationHeaderToConsole()
         {
             Console.WriteLine(My.MyProject.Application.Info.Title);
-            Console.WriteLine(My.MyProject.Application.Info.Version.Major + "." + My.MyProject.Application.Info.Version.MajorRevision + "." + My.MyProject.Application.Info.Version.Minor);
+            Console.WriteLine(My.MyProject.Application.Info.Version.Major + "." + My.MyProject.Application.Info.Version.Minor + "." + My.MyProject.Application.Info.Version.Build);
             Console.WriteLine(My.MyProject.Application.Info.Copyright);
             Console.WriteLine();
         }
