@@ -17,7 +17,7 @@ namespace SeldaRio.Constants
         public const string Binary = "^[0-1]*$";
         public const string Hexadezimal = "^[0-9A-Fa-f]*$";
         public const string Email = "^([0-9a-zA-Z]+[-._+&])*[0-9a-zA-Z]+@([-0-9a-zA-Z]+[.])+[a-zA-Z]{2,6}$";
-        public const string SqlInjectionPrevention = "/\\w*((\\%27)|(\\'))((\\%6F)|o|(\\%4F))((\\%72)|r|(\\%52))/ix";
+        public const string SqlInjectionPrevention = "(?ix)\\w*((\\%27)|(\\'))((\\%6F)|o|(\\%4F))((\\%72)|r|(\\%52))";
         public const string RtfToText = "\\{\\*?\\\\[^{}]+}|[{}]|\\\\\\n?[A-Za-z]+\\n?(?:-?\\d+)?[ ]?";
         public const string FindRtfHexIdentifiers = "\\\\\'[0-9a-fA-F][0-9a-fA-F]";
         /// <summary>
