@@ -65,7 +65,7 @@ namespace SeldaRio.Logging
         /// <param name="message"></param>
         public override void WriteLine(string message)
         {
-            Format(message);
+            Format(message + Environment.NewLine);
         }
         /// <summary>
         /// Format the Log Message.
