@@ -24,11 +24,11 @@ namespace SeldaRio.SQL
 
                 // Sessions with dbid 0 are excluded. The database is matched by name through
                 // db_name(dbid), so DatabaseName must be the name, not an id.
-                SqlCommand cmd = new SqlCommand("Select Count(dbid) from Sys.sysprocesses WHERE(dbid > 0) AND db_name(dbid) = @DBName", connection);
+                SqlCommand cmd = new SqlCommand("Select Count(dbid) from Sys.sysprocesses WHERE(dbid > 0) AND db_name(dbid) = @DBName AND spid <> @@SPID", connection);
                 cmd.Parameters.Add("@DBName", SqlDbType.NVarChar).Value = DatabaseName;
-                // Needs at least two sessions. If the connection string targets this database, the
-                // session running this query is counted too.
-                return Convert.ToInt32(cmd.ExecuteScalar()) > 1;
+                // Any one session is enough. The session running this query is excluded by spid,
+                // whichever database the connection string targets.
+                return Convert.ToInt32(cmd.ExecuteScalar()) > 0;
             }
             finally
             {
