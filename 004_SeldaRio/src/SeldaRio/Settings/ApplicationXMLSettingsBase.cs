@@ -207,7 +207,7 @@ namespace SeldaRio.Settings
                 //create document element
                 d.AppendChild(d.CreateElement("Root"));
             }
-            return (ApplicationSettingsBase)s.Deserialize(this.LoadXMLFromStorage(), this.Name);
+            return (ApplicationSettingsBase)s.Deserialize(d, this.Name);
         }
 
         private XmlDocument LoadXMLFromStorage()
