@@ -296,9 +296,9 @@ namespace SeldaRio.Strings
 
                     //is the first line the Header, or a line containing the HeaderToken?
                     try {
-                        // Only index 0 of the non-empty lines can be the header here, so a leading
-                        // comment or metadata line means no first-line header is ever taken.
-                        if (_HeaderIsFirstLine & (x == 0))
+                        // Only the first non-empty line that is neither comment nor metadata can
+                        // be the header here.
+                        if (_HeaderIsFirstLine & (RowsCount == 0))
                         {
                             string[] Headers = Lines[x].Split(_Delimiter);
                         
