@@ -178,6 +178,7 @@ namespace SeldaRio.Strings
             _SB.Append(key);
             _SB.Append("=");
             _SB.Append(value);
+            _RowState = EnumRowState.MetaDataRow;
             TerminateRow();
         }
         public void NewHeaderRow()
@@ -197,7 +198,7 @@ namespace SeldaRio.Strings
         }
         public void TerminateRow()
         {
-            // A terminator is added only if a header or data row is open, so repeated calls add
+            // A terminator is added only if a row is open, so repeated calls add
             // nothing.
             if (_RowState != EnumRowState.NewRow)
             {
@@ -268,6 +269,7 @@ namespace SeldaRio.Strings
             TerminateRow();
             _SB.Append(CommentToken);
             _SB.Append(Comment);
+            _RowState = EnumRowState.MetaDataRow;
             TerminateRow();
         }
         public string toString()
