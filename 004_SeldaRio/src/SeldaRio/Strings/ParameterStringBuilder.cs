@@ -124,8 +124,8 @@ namespace SeldaRio.Strings
                     if ((Chars[a] + "" == "\"") | (Chars[a] + "" == "'"))
                         InQuotes = !InQuotes;
 
-                    // Every unquoted key/value delimiter triggers an Add, so "a=b=c" adds "a" then
-                    // tries key "a=b", which throws because of the quoting rule not hiding it.
+                    // Only the first unquoted key/value delimiter splits the pair, so "a=b=c" adds
+                    // key "a" with value "b=c".
                     if (!InQuotes && Chars[a] == KeyValueDelimieter)
                     {
                         string Key = RemoveDoubleQuotes(parameter.Substring(0, a));
@@ -133,6 +133,7 @@ namespace SeldaRio.Strings
 
                         Parameters.Add(Key, Value);
                         foundDelimiter = true;
+                        break;
                     }
                 }
                 if (!foundDelimiter)
