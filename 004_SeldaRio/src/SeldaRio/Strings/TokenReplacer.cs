@@ -24,10 +24,10 @@ namespace SeldaRio.Strings
         {
             _tokenBegin = TokenBegin;
             _tokenEnd = TokenEnd;
-            // Begin and end strings are used as regex text unescaped, so characters such as "(" or
-            // "[" change the pattern; ".*?" keeps each match to the nearest end sequence, not
+            // Begin and end strings are escaped so they match literally, even with characters such as "(" or
+            // "["; ".*?" keeps each match to the nearest end sequence, not
             // across lines.
-            _RegEx = new Regex(TokenBegin + ".*?" + TokenEnd, RegexOptions.IgnoreCase | RegexOptions.Compiled);
+            _RegEx = new Regex(Regex.Escape(TokenBegin) + ".*?" + Regex.Escape(TokenEnd), RegexOptions.IgnoreCase | RegexOptions.Compiled);
         }
 
         public string ReplaceToken(string text, ResolveToken ResolveTokenCallback)
