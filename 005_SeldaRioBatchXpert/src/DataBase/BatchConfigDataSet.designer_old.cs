@@ -219,6 +219,18 @@ namespace SeldaRio.BatchXpert.DataBase {
                     case DataRowAction.Delete:
                         {
                             BatchConfigDataSet.BC_PARAMSRow r = (BatchConfigDataSet.BC_PARAMSRow)e.Row;
+                            if (r.RowState == DataRowState.Detached)
+                            {
+                                var orphans = new List<BatchConfigDataSet.BC_STEP_SETPOINTSRow>();
+                                foreach (BatchConfigDataSet.BC_STEP_SETPOINTSRow item in this.BC_STEP_SETPOINTS.Rows)
+                                {
+                                    if (item.RowState == DataRowState.Added && this.BC_PARAMS.Select(string.Format("ID = {0}", item.BC_PARAM_ID)).Length == 0)
+                                        orphans.Add(item);
+                                }
+                                foreach (var item in orphans)
+                                    item.Delete();
+                                break;
+                            }
                             var phase = this.BC_PHASES.FindByID(Convert.ToInt32(r["BC_PHASE_ID", DataRowVersion.Original]));
                             foreach (var stepPhase in phase.GetBC_STEP_PHASESRows())
                             {
@@ -269,7 +281,7 @@ namespace SeldaRio.BatchXpert.DataBase {
                             var Setpoints = new List<BatchConfigDataSet.BC_STEP_SETPOINTSRow>();
                             foreach (BatchConfigDataSet.BC_STEP_SETPOINTSRow item in e.Row.Table.DataSet.Tables["BC_STEP_SETPOINTS"].Rows)
                             {
-                                if (item.BC_STEP_PHASESRow == null && item.RowState == DataRowState.Added)
+                                if (item.RowState == DataRowState.Added && item.BC_STEP_PHASESRow == null)
                                     Setpoints.Add(item);
                             }
                             foreach (var item in Setpoints)
@@ -480,7 +492,8 @@ namespace SeldaRio.BatchXpert.DataBase {
         private void EnsureStepNumbersOfAllRecipe()
         {
             foreach (DataRow item in BC_RECIPES.Rows)
-                EnsureStepNumbersOfRecipe(Convert.ToInt32(item["ID"]));
+                if (item.RowState != DataRowState.Deleted)
+                    EnsureStepNumbersOfRecipe(Convert.ToInt32(item["ID"]));
         }
 
         private void BC_PHASES_ColumnChanged(object sender, DataColumnChangeEventArgs e)
