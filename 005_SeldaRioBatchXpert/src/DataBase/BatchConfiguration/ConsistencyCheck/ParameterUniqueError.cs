@@ -52,6 +52,10 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
 				while (enumerator.MoveNext())
 				{
 					BatchConfigDataSet.BC_PHASESRow phase = enumerator.Current;
+					if (phase.RowState == DataRowState.Deleted)
+					{
+						continue;
+					}
 					DataRow[] bC_PARAMSRows = phase.GetBC_PARAMSRows();
 					DataRow[] array = bC_PARAMSRows;
 					int i = 0;
