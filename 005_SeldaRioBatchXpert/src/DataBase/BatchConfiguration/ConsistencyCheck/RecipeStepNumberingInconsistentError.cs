@@ -58,6 +58,10 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
 				while (enumerator.MoveNext())
 				{
 					BatchConfigDataSet.BC_RECIPESRow Recipe = enumerator.Current;
+					if (Recipe.RowState == DataRowState.Deleted)
+					{
+						continue;
+					}
 					// Only current rows are taken, sorted by NO, so each NO must equal its
 					// position. For example, 0, 1, 3 fails at the third step, and 1, 2, 3 fails at
 					// the first.
