@@ -103,9 +103,11 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace {
         private class LoadTransferRecursionState {
             public HashSet<string> UniqueTransferIDs;
             public HashSet<int> UniquePrids;
+            public Dictionary<int, BatchTracingHierachyItem> LoadedItems;
             public LoadTransferRecursionState() {
                 UniqueTransferIDs = new HashSet<string>();
                 UniquePrids = new HashSet<int>();
+                LoadedItems = new Dictionary<int, BatchTracingHierachyItem>();
             }
         }
         /// <summary>
@@ -169,8 +171,8 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace {
 
             foreach (DataRow Transfer in table.Rows) {
                 int TransferID = Convert.ToInt32(Transfer["TRANSFER_ID"]);
-				// Each transfer ID is attached at most once in the whole tree, even when both of
-				// its batches are reached, so the flattened list holds no duplicate rows.
+				// Each transfer ID gets one item in the whole tree, even when both of its batches
+				// are reached, and flattening skips rows it has already added.
 				bool existsAlready = state.UniqueTransferIDs.Contains(TransferID.ToString());
                 if (existsAlready) {
                     continue;
@@ -221,7 +223,12 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace {
                             // batch adds only its own sources. Other batches that the same source
                             // fed are not traced.
                             RecursiveLoadBatchTransferHierachyFromServer(SourcePrid, bde, TransferItem, state, RecursionDepth + 1, true, false);
+                            state.LoadedItems[SourcePrid] = TransferItem;
                         }
+                    }
+                    else if (state.LoadedItems.ContainsKey(SourcePrid))
+                    {
+                        TransferItem.SourceTransfers = new List<BatchTracingHierachyItem>(state.LoadedItems[SourcePrid].SourceTransfers);
                     }
                 }
             }
@@ -243,7 +250,12 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace {
                             // followSource off. Each branch therefore keeps going in one direction
                             // only.
                             RecursiveLoadBatchTransferHierachyFromServer(DestPrid, bde, TransferItem, state, RecursionDepth + 1, false);
+                            state.LoadedItems[DestPrid] = TransferItem;
                         }
+                    }
+                    else if (state.LoadedItems.ContainsKey(DestPrid))
+                    {
+                        TransferItem.DestinationTransfers = new List<BatchTracingHierachyItem>(state.LoadedItems[DestPrid].DestinationTransfers);
                     }
                 }
             }
@@ -355,10 +367,16 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace {
         private void FlattenBatchHieracy(BatchTracingHierachyItem TransferItem, List<DataRow> TransferList) {
 
             foreach (var SourceTransferItem in TransferItem.SourceTransfers) {
+                if (TransferList.Contains(SourceTransferItem.Transfer)) {
+                    continue;
+                }
                 TransferList.Add(SourceTransferItem.Transfer);
                 FlattenBatchHieracy(SourceTransferItem, TransferList);
             }
             foreach (var DestTransferItem in TransferItem.DestinationTransfers) {
+                if (TransferList.Contains(DestTransferItem.Transfer)) {
+                    continue;
+                }
                 TransferList.Add(DestTransferItem.Transfer);
                 FlattenBatchHieracy(DestTransferItem, TransferList);
             }
