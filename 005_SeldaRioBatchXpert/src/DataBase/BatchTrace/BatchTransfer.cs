@@ -166,11 +166,11 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace
             }
         }
 
-        public Batch DestinationPRID
+        public int DestinationPRID
         {
             get
             {
-                return (Batch)Data["DEST_PRID"];
+                return Conversions.ToInteger(Data["DEST_PRID"]);
             }
         }
 
