@@ -489,7 +489,7 @@ namespace SeldaRio.BatchXpert.DataBase
         public void RecordManOpEvent(int PLCNo, int TelegramNo, DateTime TimeID, int StationID, int ObjectCode,
             int ObjectNo, int Prid, int BatchNo, int StepNo, int PhaseNo, int EventID, float ValueOld, float ValueNew)
         {
-
+            lock (_SQLCommand) {
             // Die Parameter entsprechend setzen
             _SQLCommand.Parameters["@PLCNo"].Value = PLCNo;
             _SQLCommand.Parameters["@TelegramNo"].Value = TelegramNo;
@@ -519,12 +519,13 @@ namespace SeldaRio.BatchXpert.DataBase
                 // Dieser Aufruf ändert die Datenbank
                 _SQLCommand.ExecuteNonQuery();
             }
+            }
         }
 
         public void RecordManOpEvent(int PLCNo, int TelegramNo, DateTime TimeID, int StationID, int ObjectCode,
             int ObjectNo, int Prid, int BatchNo, int StepNo, int PhaseNo, int EventID, float ValueOld, float ValueNew, int LangID)
         {
-
+            lock (_SQLCommand) {
             // Die Parameter entsprechend setzen
             _SQLCommand.Parameters["@PLCNo"].Value = PLCNo;
             _SQLCommand.Parameters["@TelegramNo"].Value = TelegramNo;
@@ -552,6 +553,7 @@ namespace SeldaRio.BatchXpert.DataBase
                 _SQLCommand.Connection = BDE.SQLConnection;
                 // Dieser Aufruf ändert die Datenbank
                 _SQLCommand.ExecuteNonQuery();
+            }
             }
         }
     }
