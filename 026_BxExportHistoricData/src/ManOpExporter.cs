@@ -57,8 +57,8 @@ namespace BxExportHistoricData
             }
 
             Log.Info("Creating excel file '{0}'", filename.FullName);
-            // EPPlus does not write anything until Save is called at the end.
-            var Xllspkg = new OfficeOpenXml.ExcelPackage(filename);
+            // EPPlus does not write anything until SaveAs at the end replaces the file.
+            var Xllspkg = new OfficeOpenXml.ExcelPackage();
 
             var ManOpSheet = Xllspkg.Workbook.Worksheets.Add("Manual Operations");
             // Here we write the Header of the File
@@ -90,7 +90,7 @@ namespace BxExportHistoricData
             }
 
             Log.Info("Saving Workbook");
-            Xllspkg.Save();
+            Xllspkg.SaveAs(filename);
         }
 
         private void WriteManOpToExcel(OfficeOpenXml.ExcelWorksheet worksheet, ManOpEvent ManOp, int Row)
