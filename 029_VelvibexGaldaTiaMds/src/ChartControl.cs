@@ -828,7 +828,11 @@ namespace Velvibex.GaldaTia.Mds
                                 path = new GraphicsPath(new PointF[] { new PointF(customAxis.IStartPos + startPosition, rect.Top + (int)customAxis.RelativePosition), new PointF(customAxis.IStartPos + startPosition + heightPerSeries, rect.Top + (int)customAxis.RelativePosition) }, new byte[] { (byte)PathPointType.Start, (byte)PathPointType.Line });
 
                             }
-                            g.DrawPath(new Pen(series.Color, customAxis.AxisPen.Width), path);
+                            using (var pen = new Pen(series.Color, customAxis.AxisPen.Width))
+                            {
+                                g.DrawPath(pen, path);
+                            }
+                            path.Dispose();
                             startPosition += heightPerSeries;
                         }
                     }
@@ -1074,7 +1078,13 @@ namespace Velvibex.GaldaTia.Mds
             ThreadPool.QueueUserWorkItem(obj =>
             {
                 var button = sender as ToolStripSplitButton;
-                var speed = double.Parse(this.seekForwardsToolStripTextBox.Text) / 30;
+                double speed;
+                if (!double.TryParse(this.seekForwardsToolStripTextBox.Text, out speed))
+                {
+                    isSeeking = false;
+                    return;
+                }
+                speed /= 30;
                 while (button.ButtonPressed)
                 {
                     this.Invoke(new MethodInvoker((() =>
@@ -1105,7 +1115,13 @@ namespace Velvibex.GaldaTia.Mds
             {
 
                 var button = sender as ToolStripSplitButton;
-                var speed = double.Parse(this.seekBackwardsToolStripTextBox.Text) / 30;
+                double speed;
+                if (!double.TryParse(this.seekBackwardsToolStripTextBox.Text, out speed))
+                {
+                    isSeeking = false;
+                    return;
+                }
+                speed /= 30;
                 while (button.ButtonPressed)
                 {
                     this.Invoke(new MethodInvoker((() =>
@@ -1806,7 +1822,9 @@ namespace Velvibex.GaldaTia.Mds
             {
                 // Drawing once into a 1 x 1 bitmap makes the chart compute label widths before
                 // they are measured below.
-                tChart1.Draw(Graphics.FromImage(new Bitmap(1, 1)));
+                var measureBitmap = new Bitmap(1, 1);
+                var measureGraphics = Graphics.FromImage(measureBitmap);
+                tChart1.Draw(measureGraphics);
 
                 foreach (Axis axis in this.tChart1.Axes.Custom)
                 {
@@ -1824,6 +1842,8 @@ namespace Velvibex.GaldaTia.Mds
                         rightOffset -= width;
                     }
                 }
+                measureGraphics.Dispose();
+                measureBitmap.Dispose();
 
                 if (tChart1.Legend.Alignment == LegendAlignments.Right)
                 {
@@ -2968,6 +2988,11 @@ namespace Velvibex.GaldaTia.Mds
 
         protected override void Dispose(bool disposing)
         {
+            if (disposing && !this.isDisposed)
+            {
+                this.Dispose();
+                return;
+            }
             if (disposing && (components != null))
             {
                 components.Dispose();
