@@ -262,7 +262,7 @@ namespace Velvibex.GaldaTia.Mds
 
                     // Each pixel column covers (to - from) / widthInPixel ticks, e.g. a 60 s range
                     // over 600 pixels gives 100 ms buckets.
-                    timeSpan = new TimeSpan((to - from).Ticks / widthInPixel);
+                    timeSpan = new TimeSpan(Math.Max(1L, (to - from).Ticks / widthInPixel));
                     dateTimenext = from.Add(timeSpan);
 
                     try
@@ -303,6 +303,10 @@ namespace Velvibex.GaldaTia.Mds
                                             {
                                                 OnValueAdded(new ValueEventArgs(exit[i]));
                                             }
+                                            entry[i] = null;
+                                            min[i] = null;
+                                            max[i] = null;
+                                            exit[i] = null;
                                             break;
                                         }
                                     }
