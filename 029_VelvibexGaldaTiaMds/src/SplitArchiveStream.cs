@@ -230,6 +230,11 @@ namespace Velvibex.GaldaTia.Mds
                 else
                     GetDateTimeFromFileName(archiveUris[p], out start, out end);
 
+                // A part without a time range holds no complete record, so the search moves on
+                // to older parts.
+                if (start == default(DateTime) && end == default(DateTime))
+                    continue;
+
                 if (start <= timeStamp && end >= timeStamp)
                     candidateFound = true;
                 else if (end < timeStamp)
