@@ -23,7 +23,8 @@ namespace Velvibex.GaldaTia.Mds
                 // new Value and a matching LastUpdate.
                 this.value = value;
                 lastUpdate = DateTime.Now;
-                ValueChanged(this);
+                ValueChangedEventHandler handler = ValueChanged;
+                if (handler != null) handler(this);
             }
         }
 
