@@ -40,8 +40,7 @@ namespace Velvibex.GaldaTia.Mds.Gui
             // Registered before the form is built, so a failure in the MainForm constructor is
             // logged too.
             AppDomain.CurrentDomain.UnhandledException += new UnhandledExceptionEventHandler(CurrentDomain_UnhandledException);
-            // Relative paths, including the dump file name, resolve against this directory from
-            // here on.
+            // Relative paths resolve against this directory from here on.
             Environment.CurrentDirectory = Path.GetPathRoot(Path.GetTempPath());
             Application.ThreadException += new System.Threading.ThreadExceptionEventHandler(Application_ThreadException);
             Application.EnableVisualStyles();
@@ -81,7 +80,7 @@ namespace Velvibex.GaldaTia.Mds.Gui
         static void WriteDump()
         {
             // FileMode.Create overwrites any earlier dump, so only the latest failure is kept.
-            using (FileStream fs = new FileStream("GpMdsDDump.dmp", FileMode.Create))
+            using (FileStream fs = new FileStream(Path.Combine(Application.StartupPath, "GpMdsDDump.dmp"), FileMode.Create))
             {
                 using (Process proc = Process.GetCurrentProcess())
                 {
