@@ -301,6 +301,7 @@ namespace Velvibex.GaldaTia.Mds.Gui
         {
           case DialogResult.Yes:
             SaveConfig();
+            e.Cancel = currentConfigUri == "";
             break;
 
           case DialogResult.Cancel:
@@ -653,7 +654,10 @@ namespace Velvibex.GaldaTia.Mds.Gui
                 {
                   if (cc.Title.ToLower() == chartControlTitle5)
                   {
-                    cc.Print();
+                    cc.Invoke(new MethodInvoker(() =>
+                    {
+                      cc.Print();
+                    }));
                     break;
                   }
                 }
@@ -668,16 +672,19 @@ namespace Velvibex.GaldaTia.Mds.Gui
                   {
                     // A topmost form could cover the dialog, so TopMost is dropped while it is
                     // open and restored afterwards.
-                    if (TopMost)
+                    this.Invoke((MethodInvoker)delegate
                     {
-                      TopMost = false;
-                      cc.PrintDlg();
-                      TopMost = true;
-                    }
-                    else
-                    {
-                      cc.PrintDlg();
-                    }
+                      if (TopMost)
+                      {
+                        TopMost = false;
+                        cc.PrintDlg();
+                        TopMost = true;
+                      }
+                      else
+                      {
+                        cc.PrintDlg();
+                      }
+                    });
                     break;
                   }
                 }
@@ -690,7 +697,10 @@ namespace Velvibex.GaldaTia.Mds.Gui
                 {
                   if (cc.Title.ToLower() == chartControlTitle7)
                   {
-                    cc.Export(cmd.Parameters[1]);
+                    cc.Invoke(new MethodInvoker(() =>
+                    {
+                      cc.Export(cmd.Parameters[1]);
+                    }));
                     break;
                   }
                 }
@@ -703,16 +713,19 @@ namespace Velvibex.GaldaTia.Mds.Gui
                 {
                   if (cc.Title.ToLower() == chartControlTitle8)
                   {
-                    if (TopMost)
+                    this.Invoke((MethodInvoker)delegate
                     {
-                      TopMost = false;
-                      cc.ExportDlg();
-                      TopMost = true;
-                    }
-                    else
-                    {
-                      cc.ExportDlg();
-                    }
+                      if (TopMost)
+                      {
+                        TopMost = false;
+                        cc.ExportDlg();
+                        TopMost = true;
+                      }
+                      else
+                      {
+                        cc.ExportDlg();
+                      }
+                    });
                     break;
                   }
                 }
