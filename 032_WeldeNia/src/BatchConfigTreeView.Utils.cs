@@ -38,8 +38,14 @@ namespace WeldeNia
                         // Bulk mode turns the row-deleted events into a single rebuild when
                         // EndBulkDataUpdate runs.
                         BeginBulkDataUpdate();
-                        curNode.Row.Delete();
-                        EndBulkDataUpdate();
+                        try
+                        {
+                            curNode.Row.Delete();
+                        }
+                        finally
+                        {
+                            EndBulkDataUpdate();
+                        }
                     }
                 }
                 else if (e.ClickedItem == toolStripMenuItemEdit)
