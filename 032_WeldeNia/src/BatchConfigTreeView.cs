@@ -170,7 +170,7 @@ namespace WeldeNia
         {
             foreach (DataTable dt in Data.Tables)
             {
-                dt.TableNewRow += dt_TableNewRow;
+                dt.RowChanged += dt_RowChanged;
                 dt.RowDeleted += dt_RowDeleted;
                 dt.ColumnChanged += dt_ColumnChanged;
             }
@@ -181,7 +181,7 @@ namespace WeldeNia
         {
             foreach (DataTable dt in Data.Tables)
             {
-                dt.TableNewRow -= dt_TableNewRow;
+                dt.RowChanged -= dt_RowChanged;
                 dt.RowDeleted -= dt_RowDeleted;
             }
             Data.BC_UNITS.ColumnChanged -= Unit_ColumnChanged;
@@ -192,9 +192,10 @@ namespace WeldeNia
             FillTreeView();
         }
 
-        private void dt_TableNewRow(object sender, DataTableNewRowEventArgs e)
+        private void dt_RowChanged(object sender, DataRowChangeEventArgs e)
         {
-           FillTreeView();
+            if (e.Action == DataRowAction.Add)
+                FillTreeView();
         }
 
         private void dt_ColumnChanged(object sender, DataColumnChangeEventArgs e)
