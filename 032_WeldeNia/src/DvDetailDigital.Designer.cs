@@ -682,9 +682,11 @@ namespace WeldeNia {
                     DR.Delete();
                 }
             };
-            batchConfigDataSet.BC_UNIT_CM.RowChanged += (object o, DataRowChangeEventArgs i) =>
+            UnitCmRowChanged = (object o, DataRowChangeEventArgs i) =>
             {
-                if (i.Action == DataRowAction.Add)
+                if (i.Action == DataRowAction.Add &&
+                    this.Node.Row.RowState != DataRowState.Deleted &&
+                    this.Node.Row.RowState != DataRowState.Detached)
                 {
                     if ((Int32)i.Row["MOD_PLC_NO"] == (Int32)this.Node.Row["BC_PLC_NO"] &&
                         (Int32)i.Row["MOD_NO"] == (Int32)this.Node.Row["NO"] &&
@@ -694,7 +696,17 @@ namespace WeldeNia {
                     }
                 }
             };
+            batchConfigDataSet.BC_UNIT_CM.RowChanged += UnitCmRowChanged;
             return DT;
+        }
+
+        private DataRowChangeEventHandler UnitCmRowChanged;
+
+        // The data set outlives the view: a closed view no longer lists the assignments added later.
+        protected override void Cleanup()
+        {
+            base.Cleanup();
+            batchConfigDataSet.BC_UNIT_CM.RowChanged -= UnitCmRowChanged;
         }
 
         private void AddSingleControlModuleRow(SeldaRio.BatchXpert.DataBase.BatchConfigDataSet.BC_UNIT_CMRow Row, DataTable DT)
