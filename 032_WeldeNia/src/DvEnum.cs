@@ -103,6 +103,10 @@ namespace WeldeNia
             // Property rows fill only four columns, so the phase column stays empty for them.
             foreach (BatchConfigDataSet.BC_PROPERTIESRow propRow in row.GetBC_PROPERTIESRows())
             {
+                if (propRow.RowState == DataRowState.Deleted
+                    || propRow.BC_CLASSESRow == null
+                    || propRow.BC_CLASSESRow.RowState == DataRowState.Deleted)
+                    continue;
                 ListViewItem item = listViewCrossRef.Items.Add("Property");
                 item.SubItems.Add(propRow.BC_CLASSESRow[LanguageHelper.LanguageFieldName].ToString());
                 item.SubItems.Add(propRow.NO.ToString());
