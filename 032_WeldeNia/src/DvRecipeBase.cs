@@ -79,6 +79,9 @@ namespace WeldeNia {
 
         private void RibbonButtonCopyRecipe_Click(object sender, EventArgs e) {
 
+            if (_RecipeTextRow == null)
+                return;
+
             EnterNumberForm f = new EnterNumberForm();
             // Proposes the next number, e.g. recipe 12 suggests 13.
             f.udNumber.Value = _RecipeTextRow.NO + 1;
@@ -127,6 +130,8 @@ namespace WeldeNia {
                 btn.Text = Stat.GetDisplayName();
                 btn.Tag = Stat;
                 btn.Click += delegate(object a, EventArgs b) {
+                    if (_RecipeTextRow == null)
+                        return;
                     _RecipeTextRow.STATUS = (int)Stat;
                     this.refreshCurrentRecipeStatus();
                 };
