@@ -609,9 +609,9 @@ namespace WeldeNia
 		/// <param name="e">Ereignis-Argumente</param>
 		private void MainForm_FormClosing(object sender, FormClosingEventArgs e)
 		{
-			// Only a close started by the user asks about unsaved changes. Other close reasons go
-			// ahead without the prompt.
-			if (e.CloseReason != CloseReason.UserClosing) { return; }
+			// Only a close started by the user or by the Exit menu item asks about unsaved changes.
+			// Other close reasons go ahead without the prompt.
+			if (e.CloseReason != CloseReason.UserClosing && e.CloseReason != CloseReason.ApplicationExitCall) { return; }
 
 			if (this.BatchConfig.isDirty)
 			{
@@ -839,7 +839,10 @@ namespace WeldeNia
             PrintDialog printDlg = new PrintDialog();
             printDlg.Document = selectedDetail.PrintDocument;
 
-            printDlg.ShowDialog();
+            if (printDlg.ShowDialog() == DialogResult.OK)
+            {
+                printDlg.Document.Print();
+            }
 		}
 		/// <summary>
 		/// Zeigt eine Druckvorschau des Dokuments
