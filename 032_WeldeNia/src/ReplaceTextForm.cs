@@ -219,13 +219,22 @@ namespace WeldeNia
 
             Regex findText;
 
-            if (this.checkBoxIgnoreCase.Checked)
+            try
             {
-                findText = new Regex(this.tbFindText.Text, RegexOptions.IgnoreCase | RegexOptions.Compiled);
+                if (this.checkBoxIgnoreCase.Checked)
+                {
+                    findText = new Regex(this.tbFindText.Text, RegexOptions.IgnoreCase | RegexOptions.Compiled);
+                }
+                else
+                {
+                    findText = new Regex(this.tbFindText.Text, RegexOptions.Compiled);
+                }
             }
-            else
+            catch (ArgumentException ex)
             {
-                findText = new Regex(this.tbFindText.Text, RegexOptions.Compiled);
+                var ed = new SeldaRio.Forms.ExceptionDialog(ex);
+                ed.ShowDialog();
+                return;
             }
 
             // Only the tables checked in the by-text list are searched, and each matching row is
