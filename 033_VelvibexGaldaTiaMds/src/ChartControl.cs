@@ -357,8 +357,7 @@ namespace Velvibex.GaldaTia.Mds
         /// <summary>
         /// Brings each variable's Record flag into line with the file. A variable missing from the
         /// file counts as not recording. When drawNullPointIfAppropriate is true, a changed flag
-        /// adds a null point at "now" to the series at the same list position, which breaks the
-        /// line.
+        /// adds a null point at "now" to that variable's series, which breaks the line.
         /// </summary>
         private void UpdateRecordingStates(bool drawNullPointIfAppropriate)
         {
@@ -380,7 +379,7 @@ namespace Velvibex.GaldaTia.Mds
 
                 if (drawNullPointIfAppropriate & update)
                     lock (tChartLock)
-                        tChart1.Series[i].Add(DateTime.Now, null);
+                        tChart1.Series[varInfos[i].SeriesIndex].Add(DateTime.Now, null);
             }
         }
 
@@ -391,6 +390,13 @@ namespace Velvibex.GaldaTia.Mds
 		/// </summary>
 		private void cleanUpTimer_Elapsed(object sender, ElapsedEventArgs e)
 		{
+			// Thinning runs on the UI thread so that it never overlaps with painting.
+			if (tChart1.InvokeRequired)
+			{
+				if (!this.Disposing && tChart1.IsHandleCreated)
+					tChart1.Invoke((MethodInvoker)delegate() { cleanUpTimer_Elapsed(sender, e); });
+				return;
+			}
 
             double axisMin = tChart1.Axes.Bottom.Minimum; // temporary fix for crashes in the loop below
             double axisMax = tChart1.Axes.Bottom.Maximum;
@@ -939,12 +945,14 @@ namespace Velvibex.GaldaTia.Mds
 			// Only one seek loop runs at a time. While the button is held, each 40 ms step scrolls
 			// by span × value / 30, so with "1" in the box about 30 steps move one full width.
 			if (isSeeking) return;
+			double value;
+			if (!double.TryParse(seekForwardsToolStripTextBox.Text, out value)) return;
 			isSeeking = true;
 			Pause();
 			ThreadPool.QueueUserWorkItem(delegate(object obj)
 			{
 				ToolStripSplitButton but = (ToolStripSplitButton)sender;
-				double speed = double.Parse(seekForwardsToolStripTextBox.Text) / 30;
+				double speed = value / 30;
 
 				while (but.ButtonPressed)
 				{
@@ -970,13 +978,15 @@ namespace Velvibex.GaldaTia.Mds
 		{
 
 			if (isSeeking) return;
+			double value;
+			if (!double.TryParse(seekBackwardsToolStripTextBox.Text, out value)) return;
 			isSeeking = true;
 			Pause();
 
 			ThreadPool.QueueUserWorkItem(delegate(Object obj)
 			{
 				ToolStripSplitButton but = (ToolStripSplitButton)sender;
-				double speed = double.Parse(seekBackwardsToolStripTextBox.Text) / 30;
+				double speed = value / 30;
 
 				while (but.ButtonPressed)
 				{
