@@ -290,6 +290,8 @@ namespace Velvibex.GaldaTia.Mds
             {
                 if (running)
                 {
+                    // The runner thread is still active, so it keeps sampling.
+                    stop = false;
                     return;
                 }
                 else
@@ -325,7 +327,7 @@ namespace Velvibex.GaldaTia.Mds
             // Each pass samples every recorded, initialised variable whose interval has elapsed,
             // regardless of its SampleMode. It then sleeps until the earliest next due time,
             // capped at 2000 ms.
-            while (!stop)
+            while (!stop || !TryFinishRun())
             {
                 DateTime now = DateTime.Now;
                 int minDistance = int.MaxValue;
@@ -391,9 +393,22 @@ namespace Velvibex.GaldaTia.Mds
                 }
             }
 
-            // Cleared only after the loop has ended. Until then, Start returns without starting a
-            // thread.
-            running = false;
+            // running is cleared in TryFinishRun once the loop ends. Until then, Start returns
+            // without starting a thread.
+        }
+
+        private bool TryFinishRun()
+        {
+            lock (runningLock)
+            {
+                if (!stop)
+                {
+                    return false;
+                }
+
+                running = false;
+                return true;
+            }
         }
 
 
