@@ -265,7 +265,7 @@ namespace Velvibex.GaldaTia.Mds
                 }
 
                 // Example: 10 minutes over 600 px gives 1 s per bucket.
-                pointDuration = TimeSpan.FromTicks((to - from).Ticks / widthInPixel);
+                pointDuration = TimeSpan.FromTicks(Math.Max(1L, (to - from).Ticks / widthInPixel));
                 next = from + pointDuration;
 
                 try
@@ -305,6 +305,10 @@ namespace Velvibex.GaldaTia.Mds
                                             OnValueAdded(new ValueEventArgs(exitValues[ix]));
                                         }
 
+                                        entryValues[ix] = null;
+                                        exitValues[ix] = null;
+                                        minValues[ix] = null;
+                                        maxValues[ix] = null;
                                         break;
                                     }
                                 }
