@@ -76,11 +76,12 @@ namespace Velvibex.GaldaTia.Mds {
 			fs.Seek(0, SeekOrigin.Begin);
 			// Skip the pre-header up to the fourth space character.
 			for (int i = 0; i < 4; ) {
-				if (fs.ReadByte() == 32)
+				int b = fs.ReadByte();
+				if (b == 32)
 					++i;
 				// Gives up after 100 bytes if four spaces have not turned up, so a file of the
 				// wrong kind fails instead of being read to its end.
-				if (fs.Position > 100)
+				if (fs.Position > 100 || b < 0)
 					throw new ArgumentException("The provided URI points to a file that has no valid pre-header", "archiveUri");
 			}
 			// Read current pointer
@@ -101,11 +102,12 @@ namespace Velvibex.GaldaTia.Mds {
 			// pointer.
 			offset += pointer;
 			// Hinter dem Dateiende am Anfang der Daten nach dem Header fortsetzen.
-			if (offset >= fs.Length) {
-				// Wraps past the end. For example, with length 1000, header 100 and offset 1040,
+			long dataEnd = fs.Length - (fs.Length - preHeader.headerLength) % Data.RecordLength;
+			if (offset >= dataEnd) {
+				// Wraps past the end. For example, with full records ending at 1000, header 100 and offset 1040,
 				// the position becomes 140; reaching the pointer again means all records have been
 				// passed.
-				offset = preHeader.headerLength + (offset - fs.Length);
+				offset = preHeader.headerLength + (offset - dataEnd);
 				if (offset >= pointer)
 					return false;
 			}
