@@ -248,14 +248,15 @@ namespace Velvibex.GaldaTia.Mds {
 		/// </summary>
 		void ChangeFile(string archiveUri) {
 			lock (fsLock) {
+				// Shares write and delete so the recording process can keep writing to or removing
+				// the file.
+				FileStream newFs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
 				// The old reader and stream are closed before the new ones replace them, inside
 				// the lock, so no read can see a half-changed state.
 				br.Close();
 				fs.Close();
 				fs.Dispose();
-				// Shares write and delete so the recording process can keep writing to or removing
-				// the file.
-				fs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
+				fs = newFs;
 				br = new BinaryReader(fs);
 				// The pre-header is read again because each file carries its own header length.
 				RefreshPreHeader();
