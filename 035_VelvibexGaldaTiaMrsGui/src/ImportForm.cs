@@ -90,7 +90,11 @@ namespace Velvibex.GaldaTia.Mrs.Gui
                     // A missing folder or an unparseable file name throws here, and the exception
                     // is swallowed so the rest of the list still loads.
                     try {
-                        elements.AddRange(Directory.GetFiles(path, archive.DataUri + "*.dat").Select(file => new ArchiveListBoxItem(file, archive)));
+                        elements.AddRange(Directory.GetFiles(path, archive.DataUri + "*.dat")
+                            .Where(file => !archives.Any(other => other.DataUri.Length > archive.DataUri.Length
+                                && other.DataUri.StartsWith(archive.DataUri, StringComparison.OrdinalIgnoreCase)
+                                && Path.GetFileName(file).StartsWith(other.DataUri + "_", StringComparison.OrdinalIgnoreCase)))
+                            .Select(file => new ArchiveListBoxItem(file, archive)));
                     } catch (Exception) {
                         // ignore
                     }
@@ -107,7 +111,7 @@ namespace Velvibex.GaldaTia.Mrs.Gui
             // Selected items are copied to a list on the UI thread before the worker thread
             // starts.
             var archiveInfos = listBox1.SelectedItems.Cast<ArchiveListBoxItem>().Select(archiveInfo => archiveInfo).ToList();
-            new Thread(() => {
+            wd.Shown += (s, args) => new Thread(() => {
                 Exception throwOnMainThread = null;
                 try {
                     ImportSelectedArchives(archiveInfos);
@@ -138,8 +142,7 @@ namespace Velvibex.GaldaTia.Mrs.Gui
         private void ImportSelectedArchives(List<ArchiveListBoxItem> archiveInfos)
         {
             if (SqlArchive.ConnectionString == null) {
-                MessageBox.Show(Resource.NoConnectionString);
-                return;
+                throw new InvalidOperationException(Resource.NoConnectionString);
             }
             using(var connection = new OleDbConnection(SqlArchive.ConnectionString)) {
                 connection.Open();
