@@ -327,6 +327,7 @@ namespace Velvibex.GaldaTia.Mrs.Gui
         {
             // AfterSelect does not fire when the node that is already selected is clicked again,
             // so the grid is also set here to show that node's object after a click.
+            this.archiveTreeView.SelectedNode = e.Node;
             this.archivePropertyGrid.SelectedObject = e.Node.Tag;
         }
 
@@ -376,7 +377,13 @@ namespace Velvibex.GaldaTia.Mrs.Gui
                 try
                 {
                     mrs = new MeasurementRecordingSystem(newMrsDialog.SelectedPath, gp, true);
+                    varTreeView.Nodes.Clear();
+                    archiveTreeView.Nodes.Clear();
+                    varTreeView.SelectedNode = null;
+                    varPropertyGrid.SelectedObject = null;
+                    archivePropertyGrid.SelectedObject = null;
                     EnableControls(GuiEvent.MrsCreate);
+                    InitDGV();
                     this.Text = "Measurement Recording System - " + mrs.ConfigPath;
                 }
                 catch (Exception ex)
@@ -603,6 +610,8 @@ namespace Velvibex.GaldaTia.Mrs.Gui
             // The node is read on the UI thread before the worker starts. The worker touches only
             // the archive object and goes back to the UI thread through wd.Invoke to report and
             // close the modal WaitDialog.
+            wd.Shown += delegate
+            {
             new Thread(() =>
             {
                 Exception exception = null;
@@ -623,6 +632,7 @@ namespace Velvibex.GaldaTia.Mrs.Gui
                     wd.Close();
                 });
             }).Start();
+            };
 
             // ShowDialog blocks input to the form until the worker closes the dialog.
             wd.ShowDialog();
@@ -646,25 +656,39 @@ namespace Velvibex.GaldaTia.Mrs.Gui
         private void removeImportedDataToolStripMenuItem_Click(object sender, EventArgs e)
         {
             WaitDialog wd = new WaitDialog();
+            Exception exception = null;
             // This follows the same pattern as emptying an archive: the worker closes the
             // WaitDialog through Invoke, and ShowDialog keeps the form blocked in the meantime.
+            wd.Shown += delegate
+            {
             new Thread(() =>
             {
-                this.RemoveImportedData();
+                try
+                {
+                    this.RemoveImportedData();
+                }
+                catch (Exception e1)
+                {
+                    exception = e1;
+                }
                 wd.Invoke((MethodInvoker)delegate()
                 {
                     wd.Close();
                 });
             }).Start();
+            };
             wd.ShowDialog();
             // This runs after ShowDialog returns, that is, after the worker has closed the dialog.
-            MessageBox.Show(Resource.RemovedImportedData, "", MessageBoxButtons.OK, MessageBoxIcon.Information);
+            if (exception != null)
+                MessageBox.Show(Resource.ErrorOccurred + exception.Message);
+            else
+                MessageBox.Show(Resource.RemovedImportedData, "", MessageBoxButtons.OK, MessageBoxIcon.Information);
         }
 
         private void RemoveImportedData()
         {
             if (SqlArchive.ConnectionString == null)
-                MessageBox.Show(Resource.NoConnectionString);
+                throw new InvalidOperationException(Resource.NoConnectionString);
             else
             {
                 using (DbConnection conn = SqlArchive.CreateConnection())
