@@ -848,9 +848,11 @@ namespace GaldaTia
                             // Try to reconnect
                             try
                             {
-                                // Only a reopen is tried here. The message stays queued whatever
+                                // The connection is closed and reopened here. The message stays queued whatever
                                 // the result, so a failed reconnect costs one more cycle and loses
                                 // nothing.
+                                if (dbConnection.State != ConnectionState.Closed)
+                                    dbConnection.Close();
                                 dbConnection.Open();
                             }
                             catch (Exception ex2)
