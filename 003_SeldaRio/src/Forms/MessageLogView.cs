@@ -59,6 +59,7 @@ namespace SeldaRio.Forms
 			InitializeComponent();
 
 			UICultureChanger.UICultureChanged += this.UICultureChanged;
+			this.Disposed += (disposedSender, disposedArgs) => UICultureChanger.UICultureChanged -= this.UICultureChanged;
 
 			// This runs after InitializeComponent because it touches the list view and toolbar
 			// labels.
