@@ -236,25 +236,25 @@ public class AdvancedTreeView : System.Windows.Forms.TreeView
 			{
 				TreeNode.OnMouseEnter(new System.EventArgs());
 				_MouseOverTreeNode = TreeNode;
-				((AdvancedTreeNode)_MouseOverTreeNode).OnMouseMove(e);
+				_MouseOverTreeNode.OnMouseMove(e);
 			}
 			else if (_MouseOverTreeNode != null & TreeNode == null)
 			{
-				((AdvancedTreeNode)_MouseOverTreeNode).OnMouseLeave(new System.EventArgs());
+				_MouseOverTreeNode.OnMouseLeave(new System.EventArgs());
 				_MouseOverTreeNode = null;
 			}
 			else if (_MouseOverTreeNode != null & TreeNode != null)
 			{
 				if (_MouseOverTreeNode.Equals(TreeNode))
 				{
-					((AdvancedTreeNode)_MouseOverTreeNode).OnMouseMove(e);
+					_MouseOverTreeNode.OnMouseMove(e);
 				}
 				else
 				{
-					((AdvancedTreeNode)_MouseOverTreeNode).OnMouseLeave(new System.EventArgs());
+					_MouseOverTreeNode.OnMouseLeave(new System.EventArgs());
 					_MouseOverTreeNode = TreeNode;
-					((AdvancedTreeNode)_MouseOverTreeNode).OnMouseEnter(new System.EventArgs());
-					((AdvancedTreeNode)_MouseOverTreeNode).OnMouseMove(e);
+					_MouseOverTreeNode.OnMouseEnter(new System.EventArgs());
+					_MouseOverTreeNode.OnMouseMove(e);
 				}
 			}
 		}
