@@ -18,8 +18,7 @@ namespace SeldaRio.Forms
         {
             get
             {
-                var ret = this._ArrowDirection;
-                return ret;
+                return this._ArrowDirection;
             }
 
             // Each setter calls Invalidate so the new value shows at the next paint.
