@@ -125,8 +125,8 @@ namespace SeldaRio.Forms
             {
                 // FindForm is null when the control is not on a form, so that case lands in the
                 // catch. Any failure falls back to the application culture's image.
-                var _InternalComponentResourceManager = new InternalComponentResourceManager(this.FindForm().GetType());
-                this.ButtonChangeCulture.Image = this.GetCultureImage(_InternalComponentResourceManager.GetAplicableCulture());
+                var resourceManager = new InternalComponentResourceManager(this.FindForm().GetType());
+                this.ButtonChangeCulture.Image = this.GetCultureImage(resourceManager.GetAplicableCulture());
             }
             catch (Exception)
             {
