@@ -14,8 +14,7 @@ namespace SeldaRio.Forms {
 
         public Control Control {
             get {
-                Control ret = _Control;
-                return ret;
+                return _Control;
             }
             // The current control must be detached from the grid before the field changes, since
             // Detach removes whatever _Control holds.
