@@ -113,8 +113,7 @@ namespace SeldaRio.Forms
             get { return _isExpanded; }
             set
             {
-                bool val = value;
-                if (val == true)
+                if (value)
                 {
                     this.Expand();
                 }
