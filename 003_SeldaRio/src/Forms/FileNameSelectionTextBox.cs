@@ -96,8 +96,7 @@ namespace SeldaRio.Forms
         {
             get
             {
-                var retVal = new FileInfo(this.TextBoxFileName.Text);
-                return retVal;
+                return new FileInfo(this.TextBoxFileName.Text);
             }
 
             set
@@ -117,8 +116,7 @@ namespace SeldaRio.Forms
         {
             get
             {
-                var retVal = this.TextBoxFileName.Text;
-                return retVal;
+                return this.TextBoxFileName.Text;
             }
 
             set
@@ -135,8 +133,7 @@ namespace SeldaRio.Forms
         {
             get
             {
-                var retVal = new DirectoryInfo(this.TextBoxFileName.Text);
-                return retVal;
+                return new DirectoryInfo(this.TextBoxFileName.Text);
             }
 
             set
