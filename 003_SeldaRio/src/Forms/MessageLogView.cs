@@ -452,7 +452,6 @@ namespace SeldaRio.Forms
 			// message count.
 			ToolStripLabelMsgCount.Text = ListViewDetailMessages.Items.Count.ToString() + " " + MessagesText.ToString();
 			RefreshToolbarControls();
-			RefreshToolbarControls();
 			// Redraws the toolbar text in the new culture. A null message clears it.
 			ShowToolbarMessage(_ToolbarMessage);
 		}
@@ -807,8 +806,7 @@ namespace SeldaRio.Forms
 			get => ListViewDetailMessages.Visible;
 
 			set {
-				var isVisible = value;
-				if (isVisible) {
+				if (value) {
 					ShowDetails();
 				} else {
 					HideDetails();
