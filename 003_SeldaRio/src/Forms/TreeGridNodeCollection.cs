@@ -80,8 +80,8 @@ namespace SeldaRio.Forms
                 {
                     while (enumerator.MoveNext())
                     {
-                        TreeGridNode item2 = enumerator.Current;
-                        this.DetachRows(item2);
+                        TreeGridNode child = enumerator.Current;
+                        this.DetachRows(child);
                     }
                 }
                 item.TreeGridView = null;
