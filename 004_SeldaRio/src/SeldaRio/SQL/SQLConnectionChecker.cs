@@ -47,6 +47,7 @@ namespace SeldaRio.SQL
                 SqlConnectionStringBuilder ConnectionStringBuilder = new SqlConnectionStringBuilder(ConnectionString);
                 Guid AppGuid = System.Guid.NewGuid();
                 ConnectionStringBuilder.ApplicationName = AppGuid.ToString();
+                connection.ConnectionString = ConnectionStringBuilder.ConnectionString;
 
                 connection.Open();
 
