@@ -15,12 +15,11 @@ namespace SeldaRio.SQL
             try
             {
                 conn.Open();
-                System.Data.SqlClient.SqlCommand cmd = new System.Data.SqlClient.SqlCommand("Select Count(dbid) from Sys.sysprocesses WHERE(dbid > 0) AND db_name(dbid) = @DBName", conn);
+                System.Data.SqlClient.SqlCommand cmd = new System.Data.SqlClient.SqlCommand("Select Count(dbid) from Sys.sysprocesses WHERE(dbid > 0) AND db_name(dbid) = @DBName AND spid <> @@SPID", conn);
                 cmd.Parameters.Add("@DBName", System.Data.SqlDbType.NVarChar).Value = DatabaseName;
-                // The count must exceed 1, not 0. A single session, such as this checker's own
-                // when the connection string targets DatabaseName, does not count as in use. For
-                // example, a count of 1 gives false and 2 gives true.
-                return Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.CompilerServices.Operators.ConditionalCompareObjectGreater(cmd.ExecuteScalar(), 1, false), true, false));
+                // Any one session counts as in use. This checker's own session is excluded by
+                // spid, whichever database the connection string targets.
+                return Microsoft.VisualBasic.CompilerServices.Conversions.ToBoolean(Microsoft.VisualBasic.Interaction.IIf(Microsoft.VisualBasic.CompilerServices.Operators.ConditionalCompareObjectGreater(cmd.ExecuteScalar(), 0, false), true, false));
             }
             finally
             {
