@@ -190,7 +190,7 @@ namespace SeldaRio.Settings
         public static void WriteApplicationHeaderToConsole()
         {
             Console.WriteLine(MyProject.Application.Info.Title);
-            Console.WriteLine($"{MyProject.Application.Info.Version.Major}.{MyProject.Application.Info.Version.MajorRevision}.{MyProject.Application.Info.Version.Minor}");
+            Console.WriteLine($"{MyProject.Application.Info.Version.Major}.{MyProject.Application.Info.Version.Minor}.{MyProject.Application.Info.Version.Build}");
             Console.WriteLine(MyProject.Application.Info.Copyright);
             Console.WriteLine();
         }
