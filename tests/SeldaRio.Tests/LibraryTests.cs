@@ -177,6 +177,64 @@ namespace SeldaRio.Tests
         }
 
         [Fact]
+        public void CSV_metadata_and_header_written_together_read_back_apart()
+        {
+            var table = new DataTable();
+            table.Columns.Add("Name");
+            table.Columns.Add("Value");
+            table.Rows.Add("a", "1");
+            var writer = new CSVStringWriter();
+            writer.Metadata.Add("Plant", "North");
+            string csv = writer.toString(table);
+
+            var reader = new CSVStringReader();
+            DataTable read = reader.fromString(csv);
+            Assert.Equal("North", reader.Metadata.Values.Single());
+            Assert.Equal(new[] { "Name", "Value" }, read.Columns.Cast<DataColumn>().Select(c => c.ColumnName));
+            Assert.Equal("1", read.Rows.Cast<DataRow>().Single()["Value"]);
+        }
+
+        [Fact]
+        public void TokenReplacer_takes_begin_and_end_as_plain_text()
+        {
+            Assert.Equal("Batch 4711 done", TokenReplacer.ReplaceToken("Batch (No) done", token => token == "No" ? "4711" : "?", "(", ")"));
+        }
+
+        private class FailingTask : SeldaRio.Threading.NotifyingBackgroundWorkerTask
+        {
+            public override void OnDoWork(System.ComponentModel.DoWorkEventArgs e)
+            {
+                BeginCancel();
+                throw new InvalidOperationException("work failed");
+            }
+        }
+
+        [Fact]
+        public void NotifyingBackgroundWorkerTask_EndCancel_returns_after_a_failed_run()
+        {
+            var task = new FailingTask();
+            Assert.Throws<InvalidOperationException>(() => task.DoWork(new System.ComponentModel.DoWorkEventArgs(null)));
+            Assert.True(System.Threading.Tasks.Task.Run(() => task.EndCancel()).Wait(TimeSpan.FromSeconds(30)), "EndCancel still waits");
+            Assert.False(task.Canceling);
+        }
+
+        [Fact]
+        public void SQLConnectionChecker_counts_other_sessions_but_not_its_own()
+        {
+            using (var sql = new TestSupport.SqlStandIn())
+            {
+                sql.Execute("master", "CREATE DATABASE Plant");
+                string checker = sql.ConnectionString("Plant") + ";Application Name=Checker";
+                Assert.False(SeldaRio.SQL.SQLConnectionChecker.isDatabaseInUseBy(checker, "Plant", "Checker"));
+                using (var other = new System.Data.SqlClient.SqlConnection(sql.ConnectionString("Plant")))
+                {
+                    other.Open();
+                    Assert.True(SeldaRio.SQL.SQLConnectionChecker.isDatabaseInUse(sql.ConnectionString("master"), "Plant"));
+                }
+            }
+        }
+
+        [Fact]
         public void ReadOnlyPropertyGridDialog_shows_the_objects_properties_as_read_only()
         {
             var shown = new SampleSettings { Server = "127.0.0.1" };
