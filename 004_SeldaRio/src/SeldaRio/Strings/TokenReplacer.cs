@@ -38,7 +38,6 @@ namespace SeldaRio.Strings
         public string ReplaceToken(StringBuilder text, ResolveToken ResolveTokenCallback)
         {
             var tokens = new List<string>();
-            StringBuilder text1 = text;
 
             foreach (Match inToken in _RegEx.Matches(text.ToString()))
             {
@@ -48,9 +47,9 @@ namespace SeldaRio.Strings
                     tokens.Add(inToken.Value.Substring(_tokenBegin.Length, inToken.Value.Length - _tokenEnd.Length - _tokenBegin.Length));
             }
             foreach (string token in tokens)
-                text1 = text1.Replace(_tokenBegin+ token + _tokenEnd, ResolveTokenCallback(token));
+                text.Replace(_tokenBegin+ token + _tokenEnd, ResolveTokenCallback(token));
 
-            return text1.ToString();
+            return text.ToString();
         }
 
         public static string ReplaceToken(string text, ResolveToken ResolveTokenCallback, string TokenBegin, string TokenEnd)
