@@ -251,8 +251,7 @@ namespace SeldaRio.Settings
             catch (ConfigurationException ex)
             {
                 ProjectData.SetProjectError(ex);
-                var cex = ex;
-                s = cex.Filename;
+                s = ex.Filename;
                 ProjectData.ClearProjectError();
             }
             return s.Substring(0, s.ToLower().LastIndexOf(@".config")) + ".settings";
