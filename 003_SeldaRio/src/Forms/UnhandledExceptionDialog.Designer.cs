@@ -437,7 +437,6 @@ namespace SeldaRio.Forms
                 frt.LineAlignment = StringAlignment.Center;        // like TextBox, V_Center
                 frt.Alignment = StringAlignment.Near;               // like TextBox, Left
                 frt.Trimming = StringTrimming.EllipsisCharacter;   // shows ellipsis when text too long
-                frt.FormatFlags = StringFormatFlags.DirectionVertical; // this makes the trick!
 
                 g.MeasureString(textToFit, font, rect.Size, frt, out chrCnt, out my);
             }
