@@ -46,6 +46,7 @@ Public Class BaseMaterialDetailView
 
         ' Relabels the three language names whenever the UI culture changes.
         AddHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, AddressOf LanguageChanged
+        AddHandler Disposed, Sub() RemoveHandler SeldaRio.Localization.UICultureChanger.UICultureChanged, AddressOf LanguageChanged
 
         ' Replaces the designer's type-only data source, so the name and remark boxes show this
         ' view model's record.

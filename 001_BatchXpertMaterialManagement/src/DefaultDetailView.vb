@@ -34,6 +34,7 @@ Partial Public Class DefaultDetailView
 
         'Handle UI CultureChanges/ Update ToString Methods
         AddHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
+        AddHandler Disposed, Sub() RemoveHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
     End Sub
     ''' <summary>
     ''' Handle UI CultureChanges/ Update ToString Methods

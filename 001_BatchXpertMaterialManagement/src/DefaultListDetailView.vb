@@ -27,6 +27,7 @@ Partial Public Class DefaultListDetailView
 
         'Handle UI CultureChanges/ Update ToString Methods
         AddHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
+        AddHandler Disposed, Sub() RemoveHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
     End Sub
 
     Private Sub DataGridView_DataBindingComplete(sender As System.Object, e As System.Windows.Forms.DataGridViewBindingCompleteEventArgs) Handles DataGridView.DataBindingComplete

@@ -71,6 +71,7 @@ Public Class MaterialDetailView
         Me.ComboBoxMaterialType.DataBindings.Add(New Binding("Enabled", ViewModel, "Enabled"))
 
         AddHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
+        AddHandler Disposed, Sub() RemoveHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
 
         ' A deleted row's current values cannot be read, so the name texts are copied only for
         ' rows that still exist.

@@ -38,6 +38,7 @@ Public Class MaterialTypeDetailView
         ' instead.
         ComboBoxBaseMaterial.DataBindings.Add(New Binding("Enabled", ViewModel, "Enabled"))
         AddHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
+        AddHandler Disposed, Sub() RemoveHandler UICultureChanger.UICultureChanged, AddressOf LanguageChanged
     End Sub
 
     Private Sub RefreshNameTexts()
