@@ -490,6 +490,8 @@ namespace SeldaRio.Forms
 		private Thread _serverEnumerationThread;
 		private Thread _databaseEnumerationThread;
 		private string _ConnectionString;
+		// Whether the logon rows are shown. Visible reads false while a parent is hidden.
+		private bool _logonControlsShown = true;
 		
 		public string ConnectionString {
 			// This is rebuilt from the controls on every read and is never cached. For example,
@@ -671,16 +673,18 @@ namespace SeldaRio.Forms
 		{
 			if (sqlAuthenticationRadioButton.Checked) {
 				// if container isn't already visible, display it
-				if (!this.loginTableLayoutPanel.Visible) {
+				if (!_logonControlsShown) {
+					_logonControlsShown = true;
 					this.loginTableLayoutPanel.Visible = true;
 					logonGroupBox.Height += loginTableLayoutPanel.Height;
 				}
 			}
 			else {
 				// if container is visible, hide it
-				if (this.loginTableLayoutPanel.Visible) {
+				if (_logonControlsShown) {
 					// Shrinks by the same panel height that was added, which keeps the group's
 					// size stable across toggles.
+					_logonControlsShown = false;
 					this.loginTableLayoutPanel.Visible = false;
 					this.logonGroupBox.Height -= loginTableLayoutPanel.Height;
 				}
