@@ -588,7 +588,7 @@ Public Class StartupManager
                                 ' UseShellExecute, the default on this framework. If the
                                 ' elevation prompt is declined, Process.Start throws and the
                                 ' catch below logs it.
-                                Dim Proc As Process = Process.Start(New ProcessStartInfo With {.Arguments = "-dir=""" & DatabaseDirectory.FullName & """", .FileName = BxInstallation.GetBatchXpertPath & "Tools\Commandline Tools\BxFixACL.exe", .Verb = "runas", .CreateNoWindow = True, .WindowStyle = ProcessWindowStyle.Hidden})
+                                Dim Proc As Process = Process.Start(New ProcessStartInfo With {.Arguments = BxApplications.FixAcls.ConstructArguments(DatabaseDirectory.FullName), .FileName = BxInstallation.GetBatchXpertPath & "Tools\Commandline Tools\BxFixACL.exe", .Verb = "runas", .CreateNoWindow = True, .WindowStyle = ProcessWindowStyle.Hidden})
                                 Proc.WaitForExit()
 
                                 Log.Debug("BxFixACL exit code was: {0}", Proc.ExitCode)
