@@ -200,13 +200,12 @@ namespace SeldaRio.Forms
         private void WebClient_DownloadProgressChanged(object sender, DownloadProgressChangedEventArgs e)
         {
             ProgressBar.Value = e.ProgressPercentage;
-            // Despite the name, this is kilobytes per second: bytes over seconds over 1024. For
-            // example, 1,024,000 bytes in 2 s gives 500.
-            float MBytesPerSecond = Convert.ToSingle(e.BytesReceived / _StopWatch.Elapsed.TotalSeconds / 1024d);
-            // This is the remaining kilobytes, not seconds. Dividing it by the kilobyte rate below
-            // yields seconds: 2,000 KB left at 500 KB/s gives 4 s.
-            int SecsToGo = Convert.ToInt32(Math.Round((e.TotalBytesToReceive - e.BytesReceived) / 1024d));
-            var TimeToGoMin = MBytesPerSecond > 0f ? new TimeSpan(0, 0, 0, Convert.ToInt32(Math.Round(Convert.ToDouble(SecsToGo / MBytesPerSecond)))) : TimeSpan.Zero;
+            // Bytes over seconds over 1024. For example, 1,024,000 bytes in 2 s gives 500.
+            float KBytesPerSecond = Convert.ToSingle(e.BytesReceived / _StopWatch.Elapsed.TotalSeconds / 1024d);
+            // Dividing it by the kilobyte rate below yields seconds: 2,000 KB left at 500 KB/s gives
+            // 4 s.
+            int KBytesToGo = Convert.ToInt32(Math.Round((e.TotalBytesToReceive - e.BytesReceived) / 1024d));
+            var TimeToGoMin = KBytesPerSecond > 0f ? new TimeSpan(0, 0, 0, Convert.ToInt32(Math.Round(Convert.ToDouble(KBytesToGo / KBytesPerSecond)))) : TimeSpan.Zero;
             LabelBytes.Visible = true;
             LabelTime.Visible = true;
             LabelBytes.Text = FormatBytesToMb(e.BytesReceived) + " / " + FormatBytesToMb(e.TotalBytesToReceive);
@@ -216,7 +215,7 @@ namespace SeldaRio.Forms
             {
                 LabelSpeed.Visible = true;
                 LabelETA.Visible = true;
-                LabelSpeed.Text = MBytesPerSecond.ToString("0") + " kb/s";
+                LabelSpeed.Text = KBytesPerSecond.ToString("0") + " kb/s";
                 LabelETA.Text = TimeToGoMin.ToString() + " min";
             }
             else
