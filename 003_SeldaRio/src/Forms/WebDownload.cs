@@ -21,7 +21,7 @@ namespace SeldaRio.Forms
 
         private string _WebURL;
         private string _LocalFileName;
-        private string _TempFileNAme;
+        private string _TempFileName;
 
         private WebClient WebClient
         {
@@ -87,7 +87,7 @@ namespace SeldaRio.Forms
                 // The data goes to a ".temp" file beside the target and is copied over the target
                 // only on success, so a failed or aborted download leaves the target file as it
                 // was.
-                _TempFileNAme = LocalFileName + ".temp";
+                _TempFileName = LocalFileName + ".temp";
                 _Aborted = false;
                 SetState(EnumStatus.Downloading);
                 var U = new Uri(WebURL);
@@ -103,7 +103,7 @@ namespace SeldaRio.Forms
                 TextBoxError.Visible = false;
                 _StopWatch.Start();
                 _Timer.Start();
-                WebClient.DownloadFileAsync(new Uri(_WebURL), _TempFileNAme);
+                WebClient.DownloadFileAsync(new Uri(_WebURL), _TempFileName);
             }
             catch (Exception ex)
             {
@@ -112,9 +112,9 @@ namespace SeldaRio.Forms
                 try
                 {
                     // If starting fails, any temp file is removed before the message is shown.
-                    if (new FileInfo(_TempFileNAme).Exists)
+                    if (new FileInfo(_TempFileName).Exists)
                     {
-                        Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileNAme);
+                        Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileName);
                     }
                 }
                 catch (Exception )
@@ -155,7 +155,7 @@ namespace SeldaRio.Forms
                 else
                 {
                     SetState(EnumStatus.Done);
-                    var F = new FileInfo(_TempFileNAme);
+                    var F = new FileInfo(_TempFileName);
                     if (!F.Directory.Exists)
                     {
                         F.Directory.Create();
@@ -177,7 +177,7 @@ namespace SeldaRio.Forms
                 try
                 {
                     // The temp file is removed on every outcome, and a failed delete is ignored.
-                    Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileNAme);
+                    Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileName);
                 }
                 catch (Exception )
                 {
