@@ -23,7 +23,7 @@ namespace SeldaRio.Forms
         private Thread _databaseEnumerationThread;
 
         private bool _enableDatabaseSelection;
-        private bool _enableCredencialSelectoin;
+        private bool _enableCredentialSelection;
         private bool _enableServerSelection;
 
         // Whether the logon rows are shown. Visible cannot be relied on while a parent is hidden.
@@ -62,14 +62,14 @@ namespace SeldaRio.Forms
         {
             get
             {
-                return _enableCredencialSelectoin;
+                return _enableCredentialSelection;
             }
 
             set
             {
-                if (_enableCredencialSelectoin != value)
+                if (_enableCredentialSelection != value)
                 {
-                    _enableCredencialSelectoin = value;
+                    _enableCredentialSelection = value;
                     logonGroupBox.Enabled = value;
 
                     if (PropertyChanged != null)
@@ -207,7 +207,7 @@ namespace SeldaRio.Forms
             // These start true to match the controls' default Enabled state. The setters only act
             // on a change, so assigning false the first time still disables the controls.
             _enableDatabaseSelection = true;
-            _enableCredencialSelectoin = true;
+            _enableCredentialSelection = true;
             _enableServerSelection = true;
              
             // Windows logon is checked in the designer, so this call hides the user name and
