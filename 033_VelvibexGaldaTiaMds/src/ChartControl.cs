@@ -738,7 +738,9 @@ namespace Velvibex.GaldaTia.Mds
 								else
 									path = new GraphicsPath(new PointF[] { new PointF(axis.IStartPos + relativePosition, r.Top + (int)axis.RelativePosition), new PointF(axis.IStartPos + relativePosition + space, r.Top + (int)axis.RelativePosition) }, new byte[] { 0, 1 });
 
-								g.DrawPath(new Pen(series.Color, axis.AxisPen.Width), path);
+								using (Pen pen = new Pen(series.Color, axis.AxisPen.Width))
+									g.DrawPath(pen, path);
+								path.Dispose();
 								relativePosition += space;
 							}
 						}
@@ -1626,7 +1628,9 @@ namespace Velvibex.GaldaTia.Mds
 			lock (tChartLock)
 			{
 				// Draw to init all axis coordinates before calling Axis.CalcXPosValue(double):
-				tChart1.Draw(Graphics.FromImage(new Bitmap(1, 1)));
+				Bitmap measureBitmap = new Bitmap(1, 1);
+				Graphics measureGraphics = Graphics.FromImage(measureBitmap);
+				tChart1.Draw(measureGraphics);
 
 				foreach (Axis axis in tChart1.Axes.Custom)
 				{
@@ -1643,6 +1647,8 @@ namespace Velvibex.GaldaTia.Mds
 						right -= space;
 					}
 				}
+				measureGraphics.Dispose();
+				measureBitmap.Dispose();
 
                 // adjust Chart rect to fit axes exactly
                 if (tChart1.Legend.Alignment == LegendAlignments.Right)
