@@ -6,6 +6,11 @@ namespace Velvibex.GaldaTia.Mds
 
 		protected override void Dispose(bool disposing)
 		{
+			if (disposing && !isDisposed)
+			{
+				Dispose();
+				return;
+			}
 			if (disposing && (components != null))
 			{
 				components.Dispose();
