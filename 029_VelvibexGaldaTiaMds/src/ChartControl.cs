@@ -406,7 +406,7 @@ namespace Velvibex.GaldaTia.Mds
                     {
                         lock (this.tChartLock)
                         {
-                            this.tChart1.Series[i].Add(DateTime.Now, null);
+                            this.tChart1.Series[this.varInfos[i].SeriesIndex].Add(DateTime.Now, null);
                         }
                     }
                 }
@@ -414,13 +414,22 @@ namespace Velvibex.GaldaTia.Mds
         }
 
         /// <summary>
-        /// Runs every 60 s on a thread-pool thread and thins every series so it holds about one
+        /// Runs every 60 s and thins every series so it holds about one
         /// pixel's worth of points. It deletes points outside the visible range, then per pixel
         /// column keeps only the first, last and two extreme points plus the edges of null gaps.
-        /// Series changes happen under tChartLock.
+        /// Series changes happen under tChartLock, on the UI thread so they never overlap painting.
         /// </summary>
         private void cleanUpTimer_Elapsed(object sender, ElapsedEventArgs e)
         {
+            if (this.tChart1.InvokeRequired)
+            {
+                if (!this.Disposing && this.tChart1.IsHandleCreated)
+                {
+                    this.tChart1.Invoke((MethodInvoker)(() => this.cleanUpTimer_Elapsed(sender, e)));
+                }
+                return;
+            }
+
             double min = this.tChart1.Axes.Bottom.Minimum;
             double max = this.tChart1.Axes.Bottom.Maximum;
             var length = this.tChart1.Axes.Bottom.CalcXPosValue(max) - this.tChart1.Axes.Bottom.CalcXPosValue(min);
