@@ -280,14 +280,15 @@ namespace Velvibex.GaldaTia.Mds
         {
             lock (fsLock)
             {
+                // The share flags let other processes keep writing to, or deleting, the file while
+                // it is open here.
+                FileStream newFs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
                 // The reader is closed before the stream it wraps, and the file is swapped under
                 // fsLock so that no reader sees a half-changed state.
                 br.Close();
                 fs.Close();
                 fs.Dispose();
-                // The share flags let other processes keep writing to, or deleting, the file while
-                // it is open here.
-                fs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
+                fs = newFs;
                 br = new BinaryReader(fs);
                 RefreshPreHeader();
                 // The position is placed on the first record, right after this file's header.
