@@ -209,6 +209,10 @@ namespace Velvibex.GaldaTia.Mds {
 				} else {
 					GetDateTimeFromFileName(archiveUris[i], out start, out end);
 				}
+				// A part without a time range holds no complete record, so the search moves on to
+				// older parts.
+				if (start == default(DateTime) && end == default(DateTime))
+					continue;
 				// Check, ob die Zeitspanne passt
 				if (start <= timeStamp && end >= timeStamp) {
 					isValid = true;
