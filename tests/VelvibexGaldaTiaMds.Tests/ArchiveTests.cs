@@ -66,5 +66,86 @@ namespace VelvibexGaldaTiaMds.Tests
 
             Assert.Equal(Enumerable.Range(0, 35).Select(i => (double)i), values.Select(d => d.value));
         }
+
+        [Fact]
+        public void SplitArchiveWithAnEmptyActiveFileIsReadFromItsParts()
+        {
+            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
+            var split = mrs.CreateSplitArchive("split", "", Path.Combine(dir, "split.gdf"), TimeSpan.FromSeconds(1), TimeSpan.FromSeconds(10));
+            var variable = mrs.AddVariable(split, "Plant:Level", typeof(int));
+            var start = DateTime.UtcNow.AddMinutes(-10);
+            split.Open();
+            for (int i = 0; i < 31; i++)
+                split.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
+            split.Close();
+            // as right after a part was closed: the active file holds its header only
+            using (var active = new FileStream(Path.Combine(dir, "split.gdf"), FileMode.Open))
+                active.SetLength(Mrs.GdfArchive.HeaderLength);
+
+            var values = Read(Path.Combine(dir, "split.gdf"), StorageMode.SplitArchive, start.ToLocalTime().AddSeconds(-5), start.ToLocalTime().AddSeconds(60));
+
+            Assert.Equal(Enumerable.Range(0, 30).Select(i => (double)i), values.Select(d => d.value));
+        }
+
+        [Fact]
+        public void WrappedRingBufferWithAPartialLastRecordIsRead()
+        {
+            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
+            var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
+            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            var start = DateTime.UtcNow.AddMinutes(-10);
+            ring.Open();
+            for (int i = 0; i < 80; i++)
+                ring.Write(variable, i * 1.5, start.AddSeconds(i), Mrs.VariableFlags.None);
+            ring.Close();
+            using (var file = new FileStream(Path.Combine(dir, "ring.gdf"), FileMode.Append))
+                file.Write(new byte[7], 0, 7);
+
+            var values = Read(Path.Combine(dir, "ring.gdf"), StorageMode.RingBuffer, start.ToLocalTime().AddSeconds(-5), start.ToLocalTime().AddSeconds(100));
+
+            Assert.Equal(Enumerable.Range(30, 50).Select(i => i * 1.5), values.Select(d => d.value));
+        }
+
+        [Fact]
+        public void PointsEndInTimeOrderWhenTheRangeEndsInsideTheArchive()
+        {
+            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
+            var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
+            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            var start = DateTime.UtcNow.AddMinutes(-10);
+            ring.Open();
+            for (int i = 0; i < 40; i++)
+                ring.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
+            ring.Close();
+
+            var values = new List<Data>();
+            using (var hdp = new HistoricalDataProvider(Path.Combine(dir, "ring.gdf"), StorageMode.RingBuffer, new SortedList<short, int> { { 0, 0 } }))
+            {
+                hdp.ValueAdded += (s, e) => values.Add(e.Data);
+                hdp.GetHistoricalData(start.ToLocalTime().AddSeconds(10), start.ToLocalTime().AddSeconds(20), true, true, true, 2000);
+            }
+
+            Assert.Equal(values.OrderBy(d => d.timeStamp).Select(d => d.value), values.Select(d => d.value));
+            Assert.Equal(21.0, values.Last().value);
+        }
+
+        [Fact]
+        public void RangeNarrowerThanOneTickPerPixelReturns()
+        {
+            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
+            var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
+            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
+            var start = DateTime.UtcNow.AddMinutes(-10);
+            ring.Open();
+            for (int i = 0; i < 20; i++)
+                ring.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
+            ring.Close();
+
+            var at = start.ToLocalTime().AddSeconds(10);
+            var read = System.Threading.Tasks.Task.Run(() => Read(Path.Combine(dir, "ring.gdf"), StorageMode.RingBuffer, at, at));
+
+            Assert.True(read.Wait(TimeSpan.FromSeconds(60)));
+            Assert.Contains(10.0, read.Result.Select(d => d.value));
+        }
     }
 }
