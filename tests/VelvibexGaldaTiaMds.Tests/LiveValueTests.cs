@@ -43,6 +43,30 @@ namespace VelvibexGaldaTiaMds.Tests
         }
 
         [Fact]
+        public void SamplingGoesOnWhenStartedRightAfterAStop()
+        {
+            var display = runtime.Connect("MeasurementView");
+            GaldaTiaInterface.CurrentInstance = display;
+            var info = new VariableInfo(Guid.NewGuid(), Guid.NewGuid(), "Temp", "Plant:Temp", 0, "°C", null, null, null,
+                typeof(double), SampleMode.Synchronous, TimeSpan.FromMilliseconds(200), null) { Record = true, SeriesIndex = 0 };
+            int count = 0, before;
+            var arrived = new AutoResetEvent(false);
+            using (var provider = new CurrentDataProvider(new TChart(), new List<VariableInfo> { info }))
+            {
+                provider.NewValue += (s, e) => { Interlocked.Increment(ref count); arrived.Set(); };
+                provider.Start();
+                Assert.True(arrived.WaitOne(5000));
+                provider.Stop();
+                before = Volatile.Read(ref count);
+                provider.Start();
+                // a pass already running may add one value; sampling that goes on adds one every 200 ms
+                for (int i = 0; i < 100 && Volatile.Read(ref count) < before + 3; i++) arrived.WaitOne(100);
+            }
+            display.DisconnectFromGp();
+            Assert.True(count >= before + 3);
+        }
+
+        [Fact]
         public void RecorderWritesTheVariablesChangesIntoItsArchive()
         {
             var recorder = runtime.Connect("Measurements");
