@@ -59,8 +59,8 @@ namespace Velvibex.GaldaTia.Mds
             }
             else
             {
-                string fileNameUpper = fs.Name.ToLower();
-                string strDates = fileNameUpper.Substring(archiveUri.Length - 3, fileNameUpper.Length - archiveUri.Length - 1);
+                string fileNameLower = fs.Name.ToLower();
+                string strDates = fileNameLower.Substring(archiveUri.Length - 3, fileNameLower.Length - archiveUri.Length - 1);
 
                 // A name longer than two formatted times plus the separator still ends in a
                 // 4-character suffix, which is cut off here.
