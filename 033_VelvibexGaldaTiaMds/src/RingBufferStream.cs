@@ -72,7 +72,7 @@ namespace Velvibex.GaldaTia.Mds {
 			// The caller's position is restored afterwards, so a refresh does not move the current
 			// record.
 			long tPos = fs.Position;
-			byte[] time = new byte[20];
+			byte[] pointerText = new byte[20];
 			fs.Seek(0, SeekOrigin.Begin);
 			// Skip the pre-header up to the fourth space character.
 			for (int i = 0; i < 4; ) {
@@ -85,11 +85,11 @@ namespace Velvibex.GaldaTia.Mds {
 					throw new ArgumentException("The provided URI points to a file that has no valid pre-header", "archiveUri");
 			}
 			// Read current pointer
-			fs.Read(time, 0, time.Length);
+			fs.Read(pointerText, 0, pointerText.Length);
 			fs.Seek(tPos, SeekOrigin.Begin);
 			// The 20 bytes after the fourth space hold the pointer as decimal text padded with
 			// whitespace, which TrimEnd(null) removes before parsing.
-			pointer = Int64.Parse(System.Text.Encoding.UTF8.GetString(time).TrimEnd(null));
+			pointer = Int64.Parse(System.Text.Encoding.UTF8.GetString(pointerText).TrimEnd(null));
 		}
 		
 		/// <summary>
