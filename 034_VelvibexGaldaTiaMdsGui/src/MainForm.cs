@@ -277,6 +277,7 @@ namespace Velvibex.GaldaTia.Mds.Gui
 				else if (result == DialogResult.Yes)
 				{
 					SaveConfig();
+					e.Cancel = currentConfigUri == "";
 				}
 			}
 		}
@@ -626,7 +627,10 @@ namespace Velvibex.GaldaTia.Mds.Gui
 								{
 									if (chart.Title.ToLower() == printTitle)
 									{
-										chart.Print();
+										chart.Invoke(new MethodInvoker(delegate()
+										{
+											chart.Print();
+										}));
 										break;
 									}
 								}
@@ -638,16 +642,19 @@ namespace Velvibex.GaldaTia.Mds.Gui
 								{
 									if (chart.Title.ToLower() == printDlgTitle)
 									{
-										if (TopMost)
+										this.Invoke(new MethodInvoker(delegate()
 										{
-											TopMost = false;
-											chart.PrintDlg();
-											TopMost = true;
-										}
-										else
-										{
-											chart.PrintDlg();
-										}
+											if (TopMost)
+											{
+												TopMost = false;
+												chart.PrintDlg();
+												TopMost = true;
+											}
+											else
+											{
+												chart.PrintDlg();
+											}
+										}));
 
 										break;
 									}
@@ -660,7 +667,10 @@ namespace Velvibex.GaldaTia.Mds.Gui
 								{
 									if (chart.Title.ToLower() == exportTitle)
 									{
-										chart.Export(cmd.Parameters[1]);
+										chart.Invoke(new MethodInvoker(delegate()
+										{
+											chart.Export(cmd.Parameters[1]);
+										}));
 										break;
 									}
 								}
@@ -672,16 +682,19 @@ namespace Velvibex.GaldaTia.Mds.Gui
 								{
 									if (chart.Title.ToLower() == exportDlgTitle)
 									{
-										if (TopMost)
+										this.Invoke(new MethodInvoker(delegate()
 										{
-											TopMost = false;
-											chart.ExportDlg();
-											TopMost = true;
-										}
-										else
-										{
-											chart.ExportDlg();
-										}
+											if (TopMost)
+											{
+												TopMost = false;
+												chart.ExportDlg();
+												TopMost = true;
+											}
+											else
+											{
+												chart.ExportDlg();
+											}
+										}));
 
 										break;
 									}
