@@ -143,6 +143,75 @@ namespace VelvibexGaldaTiaMds.Tests
         }
 
         [Fact]
+        public void ImportListsEachSwapFileOnlyUnderItsOwnTable()
+        {
+            string folder = Path.Combine(runtime.Folder, "mrsimport");
+            Directory.CreateDirectory(folder);
+            var saved = new Mrs.MeasurementRecordingSystem(folder, null, true);
+            saved.CreateSqlArchive("Data", "", "Data", TimeSpan.FromSeconds(1), "");
+            saved.CreateSqlArchive("Data2", "", "Data2", TimeSpan.FromSeconds(1), "");
+            saved.SaveCurrentConfig();
+            File.WriteAllBytes(Path.Combine(folder, "Data_2024-01-01 00.00.00_2024-01-01 01.00.00.dat"), new byte[19]);
+            File.WriteAllBytes(Path.Combine(folder, "Data2_2024-01-01 00.00.00_2024-01-01 01.00.00.dat"), new byte[19]);
+            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
+            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
+            string cwd = Environment.CurrentDirectory;
+            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
+            Assembly editor = Assembly.Load("gp10mrsd");
+            var form = (Form)Activator.CreateInstance(editor.GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm"));
+            try
+            {
+                using (var import = (Form)Activator.CreateInstance(editor.GetType("Velvibex.GaldaTia.Mrs.Gui.ImportForm"), form))
+                {
+                    var items = ((ListBox)import.GetType().GetField("listBox1", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(import)).Items.Cast<object>().ToList();
+                    Func<object, string, string> property = (item, name) => (string)item.GetType().GetProperty(name).GetValue(item);
+                    Assert.NotEmpty(items);
+                    Assert.All(items, item => Assert.StartsWith(property(item, "DataUri") + "_", Path.GetFileName(property(item, "FileUri"))));
+                }
+            }
+            finally
+            {
+                form.Dispose();
+                Environment.CurrentDirectory = cwd;
+                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
+                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
+            }
+        }
+
+        [Fact]
+        public void RightClickOnAnArchiveMakesItTheOneTheArchiveMenuActsOn()
+        {
+            string folder = Path.Combine(runtime.Folder, "mrsclick");
+            Directory.CreateDirectory(folder);
+            var saved = new Mrs.MeasurementRecordingSystem(folder, null, true);
+            saved.CreateRingBuffer("First", "", Path.Combine(folder, "First.gdf"), TimeSpan.FromSeconds(1), 1073741824);
+            saved.CreateRingBuffer("Second", "", Path.Combine(folder, "Second.gdf"), TimeSpan.FromSeconds(1), 1073741824);
+            saved.SaveCurrentConfig();
+            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
+            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
+            string cwd = Environment.CurrentDirectory;
+            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
+            Type type = Assembly.Load("gp10mrsd").GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm");
+            var form = (Form)Activator.CreateInstance(type);
+            try
+            {
+                form.Show();
+                var tree = (TreeView)type.GetField("archiveTreeView", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
+                tree.SelectedNode = tree.Nodes[0];
+                typeof(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.Instance | BindingFlags.NonPublic)
+                    .Invoke(tree, new object[] { new TreeNodeMouseClickEventArgs(tree.Nodes[1], MouseButtons.Right, 1, 0, 0) });
+                Assert.Equal("Second", tree.SelectedNode.Text);
+            }
+            finally
+            {
+                form.Dispose();
+                Environment.CurrentDirectory = cwd;
+                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
+                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
+            }
+        }
+
+        [Fact]
         public void MeasurementViewOpensItsLayoutWithAChartOfTheArchive()
         {
             string meas = Path.Combine(runtime.Folder, "meas");
