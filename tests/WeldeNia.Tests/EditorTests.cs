@@ -267,6 +267,32 @@ namespace WeldeNia.Tests
         }
 
         [Fact]
+        public void PhaseAddedThroughTheNavigatorShowsInTheTree()
+        {
+            AddUser(26, "treewatcher", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "treewatcher", "pw");
+                Select(form, typeof(PhasesTreeNode), form.tvMain.Data.BC_CLASSES.FindByNO(1));
+                Control view = form.GetDetailView();
+                DataGridView grid = view.Controls.OfType<DataGridView>().Single();
+                view.Controls.OfType<BindingNavigator>().Single().AddNewItem.PerformClick();
+                grid.CurrentCell = grid.Rows[grid.Rows.Count - 1].Cells.Cast<DataGridViewCell>().Single(c => c.OwningColumn.DataPropertyName == "TEXT_0");
+                grid.BeginEdit(true);
+                grid.EditingControl.Text = "Mixing";
+                grid.EndEdit();
+
+                DataRow phase = form.tvMain.Data.BC_PHASES.Single(p => p.TEXT_0 == "Mixing");
+                Assert.NotNull(form.tvMain.FindNodeByRowAndNodeType(form.tvMain.Nodes, typeof(PhaseTreeNode), phase));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
         public void MaterialParameterShowsItsMaterialAndStoresTheOneBrowsedFor()
         {
             AddUser(21, "brewer", "pw", 0xB);
@@ -408,6 +434,110 @@ namespace WeldeNia.Tests
                 Field<RibbonButton>(form, "ribbonButtonCommit").PerformClick();
 
                 Assert.Equal("Filling", (string)_Db.Scalar("SELECT TEXT_0 FROM BC_PHASES WHERE ID = 1"));
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void RefusedDeleteLeavesTheTreeShowingTheSelectedNodesView()
+        {
+            AddUser(22, "deleter", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "deleter", "pw");
+                BatchConfigDataSet data = form.tvMain.Data;
+                Select(form, typeof(PhaseTreeNode), data.BC_PHASES.FindByID(1));
+                WhenShown<WeldeNia.Tree_View.DeleteTreeNodeDialogcs>(dialog => ((Button)dialog.AcceptButton).PerformClick());
+                WhenShown<Form>(error => error.Close(), f => f.GetType().Name == "ExceptionDialog");
+                // phase 1 is used by the recipe's step, so the data set refuses to delete it
+                ToolStripItem delete = Field<ToolStripItem>(form.tvMain, "toolStripMenuItemDelete");
+                typeof(ToolStrip).GetMethod("OnItemClicked", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(delete.Owner, new object[] { new ToolStripItemClickedEventArgs(delete) });
+                Assert.Equal(DataRowState.Unchanged, data.BC_PHASES.FindByID(1).RowState);
+
+                Select(form, typeof(PropertyTreeNode), data.BC_PROPERTIES.FindByID(1));
+                Assert.IsType<DvProperty>(form.GetDetailView());
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void EnumerationViewOpensOnceTheClassOfAPropertyUsingItIsDeleted()
+        {
+            AddUser(23, "classdeleter", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "classdeleter", "pw");
+                BatchConfigDataSet data = form.tvMain.Data;
+                DataRow cls = data.BC_CLASSES.NewRow();
+                cls.ItemArray = data.BC_CLASSES.FindByNO(1).ItemArray;
+                cls["NO"] = 2;
+                data.BC_CLASSES.Rows.Add(cls);
+                DataRow property = data.BC_PROPERTIES.NewRow();
+                property.ItemArray = data.BC_PROPERTIES.FindByID(1).ItemArray;
+                property["ID"] = 2;
+                property["BC_CLASS_NO"] = 2;
+                data.BC_PROPERTIES.Rows.Add(property);
+                // a class without phases may be deleted; its properties stay
+                cls.Delete();
+
+                Select(form, typeof(EnumTreeNode), data.BC_ENUMS.FindByNO(1));
+                Assert.IsType<DvEnum>(form.GetDetailView());
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void ModuleIsAssignedToAUnitAfterAnotherModulesViewWasShown()
+        {
+            AddUser(24, "assigner", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "assigner", "pw");
+                BatchConfigDataSet data = form.tvMain.Data;
+                Select(form, typeof(HwControlModuleTreeNode), data.BC_ACT.FindByBC_PLC_NONO(1, 1));
+                Select(form, typeof(HwControlModuleTreeNode), data.BC_DIN.FindByBC_PLC_NONO(1, 1));
+                var assign = (ToolStripDropDownButton)typeof(DvDetailDigital).GetField("toolStripDropDownButtonAssignToUnit", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form.GetDetailView());
+                typeof(DvDetailDigital).GetMethod("toolStripDropDownButtonAssignToUnit_DropDownOpening", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(form.GetDetailView(), new object[] { assign, EventArgs.Empty });
+                var area = (ToolStripMenuItem)assign.DropDownItems[0];
+                ((ToolStripMenuItem)area.DropDownItems[0]).DropDownItems[0].PerformClick();
+
+                Assert.Equal(1, data.BC_UNIT_CM.Rows.Count);
+                Assert.Equal(1, ((BindingSource)typeof(DvDetailDigital).GetField("bc_CM_bindingSource", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form.GetDetailView())).Count);
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
+        public void ExitAsksAboutUnsavedChangesAndCancelKeepsTheEditorOpen()
+        {
+            AddUser(25, "leaver", "pw", 0xB);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "leaver", "pw");
+                form.tvMain.Data.BC_PARAMS.FindByID(1).COMMENT = "not saved yet";
+                bool asked = false;
+                WhenShown<Form>(box => { asked = true; box.DialogResult = DialogResult.Cancel; }, box => box.GetType().Name.Contains("MessageBox"));
+                Field<RibbonOrbMenuItem>(form, "ribbonOrbMenuItemExit").PerformClick();
+
+                Assert.True(asked);
+                Assert.False(form.IsDisposed);
+                Assert.True(form.Visible);
             }
             finally
             {
