@@ -312,7 +312,7 @@ namespace WeldeNia
             {
                 // Limit validation is switched off during the copy and the previous setting comes
                 // back in finally, even when the copy throws.
-                bool BlockingEventSavded = Data.LimitValidationDisabled;
+                bool limitValidationDisabled = Data.LimitValidationDisabled;
                 try
                 {
                     // Bulk mode keeps the per-row events from rebuilding the tree while the copy
@@ -328,7 +328,7 @@ namespace WeldeNia
                 }
                 finally
                 {
-                    Data.LimitValidationDisabled = BlockingEventSavded;
+                    Data.LimitValidationDisabled = limitValidationDisabled;
                     EndBulkDataUpdate();
                 }
             }
