@@ -345,6 +345,8 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
                 // Parameters
                 foreach (var Phase in ConfigDataset.BC_PHASES)
                 {
+                    if (Phase.RowState == DataRowState.Deleted)
+                        continue;
                     rows = Phase.GetBC_PARAMSRows();
                     if (rows.Length > Limit.LIMIT)
                     {
