@@ -622,6 +622,11 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
 
             foreach (BatchConfigDataSet.BC_RECIPESRow Recipe in ConfigDataset.BC_RECIPES)
             {
+                if (Recipe.RowState == DataRowState.Deleted)
+                {
+                    continue;
+                }
+
                 DataRow[] Found = ConfigDataset.BC_RECIPE_TEXT.Select(string.Format("NO = '{0}' AND BC_AREA_NO = '{1}'", Recipe.BC_RECIPE_NO, Recipe.BC_CLASSESRow.BC_AREA_NO));
 
                 if (Found.Length == 0)
