@@ -274,8 +274,7 @@ namespace SeldaRio.BatchXpert.DataBase
         /// <remarks></remarks>
         public void RecordBatchEvent(int PLCNo, int TelegramNo, DateTime TimeID, int UnitNo, int Prid, int Batch, int ProgNo, int StepNo, int PhaseNo, int EventID, string Parameters)
         {
-            // Values are set before the lock is taken, so one writer instance must be used by one
-            // thread at a time.
+            lock (_SQLCommand) {
             _SQLCommand.Parameters["@PLCNo"].Value = PLCNo;
             _SQLCommand.Parameters["@TelegramNo"].Value = TelegramNo;
             _SQLCommand.Parameters["@TimeId"].Value = TimeID;
@@ -303,6 +302,7 @@ namespace SeldaRio.BatchXpert.DataBase
                 _SQLCommand.Connection = _BDE.SQLConnection;
                 _SQLCommand.ExecuteNonQuery();
             }
+            }
         }
 
         /// <summary>
@@ -311,6 +311,7 @@ namespace SeldaRio.BatchXpert.DataBase
         /// </summary>
         public void RecordBatchEvent(int PLCNo, int TelegramNo, DateTime TimeID, int UnitNo, int Prid, int Batch, int ProgNo, int StepNo, int PhaseNo, int EventID, string Parameters, int LangID)
         {
+            lock (_SQLCommand) {
             _SQLCommand.Parameters["@PLCNo"].Value = PLCNo;
             _SQLCommand.Parameters["@TelegramNo"].Value = TelegramNo;
             _SQLCommand.Parameters["@TimeId"].Value = TimeID;
@@ -332,6 +333,7 @@ namespace SeldaRio.BatchXpert.DataBase
                 }
                 _SQLCommand.Connection = _BDE.SQLConnection;
                 _SQLCommand.ExecuteNonQuery();
+            }
             }
         }
 
