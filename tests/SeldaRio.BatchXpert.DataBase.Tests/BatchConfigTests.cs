@@ -123,6 +123,54 @@ namespace SeldaRio.BatchXpert.DataBase.Tests
         }
 
         [Fact]
+        public void ConsistencyChecker_DeepCheckSkipsDeletedRecipeAndPhase()
+        {
+            Insert("INSERT INTO BC_PHASES (ID, NO, BC_CLASS_NO, TEXT_0) VALUES (12, 3, 2, 'Cool')");
+            _config.Load();
+            _config.DataSet.BC_RECIPES.FindByID(1).Delete();
+            _config.DataSet.BC_PHASES.FindByID(12).Delete();
+
+            Assert.Empty(BatchConfigConsistencyChecker.DeepCheck(_config.DataSet));
+        }
+
+        [Fact]
+        public void DataSet_RemovingANewParameterRemovesItsSetpoints()
+        {
+            _config.Load();
+            var parameters = _config.DataSet.BC_PARAMS;
+            var parameter = parameters.NewBC_PARAMSRow();
+            parameter.BC_PHASE_ID = 10;
+            parameter.NO = 3;
+            parameter.TEXT_0 = "Speed";
+            parameters.AddBC_PARAMSRow(parameter);
+            Assert.Equal(3, _config.DataSet.BC_STEP_SETPOINTS.Rows.Count);
+
+            parameter.Delete();
+
+            Assert.Equal(2, _config.DataSet.BC_STEP_SETPOINTS.Rows.Count);
+        }
+
+        [Fact]
+        public void DataSet_RemovingANewStepAfterDeletionsRemovesItsSetpoints()
+        {
+            Insert("INSERT INTO BC_RECIPES (ID, BC_RECIPE_NO, BC_CLASS_NO, VERSION, CHANGED_BY) VALUES (2, 8, 2, 'V1.0', 'brewer')");
+            _config.Load();
+            var data = _config.DataSet;
+            data.BC_RECIPES.FindByID(2).Delete();
+            data.BC_PARAMS.FindByID(101).Delete();
+            var step = data.BC_STEP_PHASES.NewBC_STEP_PHASESRow();
+            step.NO = 2;
+            step.BC_RECIPE_ID = 1;
+            step.BC_PHASE_ID = 10;
+            data.BC_STEP_PHASES.AddBC_STEP_PHASESRow(step);
+            Assert.Equal(3, data.BC_STEP_SETPOINTS.Rows.Count);
+
+            step.Delete();
+
+            Assert.Equal(2, data.BC_STEP_SETPOINTS.Rows.Count);
+        }
+
+        [Fact]
         public void DataSet_RefusesMoreUnitsThanTheLicenceAllows()
         {
             Insert("UPDATE BC_LIMITS SET [LIMIT] = 0 WHERE NO = 9");
