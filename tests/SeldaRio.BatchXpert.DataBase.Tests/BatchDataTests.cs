@@ -147,6 +147,25 @@ namespace SeldaRio.BatchXpert.DataBase.Tests
         }
 
         [Fact]
+        public void BatchTracing_FollowsTheSourcesOfEachTransferFromTheSameBatch()
+        {
+            int first = AddBatch(6001, _start);
+            int second = AddBatch(6002, _start.AddHours(1));
+            int middle = AddBatch(6003, _start.AddHours(2));
+            int dest = AddBatch(6004, _start.AddHours(4));
+            AddTransfer(1, first, middle, 1, 10, 1, 10);
+            AddTransfer(1, second, middle, 1, 10, 11, 20);
+            AddTransfer(1, middle, dest, 1, 10, 1, 10);     // what the first batch brought
+            AddTransfer(1, middle, dest, 11, 20, 11, 20);   // what the second batch brought
+
+            var trace = new BatchTrace.BatchTracing(Batch.GetBatch(_bde, dest));
+
+            Assert.Equal(new[] { first, second, middle, dest }, trace.Batches.Select(b => b.Prid).OrderBy(p => p));
+            Assert.Equal(4, trace.Transfers.Select(t => t.TransferID).Distinct().Count());
+            Assert.Equal(4, trace.Transfers.Count);
+        }
+
+        [Fact]
         public void HistoricDataCleaner_DeletesOnlyOldBatches()
         {
             AddBatch(5001, DateTime.Now.AddDays(-400));
