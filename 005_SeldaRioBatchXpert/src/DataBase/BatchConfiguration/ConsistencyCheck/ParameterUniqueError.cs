@@ -57,13 +57,11 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
 						continue;
 					}
 					DataRow[] bC_PARAMSRows = phase.GetBC_PARAMSRows();
-					DataRow[] array = bC_PARAMSRows;
 					int i = 0;
-					while (i < array.Length)
+					while (i < bC_PARAMSRows.Length)
 					{
-						DataRow param = array[i];
-						bool flag = !ParameterUniqueError.IsUniqueNumber(bC_PARAMSRows, param);
-						if (flag)
+						DataRow param = bC_PARAMSRows[i];
+						if (!ParameterUniqueError.IsUniqueNumber(bC_PARAMSRows, param))
 						{
 							list.Add(new ParameterUniqueError((BatchConfigDataSet.BC_PARAMSRow)param));
 						}
@@ -80,14 +78,12 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
 		/// </summary>
 		private static bool IsUniqueNumber(DataRow[] rows, DataRow row)
 		{
-			DataRow[] array = rows;
 			checked
 			{
-				for (int i = 0; i <= array.Length - 1; i++)
+				for (int i = 0; i <= rows.Length - 1; i++)
 				{
-					DataRow otherRow = array[i];
-					bool flag = !object.ReferenceEquals(otherRow, row) && Conversions.ToInteger(otherRow["NO"]) == Conversions.ToInteger(row["NO"]);
-					if (flag)
+					DataRow otherRow = rows[i];
+					if (!object.ReferenceEquals(otherRow, row) && Conversions.ToInteger(otherRow["NO"]) == Conversions.ToInteger(row["NO"]))
 					{
 						return false;
 					}
