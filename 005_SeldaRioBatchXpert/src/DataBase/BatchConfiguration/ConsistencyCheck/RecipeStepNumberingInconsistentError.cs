@@ -65,14 +65,12 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
 					// Only current rows are taken, sorted by NO, so each NO must equal its
 					// position. For example, 0, 1, 3 fails at the third step, and 1, 2, 3 fails at
 					// the first.
-					DataRow[] array = ConfigDataset.BC_STEP_PHASES.Select(string.Format("BC_RECIPE_ID = {0}", Recipe.ID), "NO", DataViewRowState.CurrentRows);
+					DataRow[] steps = ConfigDataset.BC_STEP_PHASES.Select(string.Format("BC_RECIPE_ID = {0}", Recipe.ID), "NO", DataViewRowState.CurrentRows);
 					int num = 0;
-					DataRow[] array2 = array;
-					for (int i = 0; i < array2.Length; i++)
+					for (int i = 0; i < steps.Length; i++)
 					{
-						DataRow step = array2[i];
-						bool flag = Operators.ConditionalCompareObjectNotEqual(step["NO"], num, false);
-						if (flag)
+						DataRow step = steps[i];
+						if (Operators.ConditionalCompareObjectNotEqual(step["NO"], num, false))
 						{
 							// The break limits this check to one error per recipe.
 							list.Add(new RecipeStepNumberingInconsistentError(Recipe));
