@@ -44,8 +44,6 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace
         {
             this._SourceBatch = null;
             this._DestinationBatch = null;
-            this._SourceBatch = null;
-            this._DestinationBatch = null;
         }
 
         public int TelegramNo
