@@ -563,7 +563,7 @@ Public Class BDE_Trend_View
     Private Sub ExportAsXlsx()
         SaveFileDialogXlsx.FileName = SelectedTrendGroup.Name
         If SaveFileDialogXlsx.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            Dim p As New ExcelPackage(New FileInfo(SaveFileDialogXlsx.FileName))
+            Dim p As New ExcelPackage()
             For Each DTCurrent As DataTable In PrepareDataSet().Tables
                 If DTCurrent.Rows.Count = 0 Then
                     Continue For
@@ -588,7 +588,7 @@ Public Class BDE_Trend_View
                     yValue += 1
                 Next
             Next
-            p.Save()
+            p.SaveAs(New FileInfo(SaveFileDialogXlsx.FileName))
         End If
     End Sub
 
