@@ -406,7 +406,7 @@ namespace Velvibex.GaldaTia.Mds
                     {
                         lock (this.tChartLock)
                         {
-                            this.tChart1.Series[i].Add(DateTime.Now, null);
+                            this.tChart1.Series[this.varInfos[i].SeriesIndex].Add(DateTime.Now, null);
                         }
                     }
                 }
@@ -414,13 +414,22 @@ namespace Velvibex.GaldaTia.Mds
         }
 
         /// <summary>
-        /// Runs every 60 s on a thread-pool thread and thins every series so it holds about one
+        /// Runs every 60 s and thins every series so it holds about one
         /// pixel's worth of points. It deletes points outside the visible range, then per pixel
         /// column keeps only the first, last and two extreme points plus the edges of null gaps.
-        /// Series changes happen under tChartLock.
+        /// Series changes happen under tChartLock, on the UI thread so they never overlap painting.
         /// </summary>
         private void cleanUpTimer_Elapsed(object sender, ElapsedEventArgs e)
         {
+            if (this.tChart1.InvokeRequired)
+            {
+                if (!this.Disposing && this.tChart1.IsHandleCreated)
+                {
+                    this.tChart1.Invoke((MethodInvoker)(() => this.cleanUpTimer_Elapsed(sender, e)));
+                }
+                return;
+            }
+
             double min = this.tChart1.Axes.Bottom.Minimum;
             double max = this.tChart1.Axes.Bottom.Maximum;
             var length = this.tChart1.Axes.Bottom.CalcXPosValue(max) - this.tChart1.Axes.Bottom.CalcXPosValue(min);
@@ -828,7 +837,11 @@ namespace Velvibex.GaldaTia.Mds
                                 path = new GraphicsPath(new PointF[] { new PointF(customAxis.IStartPos + startPosition, rect.Top + (int)customAxis.RelativePosition), new PointF(customAxis.IStartPos + startPosition + heightPerSeries, rect.Top + (int)customAxis.RelativePosition) }, new byte[] { (byte)PathPointType.Start, (byte)PathPointType.Line });
 
                             }
-                            g.DrawPath(new Pen(series.Color, customAxis.AxisPen.Width), path);
+                            using (var pen = new Pen(series.Color, customAxis.AxisPen.Width))
+                            {
+                                g.DrawPath(pen, path);
+                            }
+                            path.Dispose();
                             startPosition += heightPerSeries;
                         }
                     }
@@ -1074,7 +1087,13 @@ namespace Velvibex.GaldaTia.Mds
             ThreadPool.QueueUserWorkItem(obj =>
             {
                 var button = sender as ToolStripSplitButton;
-                var speed = double.Parse(this.seekForwardsToolStripTextBox.Text) / 30;
+                double speed;
+                if (!double.TryParse(this.seekForwardsToolStripTextBox.Text, out speed))
+                {
+                    isSeeking = false;
+                    return;
+                }
+                speed /= 30;
                 while (button.ButtonPressed)
                 {
                     this.Invoke(new MethodInvoker((() =>
@@ -1105,7 +1124,13 @@ namespace Velvibex.GaldaTia.Mds
             {
 
                 var button = sender as ToolStripSplitButton;
-                var speed = double.Parse(this.seekBackwardsToolStripTextBox.Text) / 30;
+                double speed;
+                if (!double.TryParse(this.seekBackwardsToolStripTextBox.Text, out speed))
+                {
+                    isSeeking = false;
+                    return;
+                }
+                speed /= 30;
                 while (button.ButtonPressed)
                 {
                     this.Invoke(new MethodInvoker((() =>
@@ -1806,7 +1831,9 @@ namespace Velvibex.GaldaTia.Mds
             {
                 // Drawing once into a 1 x 1 bitmap makes the chart compute label widths before
                 // they are measured below.
-                tChart1.Draw(Graphics.FromImage(new Bitmap(1, 1)));
+                var measureBitmap = new Bitmap(1, 1);
+                var measureGraphics = Graphics.FromImage(measureBitmap);
+                tChart1.Draw(measureGraphics);
 
                 foreach (Axis axis in this.tChart1.Axes.Custom)
                 {
@@ -1824,6 +1851,8 @@ namespace Velvibex.GaldaTia.Mds
                         rightOffset -= width;
                     }
                 }
+                measureGraphics.Dispose();
+                measureBitmap.Dispose();
 
                 if (tChart1.Legend.Alignment == LegendAlignments.Right)
                 {
@@ -2968,6 +2997,11 @@ namespace Velvibex.GaldaTia.Mds
 
         protected override void Dispose(bool disposing)
         {
+            if (disposing && !this.isDisposed)
+            {
+                this.Dispose();
+                return;
+            }
             if (disposing && (components != null))
             {
                 components.Dispose();

@@ -59,8 +59,8 @@ namespace Velvibex.GaldaTia.Mds
             }
             else
             {
-                string fileNameUpper = fs.Name.ToLower();
-                string strDates = fileNameUpper.Substring(archiveUri.Length - 3, fileNameUpper.Length - archiveUri.Length - 1);
+                string fileNameLower = fs.Name.ToLower();
+                string strDates = fileNameLower.Substring(archiveUri.Length - 3, fileNameLower.Length - archiveUri.Length - 1);
 
                 // A name longer than two formatted times plus the separator still ends in a
                 // 4-character suffix, which is cut off here.
@@ -230,6 +230,11 @@ namespace Velvibex.GaldaTia.Mds
                 else
                     GetDateTimeFromFileName(archiveUris[p], out start, out end);
 
+                // A part without a time range holds no complete record, so the search moves on
+                // to older parts.
+                if (start == default(DateTime) && end == default(DateTime))
+                    continue;
+
                 if (start <= timeStamp && end >= timeStamp)
                     candidateFound = true;
                 else if (end < timeStamp)
@@ -275,14 +280,15 @@ namespace Velvibex.GaldaTia.Mds
         {
             lock (fsLock)
             {
+                // The share flags let other processes keep writing to, or deleting, the file while
+                // it is open here.
+                FileStream newFs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
                 // The reader is closed before the stream it wraps, and the file is swapped under
                 // fsLock so that no reader sees a half-changed state.
                 br.Close();
                 fs.Close();
                 fs.Dispose();
-                // The share flags let other processes keep writing to, or deleting, the file while
-                // it is open here.
-                fs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
+                fs = newFs;
                 br = new BinaryReader(fs);
                 RefreshPreHeader();
                 // The position is placed on the first record, right after this file's header.

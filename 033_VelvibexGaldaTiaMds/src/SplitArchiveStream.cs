@@ -209,6 +209,10 @@ namespace Velvibex.GaldaTia.Mds {
 				} else {
 					GetDateTimeFromFileName(archiveUris[i], out start, out end);
 				}
+				// A part without a time range holds no complete record, so the search moves on to
+				// older parts.
+				if (start == default(DateTime) && end == default(DateTime))
+					continue;
 				// Check, ob die Zeitspanne passt
 				if (start <= timeStamp && end >= timeStamp) {
 					isValid = true;
@@ -248,14 +252,15 @@ namespace Velvibex.GaldaTia.Mds {
 		/// </summary>
 		void ChangeFile(string archiveUri) {
 			lock (fsLock) {
+				// Shares write and delete so the recording process can keep writing to or removing
+				// the file.
+				FileStream newFs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
 				// The old reader and stream are closed before the new ones replace them, inside
 				// the lock, so no read can see a half-changed state.
 				br.Close();
 				fs.Close();
 				fs.Dispose();
-				// Shares write and delete so the recording process can keep writing to or removing
-				// the file.
-				fs = new FileStream(archiveUri, FileMode.Open, FileAccess.Read, FileShare.Read | FileShare.Write | FileShare.Delete);
+				fs = newFs;
 				br = new BinaryReader(fs);
 				// The pre-header is read again because each file carries its own header length.
 				RefreshPreHeader();

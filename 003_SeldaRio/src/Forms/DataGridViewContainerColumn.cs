@@ -14,8 +14,7 @@ namespace SeldaRio.Forms {
 
         public Control Control {
             get {
-                Control ret = _Control;
-                return ret;
+                return _Control;
             }
             // The current control must be detached from the grid before the field changes, since
             // Detach removes whatever _Control holds.
@@ -67,7 +66,7 @@ namespace SeldaRio.Forms {
                 else
                     _Control.Width = Width;
                 _Control.Top = DataGridView.ColumnHeadersHeight;
-                _Control.Height = DataGridView.Height - DataGridView.Top;
+                _Control.Height = DataGridView.Height - DataGridView.ColumnHeadersHeight;
                 _Control.Visible = true;
                 _Control.Invalidate();
             } else {

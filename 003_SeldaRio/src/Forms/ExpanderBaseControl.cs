@@ -113,8 +113,7 @@ namespace SeldaRio.Forms
             get { return _isExpanded; }
             set
             {
-                bool val = value;
-                if (val == true)
+                if (value)
                 {
                     this.Expand();
                 }
@@ -181,7 +180,7 @@ namespace SeldaRio.Forms
                     }
                     else
                     {
-                        topLevelControl.Height = checked(topLevelControl.Height + _OriginalHeight);
+                        topLevelControl.Height = checked(topLevelControl.Height + (_OriginalHeight - _ExtenderControl.Height));
                     }
                 }
                 else

@@ -59,6 +59,7 @@ namespace SeldaRio.Forms
 			InitializeComponent();
 
 			UICultureChanger.UICultureChanged += this.UICultureChanged;
+			this.Disposed += (disposedSender, disposedArgs) => UICultureChanger.UICultureChanged -= this.UICultureChanged;
 
 			// This runs after InitializeComponent because it touches the list view and toolbar
 			// labels.
@@ -400,6 +401,10 @@ namespace SeldaRio.Forms
 		/// message skips the loop.
 		/// </summary>
 		public void LogMessageRange(IList<MessageLogViewEvent> messages) {
+			if (base.InvokeRequired) {
+				base.BeginInvoke(new LogMessagesDelegate(LogMessageRange), new object[] { messages });
+				return;
+			}
 			if (messages.Count <= 0) {
 				return;
 			}
@@ -446,7 +451,6 @@ namespace SeldaRio.Forms
 			// In virtual mode Items.Count is the virtual list size, so this equals the visible
 			// message count.
 			ToolStripLabelMsgCount.Text = ListViewDetailMessages.Items.Count.ToString() + " " + MessagesText.ToString();
-			RefreshToolbarControls();
 			RefreshToolbarControls();
 			// Redraws the toolbar text in the new culture. A null message clears it.
 			ShowToolbarMessage(_ToolbarMessage);
@@ -802,8 +806,7 @@ namespace SeldaRio.Forms
 			get => ListViewDetailMessages.Visible;
 
 			set {
-				var isVisible = value;
-				if (isVisible) {
+				if (value) {
 					ShowDetails();
 				} else {
 					HideDetails();

@@ -23,8 +23,11 @@ namespace SeldaRio.Forms
         private Thread _databaseEnumerationThread;
 
         private bool _enableDatabaseSelection;
-        private bool _enableCredencialSelectoin;
+        private bool _enableCredentialSelection;
         private bool _enableServerSelection;
+
+        // Whether the logon rows are shown. Visible cannot be relied on while a parent is hidden.
+        private bool _logonControlsShown = true;
 
         public string ConnectionString
         {
@@ -59,14 +62,14 @@ namespace SeldaRio.Forms
         {
             get
             {
-                return _enableCredencialSelectoin;
+                return _enableCredentialSelection;
             }
 
             set
             {
-                if (_enableCredencialSelectoin != value)
+                if (_enableCredentialSelection != value)
                 {
-                    _enableCredencialSelectoin = value;
+                    _enableCredentialSelection = value;
                     logonGroupBox.Enabled = value;
 
                     if (PropertyChanged != null)
@@ -204,7 +207,7 @@ namespace SeldaRio.Forms
             // These start true to match the controls' default Enabled state. The setters only act
             // on a change, so assigning false the first time still disables the controls.
             _enableDatabaseSelection = true;
-            _enableCredencialSelectoin = true;
+            _enableCredentialSelection = true;
             _enableServerSelection = true;
              
             // Windows logon is checked in the designer, so this call hides the user name and
@@ -258,23 +261,25 @@ namespace SeldaRio.Forms
         }
 
         /// <summary>
-        /// The Visible checks keep the height change from being applied twice. Each hide takes off
+        /// The _logonControlsShown checks keep the height change from being applied twice. Each hide takes off
         /// exactly what a show added, as long as the panel's height does not change in between.
         /// </summary>
         private void ShowLogonControls()
         {
             if (sqlAuthenticationRadioButton.Checked)
             {
-                if (!loginTableLayoutPanel.Visible)
+                if (!_logonControlsShown)
                 {
+                    _logonControlsShown = true;
                     loginTableLayoutPanel.Visible = true;
                     logonGroupBox.Height += loginTableLayoutPanel.Height;
                 }
             }
             else
             {
-                if (loginTableLayoutPanel.Visible)
+                if (_logonControlsShown)
                 {
+                    _logonControlsShown = false;
                     loginTableLayoutPanel.Visible = false;
                     logonGroupBox.Height -= loginTableLayoutPanel.Height;
                 }

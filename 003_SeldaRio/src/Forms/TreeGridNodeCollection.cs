@@ -80,8 +80,8 @@ namespace SeldaRio.Forms
                 {
                     while (enumerator.MoveNext())
                     {
-                        TreeGridNode item2 = enumerator.Current;
-                        this.Remove(item2);
+                        TreeGridNode child = enumerator.Current;
+                        this.DetachRows(child);
                     }
                 }
                 item.TreeGridView = null;
@@ -94,6 +94,15 @@ namespace SeldaRio.Forms
             }
             return result;
         }
+        private void DetachRows(TreeGridNode node)
+        {
+            foreach (TreeGridNode child in node.Nodes)
+            {
+                this.DetachRows(child);
+            }
+            node.TreeGridView = null;
+        }
+
         [DebuggerStepThrough]
         public IEnumerator<TreeGridNode> GetEnumerator()
         {

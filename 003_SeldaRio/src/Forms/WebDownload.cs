@@ -21,7 +21,7 @@ namespace SeldaRio.Forms
 
         private string _WebURL;
         private string _LocalFileName;
-        private string _TempFileNAme;
+        private string _TempFileName;
 
         private WebClient WebClient
         {
@@ -87,7 +87,7 @@ namespace SeldaRio.Forms
                 // The data goes to a ".temp" file beside the target and is copied over the target
                 // only on success, so a failed or aborted download leaves the target file as it
                 // was.
-                _TempFileNAme = LocalFileName + ".temp";
+                _TempFileName = LocalFileName + ".temp";
                 _Aborted = false;
                 SetState(EnumStatus.Downloading);
                 var U = new Uri(WebURL);
@@ -103,7 +103,7 @@ namespace SeldaRio.Forms
                 TextBoxError.Visible = false;
                 _StopWatch.Start();
                 _Timer.Start();
-                WebClient.DownloadFileAsync(new Uri(_WebURL), _TempFileNAme);
+                WebClient.DownloadFileAsync(new Uri(_WebURL), _TempFileName);
             }
             catch (Exception ex)
             {
@@ -112,9 +112,9 @@ namespace SeldaRio.Forms
                 try
                 {
                     // If starting fails, any temp file is removed before the message is shown.
-                    if (new FileInfo(_TempFileNAme).Exists)
+                    if (new FileInfo(_TempFileName).Exists)
                     {
-                        Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileNAme);
+                        Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileName);
                     }
                 }
                 catch (Exception )
@@ -155,7 +155,7 @@ namespace SeldaRio.Forms
                 else
                 {
                     SetState(EnumStatus.Done);
-                    var F = new FileInfo(_TempFileNAme);
+                    var F = new FileInfo(_TempFileName);
                     if (!F.Directory.Exists)
                     {
                         F.Directory.Create();
@@ -177,7 +177,7 @@ namespace SeldaRio.Forms
                 try
                 {
                     // The temp file is removed on every outcome, and a failed delete is ignored.
-                    Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileNAme);
+                    Microsoft.VisualBasic.FileIO.FileSystem.DeleteFile(_TempFileName);
                 }
                 catch (Exception )
                 {
@@ -200,23 +200,22 @@ namespace SeldaRio.Forms
         private void WebClient_DownloadProgressChanged(object sender, DownloadProgressChangedEventArgs e)
         {
             ProgressBar.Value = e.ProgressPercentage;
-            // Despite the name, this is kilobytes per second: bytes over seconds over 1024. For
-            // example, 1,024,000 bytes in 2 s gives 500.
-            float MBytesPerSecond = Convert.ToSingle(e.BytesReceived / _StopWatch.Elapsed.TotalSeconds / 1024d);
-            // This is the remaining kilobytes, not seconds. Dividing it by the kilobyte rate below
-            // yields seconds: 2,000 KB left at 500 KB/s gives 4 s.
-            int SecsToGo = Convert.ToInt32(Math.Round((e.TotalBytesToReceive - e.BytesReceived) / 1024d));
-            var TimeToGoMin = new TimeSpan(0, 0, 0, Convert.ToInt32(Math.Round(Convert.ToDouble(SecsToGo / MBytesPerSecond))));
+            // Bytes over seconds over 1024. For example, 1,024,000 bytes in 2 s gives 500.
+            float KBytesPerSecond = Convert.ToSingle(e.BytesReceived / _StopWatch.Elapsed.TotalSeconds / 1024d);
+            // Dividing it by the kilobyte rate below yields seconds: 2,000 KB left at 500 KB/s gives
+            // 4 s.
+            int KBytesToGo = Convert.ToInt32(Math.Round((e.TotalBytesToReceive - e.BytesReceived) / 1024d));
+            var TimeToGoMin = KBytesPerSecond > 0f ? new TimeSpan(0, 0, 0, Convert.ToInt32(Math.Round(Convert.ToDouble(KBytesToGo / KBytesPerSecond)))) : TimeSpan.Zero;
             LabelBytes.Visible = true;
             LabelTime.Visible = true;
-            LabelBytes.Text = checked(FormatBytesToMb((int)e.BytesReceived) + " / " + FormatBytesToMb((int)e.TotalBytesToReceive));
+            LabelBytes.Text = FormatBytesToMb(e.BytesReceived) + " / " + FormatBytesToMb(e.TotalBytesToReceive);
             // Speed and ETA show only after more than 10 s with over 10 percent done, or after 30
             // s in any case. The & binds before the ||.
             if (_StopWatch.Elapsed.TotalSeconds > 10d & e.ProgressPercentage > 10 || _StopWatch.Elapsed.TotalSeconds > 30d)
             {
                 LabelSpeed.Visible = true;
                 LabelETA.Visible = true;
-                LabelSpeed.Text = MBytesPerSecond.ToString("0") + " kb/s";
+                LabelSpeed.Text = KBytesPerSecond.ToString("0") + " kb/s";
                 LabelETA.Text = TimeToGoMin.ToString() + " min";
             }
             else
@@ -249,7 +248,7 @@ namespace SeldaRio.Forms
             }
         }
 
-        private string FormatBytesToMb(int bytes)
+        private string FormatBytesToMb(long bytes)
         {
             // 1,048,576 bytes make one MB, so 5,242,880 bytes show as "5.00 MB".
             float mBytes = Convert.ToSingle(bytes / 1048576.0d);

@@ -207,7 +207,7 @@ namespace SeldaRio.Settings
                 //create document element
                 d.AppendChild(d.CreateElement("Root"));
             }
-            return (ApplicationSettingsBase)s.Deserialize(this.LoadXMLFromStorage(), this.Name);
+            return (ApplicationSettingsBase)s.Deserialize(d, this.Name);
         }
 
         private XmlDocument LoadXMLFromStorage()
@@ -251,8 +251,7 @@ namespace SeldaRio.Settings
             catch (ConfigurationException ex)
             {
                 ProjectData.SetProjectError(ex);
-                var cex = ex;
-                s = cex.Filename;
+                s = ex.Filename;
                 ProjectData.ClearProjectError();
             }
             return s.Substring(0, s.ToLower().LastIndexOf(@".config")) + ".settings";

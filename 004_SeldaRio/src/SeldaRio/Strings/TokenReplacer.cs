@@ -24,10 +24,10 @@ namespace SeldaRio.Strings
         {
             _tokenBegin = TokenBegin;
             _tokenEnd = TokenEnd;
-            // Begin and end strings are used as regex text unescaped, so characters such as "(" or
-            // "[" change the pattern; ".*?" keeps each match to the nearest end sequence, not
+            // Begin and end strings are escaped so they match literally, even with characters such as "(" or
+            // "["; ".*?" keeps each match to the nearest end sequence, not
             // across lines.
-            _RegEx = new Regex(TokenBegin + ".*?" + TokenEnd, RegexOptions.IgnoreCase | RegexOptions.Compiled);
+            _RegEx = new Regex(Regex.Escape(TokenBegin) + ".*?" + Regex.Escape(TokenEnd), RegexOptions.IgnoreCase | RegexOptions.Compiled);
         }
 
         public string ReplaceToken(string text, ResolveToken ResolveTokenCallback)
@@ -38,7 +38,6 @@ namespace SeldaRio.Strings
         public string ReplaceToken(StringBuilder text, ResolveToken ResolveTokenCallback)
         {
             var tokens = new List<string>();
-            StringBuilder text1 = text;
 
             foreach (Match inToken in _RegEx.Matches(text.ToString()))
             {
@@ -48,9 +47,9 @@ namespace SeldaRio.Strings
                     tokens.Add(inToken.Value.Substring(_tokenBegin.Length, inToken.Value.Length - _tokenEnd.Length - _tokenBegin.Length));
             }
             foreach (string token in tokens)
-                text1 = text1.Replace(_tokenBegin+ token + _tokenEnd, ResolveTokenCallback(token));
+                text.Replace(_tokenBegin+ token + _tokenEnd, ResolveTokenCallback(token));
 
-            return text1.ToString();
+            return text.ToString();
         }
 
         public static string ReplaceToken(string text, ResolveToken ResolveTokenCallback, string TokenBegin, string TokenEnd)

@@ -44,8 +44,6 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace
         {
             this._SourceBatch = null;
             this._DestinationBatch = null;
-            this._SourceBatch = null;
-            this._DestinationBatch = null;
         }
 
         public int TelegramNo
@@ -166,11 +164,11 @@ namespace SeldaRio.BatchXpert.DataBase.BatchTrace
             }
         }
 
-        public Batch DestinationPRID
+        public int DestinationPRID
         {
             get
             {
-                return (Batch)Data["DEST_PRID"];
+                return Conversions.ToInteger(Data["DEST_PRID"]);
             }
         }
 
