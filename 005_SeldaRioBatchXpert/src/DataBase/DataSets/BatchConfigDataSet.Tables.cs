@@ -4,7 +4,7 @@ using System.Data;
 namespace SeldaRio.BatchXpert.DataBase
 {
     // The tables, rows and relations of BatchConfigDataSet (its other pieces: BatchConfigDataSet.Designer.cs,
-    // .2.Designer.cs, .designer_old.cs and BatchConfigDataSet.cs).
+    // .Checks.cs, .RowEvents.cs and BatchConfigDataSet.cs).
     public partial class BatchConfigDataSet
     {
         private BC_ACTDataTable tableBC_ACT;
