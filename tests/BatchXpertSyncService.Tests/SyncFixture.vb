@@ -72,10 +72,15 @@ Public NotInheritable Class SyncFixture
             Execute(B, "INSERT INTO [BC_ENG_UNITS] ([TEXT_0], [TEXT_1]) VALUES (@Unit, @Text)", "@Unit", "hl", "@Text", "Hectolitre")
             File.WriteAllText(Path.Combine(B.Reports, "Batch 4711.txt"), "Batch 4711 report")
 
-            ' B and C first, so that A finds them at its first look (else at the next, 20 s later).
-            B.Process = StartNode(B)
-            C.Process = StartNode(C)
-            WaitFor(Function() B.Output.Contains("Sync Service Started") AndAlso C.Output.Contains("Sync Service Started"), 30)
+            ' B and C first, so that A finds them at its first look (else at the next, 20 s later), one after the other. A node
+            ' that ends at its start (seen when Mono could not open the X display) is started again.
+            For Each n In {B, C}
+                For attempt = 1 To 3
+                    n.Process = StartNode(n)
+                    WaitFor(Function() n.Output.Contains("Sync Service Started") OrElse n.Process.HasExited, 30)
+                    If Not n.Process.HasExited Then Exit For
+                Next
+            Next
 
             ' Node A: this process, set up like a program start of its own.
             Environment.SetEnvironmentVariable("BX_INSTALLATION_PATH", Path.Combine(A.Folder, "Installation"))
@@ -177,12 +182,23 @@ Public NotInheritable Class SyncFixture
         Return False
     End Function
 
+    Private Shared ReadOnly _Ports As New HashSet(Of Integer)
+    Private Shared ReadOnly _Random As New Random(Guid.NewGuid().GetHashCode())
+
+    ''' <summary>a free port, never the same twice, below Linux's ephemeral range (32768 and up): a node binds its ports seconds
+    ''' after they are chosen, and a port of that range can meanwhile become the local port of an outgoing connection</summary>
     Private Shared Function FreePort() As Integer
-        Dim probe As New TcpListener(IPAddress.Loopback, 0)
-        probe.Start()
-        Dim port As Integer = CType(probe.LocalEndpoint, IPEndPoint).Port
-        probe.Stop()
-        Return port
+        Do
+            Dim port As Integer = _Random.Next(20000, 32000)
+            If Not _Ports.Add(port) Then Continue Do
+            Try
+                Dim probe As New TcpListener(IPAddress.Loopback, port)
+                probe.Start()
+                probe.Stop()
+                Return port
+            Catch ex As SocketException
+            End Try
+        Loop
     End Function
 
     Private Shared Function RepositoryRoot() As String
