@@ -31,17 +31,38 @@ namespace VelvibexGaldaTiaMds.Tests
             return values.GroupBy(d => d.timeStamp).Select(g => g.First()).ToList();
         }
 
-        [Fact]
-        public void RingBufferKeepsTheNewestRecordsOldestFirst()
+        /// <summary>a ring buffer of 50 records, ring.gdf, with count values of one variable a second apart; gives the first one's time</summary>
+        DateTime WriteRingBuffer(int count, Func<int, object> value)
         {
             var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
             var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
             var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
             var start = DateTime.UtcNow.AddMinutes(-10);
             ring.Open();
-            for (int i = 0; i < 80; i++)
-                ring.Write(variable, i * 1.5, start.AddSeconds(i), Mrs.VariableFlags.None);
+            for (int i = 0; i < count; i++)
+                ring.Write(variable, value(i), start.AddSeconds(i), Mrs.VariableFlags.None);
             ring.Close();
+            return start;
+        }
+
+        /// <summary>a split archive, split.gdf, with a part per 10 s and the values 0 to count - 1 a second apart; gives the first one's time</summary>
+        DateTime WriteSplitArchive(int count)
+        {
+            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
+            var split = mrs.CreateSplitArchive("split", "", Path.Combine(dir, "split.gdf"), TimeSpan.FromSeconds(1), TimeSpan.FromSeconds(10));
+            var variable = mrs.AddVariable(split, "Plant:Level", typeof(int));
+            var start = DateTime.UtcNow.AddMinutes(-10);
+            split.Open();
+            for (int i = 0; i < count; i++)
+                split.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
+            split.Close();
+            return start;
+        }
+
+        [Fact]
+        public void RingBufferKeepsTheNewestRecordsOldestFirst()
+        {
+            var start = WriteRingBuffer(80, i => i * 1.5);
 
             var values = Read(Path.Combine(dir, "ring.gdf"), StorageMode.RingBuffer, start.ToLocalTime().AddSeconds(-5), start.ToLocalTime().AddSeconds(100));
 
@@ -52,14 +73,7 @@ namespace VelvibexGaldaTiaMds.Tests
         [Fact]
         public void SplitArchiveIsReadAcrossItsParts()
         {
-            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
-            var split = mrs.CreateSplitArchive("split", "", Path.Combine(dir, "split.gdf"), TimeSpan.FromSeconds(1), TimeSpan.FromSeconds(10));
-            var variable = mrs.AddVariable(split, "Plant:Level", typeof(int));
-            var start = DateTime.UtcNow.AddMinutes(-10);
-            split.Open();
-            for (int i = 0; i < 35; i++)
-                split.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
-            split.Close();
+            var start = WriteSplitArchive(35);
             Assert.Equal(4, Directory.GetFiles(dir, "split*.gdf").Length);
 
             var values = Read(Path.Combine(dir, "split.gdf"), StorageMode.SplitArchive, start.ToLocalTime().AddSeconds(-5), start.ToLocalTime().AddSeconds(60));
@@ -70,14 +84,7 @@ namespace VelvibexGaldaTiaMds.Tests
         [Fact]
         public void SplitArchiveWithAnEmptyActiveFileIsReadFromItsParts()
         {
-            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
-            var split = mrs.CreateSplitArchive("split", "", Path.Combine(dir, "split.gdf"), TimeSpan.FromSeconds(1), TimeSpan.FromSeconds(10));
-            var variable = mrs.AddVariable(split, "Plant:Level", typeof(int));
-            var start = DateTime.UtcNow.AddMinutes(-10);
-            split.Open();
-            for (int i = 0; i < 31; i++)
-                split.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
-            split.Close();
+            var start = WriteSplitArchive(31);
             // as right after a part was closed: the active file holds its header only
             using (var active = new FileStream(Path.Combine(dir, "split.gdf"), FileMode.Open))
                 active.SetLength(Mrs.GdfArchive.HeaderLength);
@@ -90,14 +97,7 @@ namespace VelvibexGaldaTiaMds.Tests
         [Fact]
         public void WrappedRingBufferWithAPartialLastRecordIsRead()
         {
-            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
-            var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
-            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
-            var start = DateTime.UtcNow.AddMinutes(-10);
-            ring.Open();
-            for (int i = 0; i < 80; i++)
-                ring.Write(variable, i * 1.5, start.AddSeconds(i), Mrs.VariableFlags.None);
-            ring.Close();
+            var start = WriteRingBuffer(80, i => i * 1.5);
             using (var file = new FileStream(Path.Combine(dir, "ring.gdf"), FileMode.Append))
                 file.Write(new byte[7], 0, 7);
 
@@ -109,14 +109,7 @@ namespace VelvibexGaldaTiaMds.Tests
         [Fact]
         public void PointsEndInTimeOrderWhenTheRangeEndsInsideTheArchive()
         {
-            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
-            var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
-            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
-            var start = DateTime.UtcNow.AddMinutes(-10);
-            ring.Open();
-            for (int i = 0; i < 40; i++)
-                ring.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
-            ring.Close();
+            var start = WriteRingBuffer(40, i => i);
 
             var values = new List<Data>();
             using (var hdp = new HistoricalDataProvider(Path.Combine(dir, "ring.gdf"), StorageMode.RingBuffer, new SortedList<short, int> { { 0, 0 } }))
@@ -132,14 +125,7 @@ namespace VelvibexGaldaTiaMds.Tests
         [Fact]
         public void RangeNarrowerThanOneTickPerPixelReturns()
         {
-            var mrs = new Mrs.MeasurementRecordingSystem(dir, null, true);
-            var ring = mrs.CreateRingBuffer("ring", "", Path.Combine(dir, "ring.gdf"), TimeSpan.FromSeconds(1), Mrs.GdfArchive.HeaderLength + 50 * 19);
-            var variable = mrs.AddVariable(ring, "Plant:Temp", typeof(double));
-            var start = DateTime.UtcNow.AddMinutes(-10);
-            ring.Open();
-            for (int i = 0; i < 20; i++)
-                ring.Write(variable, i, start.AddSeconds(i), Mrs.VariableFlags.None);
-            ring.Close();
+            var start = WriteRingBuffer(20, i => i);
 
             var at = start.ToLocalTime().AddSeconds(10);
             var read = System.Threading.Tasks.Task.Run(() => Read(Path.Combine(dir, "ring.gdf"), StorageMode.RingBuffer, at, at));

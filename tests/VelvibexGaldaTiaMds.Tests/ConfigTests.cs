@@ -17,6 +17,28 @@ namespace VelvibexGaldaTiaMds.Tests
         readonly RuntimeFixture runtime;
         public ConfigTests(RuntimeFixture runtime) { this.runtime = runtime; }
 
+        /// <summary>runs act on the recorder editor's main window, opened on the configuration in folder as the module opens
+        /// it (the configuration path and the registry key that it reads set first), then closes it and undoes those settings</summary>
+        static void RecorderEditor(string folder, Action<Assembly, Form> act)
+        {
+            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
+            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
+            string cwd = Environment.CurrentDirectory;
+            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
+            try
+            {
+                Assembly editor = Assembly.Load("gp10mrsd");
+                using (var form = (Form)Activator.CreateInstance(editor.GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm")))
+                    act(editor, form);
+            }
+            finally
+            {
+                Environment.CurrentDirectory = cwd;
+                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
+                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
+            }
+        }
+
         [Fact]
         public void SettingsWrittenByTheDialogAreReadByMeasurementView()
         {
@@ -111,15 +133,10 @@ namespace VelvibexGaldaTiaMds.Tests
             saved.AddVariable(ring, "Plant:Temp", typeof(double));
             saved.AddVariable(ring, "Plant:Level", typeof(int));
             saved.SaveCurrentConfig();
-            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
-            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
-            string cwd = Environment.CurrentDirectory;
-            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
-            Type type = Assembly.Load("gp10mrsd").GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm");
-            var form = (Form)Activator.CreateInstance(type);
-            Func<string, object> field = name => type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
-            try
+            RecorderEditor(folder, (editor, form) =>
             {
+                Type type = form.GetType();
+                Func<string, object> field = name => type.GetField(name, BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
                 form.Show();
                 ((TabControl)field("tabControl1")).SelectedTab = (TabPage)field("tabPageDetails");
                 var grid = (DataGridView)field("dataGridViewDetails");
@@ -132,14 +149,7 @@ namespace VelvibexGaldaTiaMds.Tests
                 var mrs = (Mrs.MeasurementRecordingSystem)field("mrs");
                 Assert.Equal("K", mrs.Variables[1].Unit);
                 Assert.Equal(2, grid.Rows.Count);
-            }
-            finally
-            {
-                form.Dispose();
-                Environment.CurrentDirectory = cwd;
-                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
-                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
-            }
+            });
         }
 
         [Fact]
@@ -153,13 +163,7 @@ namespace VelvibexGaldaTiaMds.Tests
             saved.SaveCurrentConfig();
             File.WriteAllBytes(Path.Combine(folder, "Data_2024-01-01 00.00.00_2024-01-01 01.00.00.dat"), new byte[19]);
             File.WriteAllBytes(Path.Combine(folder, "Data2_2024-01-01 00.00.00_2024-01-01 01.00.00.dat"), new byte[19]);
-            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
-            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
-            string cwd = Environment.CurrentDirectory;
-            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
-            Assembly editor = Assembly.Load("gp10mrsd");
-            var form = (Form)Activator.CreateInstance(editor.GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm"));
-            try
+            RecorderEditor(folder, (editor, form) =>
             {
                 using (var import = (Form)Activator.CreateInstance(editor.GetType("Velvibex.GaldaTia.Mrs.Gui.ImportForm"), form))
                 {
@@ -168,14 +172,7 @@ namespace VelvibexGaldaTiaMds.Tests
                     Assert.NotEmpty(items);
                     Assert.All(items, item => Assert.StartsWith(property(item, "DataUri") + "_", Path.GetFileName(property(item, "FileUri"))));
                 }
-            }
-            finally
-            {
-                form.Dispose();
-                Environment.CurrentDirectory = cwd;
-                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
-                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
-            }
+            });
         }
 
         [Fact]
@@ -187,28 +184,16 @@ namespace VelvibexGaldaTiaMds.Tests
             saved.CreateRingBuffer("First", "", Path.Combine(folder, "First.gdf"), TimeSpan.FromSeconds(1), 1073741824);
             saved.CreateRingBuffer("Second", "", Path.Combine(folder, "Second.gdf"), TimeSpan.FromSeconds(1), 1073741824);
             saved.SaveCurrentConfig();
-            bool newKey = Microsoft.Win32.Registry.CurrentUser.OpenSubKey(@"Software\VelviBex") == null;
-            if (newKey) Microsoft.Win32.Registry.CurrentUser.CreateSubKey(@"Software\VelviBex").Close();
-            string cwd = Environment.CurrentDirectory;
-            Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", folder);
-            Type type = Assembly.Load("gp10mrsd").GetType("Velvibex.GaldaTia.Mrs.Gui.MainForm");
-            var form = (Form)Activator.CreateInstance(type);
-            try
+            RecorderEditor(folder, (editor, form) =>
             {
+                Type type = form.GetType();
                 form.Show();
                 var tree = (TreeView)type.GetField("archiveTreeView", BindingFlags.Instance | BindingFlags.NonPublic).GetValue(form);
                 tree.SelectedNode = tree.Nodes[0];
                 typeof(TreeView).GetMethod("OnNodeMouseClick", BindingFlags.Instance | BindingFlags.NonPublic)
                     .Invoke(tree, new object[] { new TreeNodeMouseClickEventArgs(tree.Nodes[1], MouseButtons.Right, 1, 0, 0) });
                 Assert.Equal("Second", tree.SelectedNode.Text);
-            }
-            finally
-            {
-                form.Dispose();
-                Environment.CurrentDirectory = cwd;
-                Environment.SetEnvironmentVariable("GALDATIA_CONFIGPATH", null);
-                if (newKey) Microsoft.Win32.Registry.CurrentUser.DeleteSubKey(@"Software\VelviBex");
-            }
+            });
         }
 
         [Fact]
