@@ -58,6 +58,12 @@ Public Class BaseMaterialListTreeNode
     ''' </summary>
     Private Sub Settings_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
 
+        ' A node that is no longer part of a tree stops listening to the shared settings.
+        If TreeView Is Nothing Then
+            RemoveHandler My.Settings.PropertyChanged, AddressOf Settings_PropertyChanged
+            Return
+        End If
+
         ' Changes to any other setting leave the children as they are.
         If e.PropertyName = "MaterialGrouping" Then
             LoadChildren(TypedViewModel)
