@@ -112,10 +112,13 @@ Public Class DetailViewBase
         If e.Exception Is Nothing Then
             Exit Sub
         Else
-            CType(sender, DataGridView).CurrentRow.ErrorText = e.Exception.Message
+            Dim grid As DataGridView = CType(sender, DataGridView)
+            If e.RowIndex >= 0 AndAlso e.RowIndex < grid.Rows.Count Then
+                grid.Rows(e.RowIndex).ErrorText = e.Exception.Message
+            End If
         End If
         ' Cancelling stops the failed operation so the bad value is not committed. The message
-        ' stays on the current row.
+        ' stays on the affected row.
         e.Cancel = True
         Log.Error(e.Exception)
     End Sub
@@ -164,7 +167,9 @@ Public Class DetailViewBase
     Public Overridable Function BeforeDeactivate() As Boolean
         ' Validate pushes pending edits of the focused control to the data source before
         ' CanDeactivate is asked.
-        Me.Validate()
+        If Not Me.Validate() Then
+            Return False
+        End If
         Return Me.CanDeactivate()
     End Function
 
@@ -183,9 +188,11 @@ Public Class DetailViewBase
 
         If keyData = Keys.Escape Then
             Dim ctrl As Control = Me.ActiveControl
-            For Each bind As Binding In ctrl.DataBindings
-                bind.ReadValue()
-            Next
+            If ctrl IsNot Nothing Then
+                For Each bind As Binding In ctrl.DataBindings
+                    bind.ReadValue()
+                Next
+            End If
         End If
 
         Return MyBase.ProcessCmdKey(msg, keyData)
@@ -201,8 +208,9 @@ Public Class DetailViewBase
     ''' </summary>
     Protected Sub HandleError(ex As Exception)
         Me.LogError(ex)
-        Dim dialog As New SeldaRio.Forms.ExceptionDialog(ex)
-        dialog.ShowDialog()
+        Using dialog As New SeldaRio.Forms.ExceptionDialog(ex)
+            dialog.ShowDialog()
+        End Using
     End Sub
 
     Protected Sub LogInfo(message As String, obj As Object)
