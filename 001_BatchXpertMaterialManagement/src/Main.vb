@@ -209,8 +209,9 @@ Public Class Main
         Log.Error(ex)
         Console.LogMessage(ex)
 
-        Dim exd = New ExceptionDialog(ex)
-        exd.ShowDialog()
+        Using exd = New ExceptionDialog(ex)
+            exd.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
@@ -276,6 +277,7 @@ Public Class Main
                 End Select
             End If
         Catch ex As Exception
+            e.Cancel = True
             HandleError(ex)
         End Try
     End Sub
@@ -363,9 +365,10 @@ Public Class Main
 
     Private Sub RibbonButtonEditRoles_Click(sender As Object, e As EventArgs) Handles RibbonButtonEditRoles.Click
         Try
-            Dim adialog = New UserAdministationDialog(New UserConfig())
-            adialog.ShowRoleEditor()
-            adialog.ShowDialog()
+            Using adialog = New UserAdministationDialog(New UserConfig())
+                adialog.ShowRoleEditor()
+                adialog.ShowDialog()
+            End Using
         Catch ex As Exception
             HandleError(ex)
         End Try
@@ -373,9 +376,10 @@ Public Class Main
 
     Private Sub RibbonButtonEditUsers_Click(sender As Object, e As EventArgs) Handles RibbonButtonEditUsers.Click
         Try
-            Dim adialog = New UserAdministationDialog(New UserConfig())
-            adialog.ShowUserEditor()
-            adialog.ShowDialog()
+            Using adialog = New UserAdministationDialog(New UserConfig())
+                adialog.ShowUserEditor()
+                adialog.ShowDialog()
+            End Using
         Catch ex As Exception
             HandleError(ex)
         End Try
@@ -388,8 +392,9 @@ Public Class Main
             If Globals.LoginManager.CurrentUser Is Nothing AndAlso Not Globals.LoginManager.DoLogin Then Exit Sub
             If Not Globals.LoginManager.CheckUserRightWithDialog("USER.CHANGE_OWN_PASSWORD") Then Exit Sub
 
-            Dim dlg = New ChangePasswordDialog(Globals.LoginManager)
-            dlg.ShowDialog()
+            Using dlg = New ChangePasswordDialog(Globals.LoginManager)
+                dlg.ShowDialog()
+            End Using
         Catch ex As Exception
             HandleError(ex)
         End Try
@@ -397,16 +402,18 @@ Public Class Main
 
     Private Sub RibbonOrbOptionButtonLanguage_Click(sender As Object, e As EventArgs) Handles RibbonOrbOptionButtonLanguage.Click
         Try
-            Dim dlg = New CultureSelectionDialog()
-            dlg.ShowDialog()
+            Using dlg = New CultureSelectionDialog()
+                dlg.ShowDialog()
+            End Using
         Catch ex As Exception
             HandleError(ex)
         End Try
     End Sub
     Private Sub RibbonOrbOptionButtonAbout_Click(sender As Object, e As EventArgs) Handles RibbonOrbOptionButtonAbout.Click
         Try
-            Dim adialog = New SeldaRio.Forms.AboutDialog()
-            adialog.ShowDialog()
+            Using adialog = New SeldaRio.Forms.AboutDialog()
+                adialog.ShowDialog()
+            End Using
         Catch ex As Exception
             HandleError(ex)
         End Try
@@ -466,11 +473,15 @@ Public Class Main
 
         If _SelectedViewModelNewDialog Is Nothing Then Exit Sub
         Try
-            ' The return value is ignored, so a view that refuses to close stays open while the
-            ' new dialog runs. Afterwards the selected view model's detail view is opened again.
-            CloseCurrentDetailView()
-            _SelectedViewModelNewDialog.NewDialog()
-            OpenDetailViewFromSelected()
+            ' A view that refuses to close keeps the current selection and the new dialog is not
+            ' shown. Afterwards the selected view model is selected again, which reopens its
+            ' detail view together with its capabilities and ribbon extensions.
+            Dim dlg = _SelectedViewModelNewDialog
+            Dim vm = SelectedViewModel
+            SelectedViewModel = Nothing
+            If SelectedViewModel IsNot Nothing Then Exit Sub
+            dlg.NewDialog()
+            SelectedViewModel = vm
         Catch ex As Exception
             HandleError(ex)
         End Try
@@ -544,9 +555,10 @@ Public Class Main
     Private Sub RibbonButtonPreview_Click(sender As Object, e As EventArgs) Handles RibbonButtonPreview.Click
         If _SelectedViewModelPrintable Is Nothing Then Exit Sub
         Try
-            Dim dlg = New AdvancedPrintPreviewDialog()
-            dlg.Document = _SelectedViewModelPrintable.GetPrintDocument
-            dlg.ShowDialog()
+            Using dlg = New AdvancedPrintPreviewDialog()
+                dlg.Document = _SelectedViewModelPrintable.GetPrintDocument
+                dlg.ShowDialog()
+            End Using
         Catch ex As Exception
             HandleError(ex)
         End Try
@@ -560,13 +572,14 @@ Public Class Main
     Private Function HandleDropOperation() As EnumMaterialDropOperation
 
         If _DropOperation = EnumMaterialDropOperation.User Then
-            Dim dlg = New MaterialDropOperationDialog()
-            dlg.MaterialDropOperation = _DropOperation
-            If dlg.ShowDialog <> DialogResult.OK Then
-                Return EnumMaterialDropOperation.Cancel
-            End If
-            If dlg.RememberSelection Then _DropOperation = dlg.MaterialDropOperation
-            Return dlg.MaterialDropOperation
+            Using dlg = New MaterialDropOperationDialog()
+                dlg.MaterialDropOperation = _DropOperation
+                If dlg.ShowDialog <> DialogResult.OK Then
+                    Return EnumMaterialDropOperation.Cancel
+                End If
+                If dlg.RememberSelection Then _DropOperation = dlg.MaterialDropOperation
+                Return dlg.MaterialDropOperation
+            End Using
         Else
             Return _DropOperation
         End If
