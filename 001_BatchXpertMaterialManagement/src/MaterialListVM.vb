@@ -82,7 +82,10 @@ Public Class MaterialListVM
 
     Public Sub NewDialog(ByVal MaterialType As Global.SeldaRio.BatchXpert.MaterialDataSet.M_MATERIAL_TYPERow, ByVal Supplier As SeldaRio.BatchXpert.MaterialDataSet.M_SUPPLIERRow)
 
-        Dim Dialog = New DetailViewDialog(New MaterialVM(GetNewMaterialRow, MaterialConfig))
+        Dim newrow = GetNewMaterialRow()
+        If MaterialType IsNot Nothing Then newrow("M_MATERIAL_TYPE_NO") = MaterialType.NO
+        If Supplier IsNot Nothing Then newrow("M_SUPPLIER_NO") = Supplier.NO
+        Dim Dialog = New DetailViewDialog(New MaterialVM(newrow, MaterialConfig))
         ' The row reaches the table only when the dialog returns OK.
         If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
             TypedModel.Table.Rows.Add(DirectCast(Dialog.ViewModel.Model, DataRow))
