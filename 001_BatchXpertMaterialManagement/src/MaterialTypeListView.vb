@@ -46,6 +46,13 @@ Public Class MaterialTypeListView
         AddHandler LoginManager.CurrentUserChanged, AddressOf LoginManager_CurrentUserChanged
     End Sub
 
+    Private Sub MaterialTypesView_Disposed(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler LoginManager.CurrentUserChanged, AddressOf LoginManager_CurrentUserChanged
+        If TypedViewModel IsNot Nothing Then
+            RemoveHandler TypedViewModel.MaterialConfig.DataSet.M_MATERIAL_TYPE.RowDeleting, AddressOf MaterialTypeRow_Deleting
+        End If
+    End Sub
+
     Private Sub TearDownViewModelBinding()
         If TypedViewModel IsNot Nothing Then
             BindingSource.DataSource = Nothing
