@@ -37,10 +37,11 @@ Public Class MaterialTypeVM
         ' to it.
         Row("M_MATERIAL_TYPE_NO") = TypedModel.NO
 
-        Dim DetailViewDialog As New DetailViewDialog(New MaterialVM(Row, MaterialConfig))
-        ' The row is added to M_MATERIAL only on OK, and a cancel discards it.
-        If DetailViewDialog.ShowDialog() = DialogResult.OK Then
-            Table.Rows.Add(Row)
-        End If
+        Using DetailViewDialog As New DetailViewDialog(New MaterialVM(Row, MaterialConfig))
+            ' The row is added to M_MATERIAL only on OK, and a cancel discards it.
+            If DetailViewDialog.ShowDialog() = DialogResult.OK Then
+                Table.Rows.Add(Row)
+            End If
+        End Using
     End Sub
 End Class
