@@ -69,6 +69,7 @@ Public Class SupplierDetailView
   Private Sub RefreshContactsUserRights()
     ' The rights are set on the view itself, so grid and navigator refuse adding, editing or
     ' deleting without them.
+    If dvSupplierContacts Is Nothing Then Return
     dvSupplierContacts.AllowNew = Globals.LoginManager.CurrentUserHasRight("MAT.ADD_SUPPLIER_CONTACT")
     dvSupplierContacts.AllowEdit = Globals.LoginManager.CurrentUserHasRight("MAT.EDIT_SUPPLIER_CONTACT")
     dvSupplierContacts.AllowDelete = Globals.LoginManager.CurrentUserHasRight("MAT.REMOVE_SUPPLIER_CONTACT")
