@@ -37,6 +37,19 @@ Public Class TreeViewItemBase
         RefreshView()
     End Sub
 
+    Private Sub ReleaseChildren()
+        For Each node As Object In Nodes
+            ReleaseNode(node)
+        Next
+    End Sub
+    Private Shared Sub ReleaseNode(node As Object)
+        Dim item As TreeViewItemBase = TryCast(node, TreeViewItemBase)
+        If item Is Nothing Then Return
+        RemoveHandler item.ViewModel.ModelDataChanged, AddressOf item.ViewModel_ModelDataChanged
+        RemoveHandler UICultureChanger.UICultureChanged, AddressOf item.CultureChanger_CurrentCultureChanged
+        item.UnBindChildren()
+    End Sub
+
 #Region "Bind Child Elements"
 
     'Bind Child Elements ++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
@@ -101,6 +114,7 @@ Public Class TreeViewItemBase
         If dv IsNot Nothing Then RemoveHandler dv.ListChanged, AddressOf OnDataView_ListChanged
 
         'Clear nodes to prevent rebinding
+        ReleaseChildren()
         Nodes.Clear()
 
         _VMCreate = Nothing
@@ -118,6 +132,7 @@ Public Class TreeViewItemBase
             Case System.ComponentModel.ListChangedType.ItemDeleted
                 ' For a deleted item, NewIndex is the index the row had in the view, so the node
                 ' at that index is removed.
+                ReleaseNode(Me.Nodes(e.NewIndex))
                 Me.Nodes.RemoveAt(e.NewIndex)
 
             Case System.ComponentModel.ListChangedType.ItemMoved
@@ -129,6 +144,7 @@ Public Class TreeViewItemBase
             Case System.ComponentModel.ListChangedType.Reset
                 ' A reset only clears the nodes. They are not rebuilt until BindChildrenToDataView
                 ' runs again.
+                ReleaseChildren()
                 Me.Nodes.Clear()
         End Select
     End Sub
