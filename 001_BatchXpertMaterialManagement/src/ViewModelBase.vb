@@ -179,7 +179,7 @@ Partial Public Class ViewModelBase
             If _TreeNodeView Is Nothing Then
                 _TreeNodeView = Me.GetTreeNodeView
             End If
-            Return Me.GetTreeNodeView
+            Return _TreeNodeView
         End Get
     End Property
     Dim _TreeNodeView As TreeNode = Nothing
