@@ -31,7 +31,7 @@ Namespace Behavior
 			For Each channelDispatcher As ChannelDispatcher In serviceHostBase.ChannelDispatchers
 				For Each endpointDispatcher As EndpointDispatcher In channelDispatcher.Endpoints
 
-					endpointDispatcher.DispatchRuntime.ChannelDispatcher.ChannelInitializers.Add(_ChannelInitializer)
+					If Not endpointDispatcher.DispatchRuntime.ChannelDispatcher.ChannelInitializers.Contains(_ChannelInitializer) Then endpointDispatcher.DispatchRuntime.ChannelDispatcher.ChannelInitializers.Add(_ChannelInitializer)
 
 				Next
 			Next
@@ -98,25 +98,25 @@ Namespace Behavior
 
 		Public Sub Initialize(channel As IClientChannel) Implements IChannelInitializer.Initialize
 			AddHandler channel.Opened, Sub(ByVal sender As Object, ByVal e As EventArgs)
-										   SetupLogger()
-										   Log.Debug("Connection opened by " & GetSessionID())
+										   SetupLogger(channel)
+										   Log.Debug("Connection opened by " & GetSessionID(channel))
 									   End Sub
 			AddHandler channel.Closed, Sub(ByVal sender As Object, ByVal e As EventArgs)
-										   SetupLogger()
-										   Log.Debug("Connection closed by " & GetSessionID())
+										   SetupLogger(channel)
+										   Log.Debug("Connection closed by " & GetSessionID(channel))
 									   End Sub
 			AddHandler channel.Faulted, Sub(ByVal sender As Object, ByVal e As EventArgs)
-											SetupLogger()
-											Log.Warning("Connection faulted by " & GetSessionID())
+											SetupLogger(channel)
+											Log.Warning("Connection faulted by " & GetSessionID(channel))
 										End Sub
 		End Sub
 
-		Private Function GetSessionID() As String
-			If OperationContext.Current.SessionId IsNot Nothing Then
-				If OperationContext.Current.SessionId.Contains(";") Then
-					Return Split(OperationContext.Current.SessionId, ";")(1)
+		Private Function GetSessionID(channel As IClientChannel) As String
+			If channel.SessionId IsNot Nothing Then
+				If channel.SessionId.Contains(";") Then
+					Return Split(channel.SessionId, ";")(1)
 				Else
-					Return OperationContext.Current.SessionId
+					Return channel.SessionId
 				End If
 			Else
 				Return "Unknown Session ID"
@@ -128,9 +128,9 @@ Namespace Behavior
 		''' event that reaches it. Later events reuse that logger, whichever endpoint they come
 		''' from.
 		''' </summary>
-		Private Sub SetupLogger()
+		Private Sub SetupLogger(channel As IClientChannel)
 			If Log Is Nothing Then
-				_Log = New SeldaRio.Logging.Logger(OperationContext.Current.EndpointDispatcher.EndpointAddress.Uri.AbsolutePath)
+				_Log = New SeldaRio.Logging.Logger(channel.LocalAddress.Uri.AbsolutePath)
 			End If
 		End Sub
 	End Class
