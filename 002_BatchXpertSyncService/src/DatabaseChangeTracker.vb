@@ -87,7 +87,7 @@ Public Class DatabaseChangeTracker
             If Not _DatabaseChangeDate.HasValue Then
                 _DatabaseChangeDate = value
             Else
-                If value.Value <> _DatabaseChangeDate.Value Then
+                If value.HasValue AndAlso value.Value <> _DatabaseChangeDate.Value Then
                     _DatabaseChangeDate = value
                     RaiseEvent DatabaseChanged(Me, EventArgs.Empty)
                 End If
@@ -96,6 +96,7 @@ Public Class DatabaseChangeTracker
     End Property
     Private _DatabaseChangeDate As Date?
     Private ConnErrorsLogged As New Specialized.StringDictionary
+    Private ReadOnly CheckLock As New Object
 
 
     Public Sub New()
@@ -147,15 +148,19 @@ Public Class DatabaseChangeTracker
     End Enum
 
     Private Sub CheckChanges()
+        If Not Threading.Monitor.TryEnter(CheckLock) Then Return
         Try
+            Dim PrevException As Exception = Me._Exception
             DatabaseChangeDate = CheckDatabaseChange(ConString)
 
-            If Me.Status = EnumStatus.Starting Then
+            If Me.Status = EnumStatus.Starting AndAlso Me._Exception Is PrevException Then
                 Me._Status = EnumStatus.Started
                 RaiseEvent Started(Me, EventArgs.Empty)
             End If
         Catch ex As Exception
             Log.Error("Error during Checking Of Database Changes", ex)
+        Finally
+            Threading.Monitor.Exit(CheckLock)
         End Try
     End Sub
     Private Function CheckDatabaseChange(conString As String) As Date?
