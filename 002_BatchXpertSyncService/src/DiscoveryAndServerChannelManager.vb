@@ -23,7 +23,9 @@ Public Class DiscoveryAndServerChannelManager
     Event ServerRejected As EventHandler(Of ServerRejectedEventArgs)
     Public ReadOnly Property Servers() As IEnumerable(Of SyncServerChannel)
         Get
-            Return _Servers.Values.ToList
+            SyncLock _Servers
+                Return _Servers.Values.ToList
+            End SyncLock
         End Get
     End Property
 
@@ -113,7 +115,7 @@ Public Class DiscoveryAndServerChannelManager
         For Each client As SyncServerClient In Me._SyncService.Clients
             Try
                 Dim clientTime As DateTime = client.CallBack.GetSystemTime
-                If (clientTime.Subtract(Now) > CType(Me._SyncService.MaxSystemTimeDifference, TimeSpan)) Then
+                If (clientTime.Subtract(Now).Duration() > CType(Me._SyncService.MaxSystemTimeDifference, TimeSpan)) Then
                     _Log.Warning("Client has different system time. Local time was {0} and client time was {1}", Now, clientTime)
                 End If
             Catch ex As Exception
@@ -192,6 +194,8 @@ Public Class DiscoveryAndServerChannelManager
             End If
         Catch ex As Exception
             LogErrorOnce(Uri, String.Format("Failed to reach configured server '{0}' with URI '{1}' with error '{2}'", ServerName, Uri.ToString, ex.Message))
+        Finally
+            p.Dispose()
         End Try
     End Sub
 
@@ -201,6 +205,7 @@ Public Class DiscoveryAndServerChannelManager
             Return
         End If
 
+        Dim channel As SyncServerChannel = Nothing
         Try
             'Connection tests
             SyncLock _Servers
@@ -208,7 +213,7 @@ Public Class DiscoveryAndServerChannelManager
                     Return
                 End If
             End SyncLock
-            Dim channel As New SyncServerChannel
+            channel = New SyncServerChannel
             channel.Connect(uri)
             channel.MaxSystemTimeDifference = Me._SyncService.MaxSystemTimeDifference
 
@@ -252,6 +257,12 @@ Public Class DiscoveryAndServerChannelManager
             LogServerList()
 
         Catch ex As Exception
+            If channel IsNot Nothing AndAlso Not IsServerConnected(uri) Then
+                Try
+                    channel.Disconnect()
+                Catch
+                End Try
+            End If
             LogErrorOnce(uri, String.Format("Failed to connect to server '{0}' with error: {1}", uri.Host, ex.Message))
         End Try
     End Sub
