@@ -43,9 +43,10 @@ Public Class FileTransferChannel
 
         Try
             'Connection tests
-            If State <> CommunicationState.Closed Then
+            If State <> CommunicationState.Closed AndAlso State <> CommunicationState.Faulted Then
                 Return _FileTransferServer
             End If
+            If State = CommunicationState.Faulted Then _Channel.Abort()
 
             Select Case uri.Scheme
                 Case Uri.UriSchemeHttp, Uri.UriSchemeHttps
@@ -72,7 +73,12 @@ Public Class FileTransferChannel
     End Function
 
     Public Sub Disconnect()
-        _Channel.Close()
+        If _Channel Is Nothing Then Return
+        If _Channel.State = CommunicationState.Faulted Then
+            _Channel.Abort()
+        Else
+            _Channel.Close()
+        End If
     End Sub
 
     Private Sub ConnectionFaulted(ByVal sender As Object, ByVal e As EventArgs)
