@@ -17,7 +17,7 @@ Public Class FileTransferService
     Private Shared FileTransfersTotal As New System.Collections.Concurrent.ConcurrentDictionary(Of Guid, FileTransferEntry)
     Private FileTransfersClient As New System.Collections.Concurrent.ConcurrentDictionary(Of Guid, FileTransferEntry)
 
-    Private WithEvents CleanupTimer As New System.Windows.Forms.Timer With {.Interval = 60000}
+    Private WithEvents CleanupTimer As New System.Timers.Timer With {.Interval = 60000}
     Private Settings As FileTransferServiceSettings
     Private Log As New SeldaRio.Logging.Logger("FileTransferService")
     Public Sub New()
@@ -86,7 +86,7 @@ Public Class FileTransferService
         FileTransfersTotal.TryRemove(fileTransferEntry.Token, fileTransferEntry)
     End Sub
 
-    Private Sub CleanupTimer_Tick(sender As Object, e As EventArgs) Handles CleanupTimer.Tick
+    Private Sub CleanupTimer_Tick(sender As Object, e As EventArgs) Handles CleanupTimer.Elapsed
         Try
             Dim AbandonedFileTransfers = New List(Of FileTransferEntry)
             For Each FileTransferEntry In FileTransfersClient.Values
@@ -107,8 +107,13 @@ Public Class FileTransferService
         Try
             CheckFileTransferLimits()
             Dim FileTransferEntry = CreateNewFileTransferEntry(FileName)
-            FileTransferEntry.Stream.Seek(offset, SeekOrigin.Begin)
-            AddFileTransferEntry(FileTransferEntry)
+            Try
+                FileTransferEntry.Stream.Seek(offset, SeekOrigin.Begin)
+                AddFileTransferEntry(FileTransferEntry)
+            Catch
+                FileTransferEntry.Stream.Close()
+                Throw
+            End Try
             Return DownloadFragment(FileTransferEntry.Token)
         Catch ex As Exception
             Log.[Error]("Error while resuming file '{0}' at offset {1} with error {2}", FileName, offset, ex)
