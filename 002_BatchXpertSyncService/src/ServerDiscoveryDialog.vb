@@ -21,6 +21,7 @@ Public Class ServerDiscoveryDialog
         ButtonSearch.Enabled = True
         ButtonSearch.Text = "Search"
 
+        ListViewEndpoints.Items.Clear()
         For Each URI In Discovery.FoundURIs
             ListViewEndpoints.Items.Add(URI.Host).SubItems.Add(URI.Scheme)
         Next
@@ -40,6 +41,9 @@ Public Class ServerDiscoveryDialog
 
     Private Sub BackgroundWorkerSearch_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackgroundWorkerSearch.RunWorkerCompleted
         EndDiscovery()
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(Me, e.Error.Message, "Search", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
     End Sub
 
 End Class
