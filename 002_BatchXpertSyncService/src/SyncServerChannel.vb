@@ -76,7 +76,11 @@ Public Class SyncServerChannel
     Public Function Connect() As ISyncServer
         Try
             If State <> ServiceModel.CommunicationState.Closed Then
-                Return _SyncServer
+                Dim _Proxy = TryCast(_SyncServer, ServiceModel.ICommunicationObject)
+                If State <> ServiceModel.CommunicationState.Faulted AndAlso (_Proxy Is Nothing OrElse _Proxy.State < ServiceModel.CommunicationState.Closing) Then
+                    Return _SyncServer
+                End If
+                _Channel.Abort()
             End If
             Me._TimerServerCheck.Stop()
 
@@ -114,11 +118,15 @@ Public Class SyncServerChannel
             Return _SyncServer
 
         Catch ex As Exception
+            If _Channel IsNot Nothing Then
+                _Channel.Abort()
+            End If
             Throw
         End Try
     End Function
 
     Public Sub Disconnect()
+        Me._TimerServerCheck.Stop()
         _Channel.Close()
 
     End Sub
