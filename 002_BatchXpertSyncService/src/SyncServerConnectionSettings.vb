@@ -71,15 +71,16 @@ Public Class SyncServerDiscoverer
     End Sub
 
     Public Sub FindByHost(HostName As String)
-        Dim discoveryClient As New DiscoveryClient(New UdpDiscoveryEndpoint)
+        Using discoveryClient As New DiscoveryClient(New UdpDiscoveryEndpoint)
 
-        Dim findCriteria As FindCriteria =
-             New FindCriteria(GetType(ISyncServer))
-        findCriteria.Duration = _TimeOut
-        findCriteria.ScopeMatchBy = FindCriteria.ScopeMatchByPrefix
-        findCriteria.Scopes.Add(New Uri("net.tcp://" & HostName))
-        GetURIs(discoveryClient.Find(findCriteria))
-        discoveryClient.Close()
+            Dim findCriteria As FindCriteria =
+                 New FindCriteria(GetType(ISyncServer))
+            findCriteria.Duration = _TimeOut
+            findCriteria.ScopeMatchBy = FindCriteria.ScopeMatchByPrefix
+            findCriteria.Scopes.Add(New Uri("net.tcp://" & HostName))
+            GetURIs(discoveryClient.Find(findCriteria))
+            discoveryClient.Close()
+        End Using
     End Sub
 
     Private Sub GetURIs(FindResponse As FindResponse)
