@@ -23,6 +23,7 @@ Public Class SyncService
 	End Property
 	Private _FileTransferHost As New FileTransferServiceHost
 	Private _StartingUp As Boolean = False
+	Private ReadOnly _StartLock As New Object
 	<Category("Status")> _
 	Public ReadOnly Property StartingUp() As Boolean
 		Get
@@ -231,8 +232,10 @@ Public Class SyncService
 		Try
 			' Guards against overlapping starts from the watchdog, Restart and the time-change
 			' handler.
-			If _StartingUp Or Running Then Return
-			_StartingUp = True
+			SyncLock _StartLock
+				If _StartingUp Or Running Then Return
+				_StartingUp = True
+			End SyncLock
 			_Log.Info("Starting up Sync Service...")
 
 			_NodeInfo = New SyncNodeInfo
@@ -380,7 +383,7 @@ Public Class SyncService
 				For Each Child In SyncDirectory.GetFiles("*.*", SearchOption.AllDirectories)
 					If Child.Exists Then Child.Delete()
 				Next
-				For Each Child In SyncDirectory.GetDirectories("*", SearchOption.AllDirectories)
+				For Each Child In SyncDirectory.GetDirectories("*", SearchOption.TopDirectoryOnly)
 					If Child.Exists Then Child.Delete(True)
 				Next
 			End If
