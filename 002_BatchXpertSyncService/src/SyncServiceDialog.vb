@@ -182,8 +182,9 @@ Public Class SyncServiceDialog
 
     Private Sub ButtonDetail_Click(sender As Object, e As EventArgs) Handles ToolStripButtonDetails.Click
         ' The details dialog is modal and shows the live service object.
-        Dim PropertyGridDialog As New SeldaRio.Forms.PropertyGridDialog(SyncService)
-        PropertyGridDialog.ShowDialog()
+        Using PropertyGridDialog As New SeldaRio.Forms.PropertyGridDialog(SyncService)
+            PropertyGridDialog.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ToolStripButtonLogMessages_Click(sender As Object, e As EventArgs) Handles ToolStripButtonLogMessages.Click
@@ -252,8 +253,9 @@ Public Class SyncServiceDialog
     End Sub
 
     Private Sub ToolStripButtonAbout_Click(sender As Object, e As EventArgs) Handles ToolStripButtonAbout.Click
-        Dim AboutDialog As New SeldaRio.Forms.AboutDialog
-        AboutDialog.ShowDialog()
+        Using AboutDialog As New SeldaRio.Forms.AboutDialog
+            AboutDialog.ShowDialog()
+        End Using
     End Sub
 
 End Class
