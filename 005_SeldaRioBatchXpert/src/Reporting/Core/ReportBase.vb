@@ -349,17 +349,21 @@ Public MustInherit Class ReportBase
     End Sub
 
     Protected Overrides Sub OnDoWork(ByVal e As System.ComponentModel.DoWorkEventArgs)
-        Render()
+        _WaitHandle.Reset()
+        Try
+            Render()
+        Finally
+            _WaitHandle.Set()
+        End Try
     End Sub
     Private _WaitHandle As New EventWaitHandle(True, EventResetMode.ManualReset)
 
     ''' <summary>
-    ''' The handle starts signalled. It is reset before cancellation is requested, so
-    ''' EndCancelRendering blocks until it is set again. CancelAsync only raises
+    ''' The handle starts signalled and is reset while a render runs in the worker, so
+    ''' EndCancelRendering blocks until that render ends. CancelAsync only raises
     ''' CancellationPending; DoRendering has to check for it.
     ''' </summary>
     Public Sub BeginCancelRendering()
-        _WaitHandle.Reset()
         CancelAsync()
     End Sub
     Public Sub EndCancelRendering()
