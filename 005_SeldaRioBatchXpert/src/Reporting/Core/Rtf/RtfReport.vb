@@ -25,6 +25,7 @@ Public MustInherit Class RtfReport
     Protected Overrides Sub OnBeginRendering()
         MyBase.OnBeginRendering()
         Exceptions.Clear()
+        If _RtfTemplateParser IsNot Nothing Then _RtfTemplateParser.Dispose()
         _RtfTemplateParser = New System.Windows.Forms.RichTextBox
         _RtfReportWriter = New RtfDocument
         MakeTemplatesCompatibleWithEachOther()
@@ -122,7 +123,7 @@ Public MustInherit Class RtfReport
                         ift.EndMatch.Index -= ift.StartMatch.Length
                         Rtf = Rtf.Remove(ift.EndMatch.Index, ift.EndMatch.Length)
                     Else
-                        If ContainsAt(Rtf, ift.StartMatch.EndIdx, "\par") Then
+                        If ContainsAt(Rtf, ift.EndMatch.EndIdx + 1, "\par") Then
                             ift.EndMatch.Length += 4
                         End If
                         Rtf = Rtf.Remove(ift.Index, ift.length) ' removes from if to End if 
@@ -139,23 +140,24 @@ Public MustInherit Class RtfReport
                     If fore.Exceptions.Count > 0 Then Throw fore.Exceptions(0)
                     Parser.Select(fore.StartMatch.Index + fore.StartMatch.Length + 1, fore.EndMatch.Index - fore.StartMatch.Index - fore.StartMatch.Length - 1)
                     Dim SelectedRtf As String = Parser.SelectedRtf
-                    Dim tmp As New System.Windows.Forms.RichTextBox
-                    tmp.SelectedText = ""
-                    Dim frtf As New RtfDocument
-                    For Each i As Object In fore.ForEachValue
-                        ' Each item is exposed under the name in ResolvedText and removed again
-                        ' after its pass, so nested tokens only see the current item.
-                        Dim dbo As IDictionary(Of String, Object) = New ExpandoObject
-                        dbo.Add(fore.ResolvedText, i)
-                        AddExposedObjecs(New Object() {dbo})
-                        frtf.AppendCompatibleRtf(ProcessRtf(SelectedRtf, tmp))
-                        RemoveExposedObjecs(New Object() {dbo})
-                    Next
-                    ' The fonts and colours of the expanded body are mapped onto the outer
-                    ' document before the body replaces the whole block.
-                    frtf.MakeCompatibleWith(Rtf)
-                    Rtf = Rtf.Remove(t.Index, t.length)
-                    Rtf = Rtf.Insert(t.Index, frtf.Rtf)
+                    Using tmp As New System.Windows.Forms.RichTextBox
+                        tmp.SelectedText = ""
+                        Dim frtf As New RtfDocument
+                        For Each i As Object In fore.ForEachValue
+                            ' Each item is exposed under the name in ResolvedText and removed again
+                            ' after its pass, so nested tokens only see the current item.
+                            Dim dbo As IDictionary(Of String, Object) = New ExpandoObject
+                            dbo.Add(fore.ResolvedText, i)
+                            AddExposedObjecs(New Object() {dbo})
+                            frtf.AppendCompatibleRtf(ProcessRtf(SelectedRtf, tmp))
+                            RemoveExposedObjecs(New Object() {dbo})
+                        Next
+                        ' The fonts and colours of the expanded body are mapped onto the outer
+                        ' document before the body replaces the whole block.
+                        frtf.MakeCompatibleWith(Rtf)
+                        Rtf = Rtf.Remove(t.Index, t.length)
+                        Rtf = Rtf.Insert(t.Index, frtf.Rtf)
+                    End Using
                 Else
                     Rtf = Rtf.Remove(t.Index, t.length)
                     Rtf = Rtf.Insert(t.Index, ResolveToken(t))
