@@ -136,7 +136,7 @@ Public Class RtfSqlTemplate
         Try
             Dim BData As Byte() = System.Text.Encoding.ASCII.GetBytes(Rtf.Rtf)
             Dim SqlCommand As String
-            ' This uses the cached existence check, and Save does not update that cache.
+            ' This uses the cached existence check, which Save updates after it writes.
             If CanLoad Then
                 ' The update leaves CREATION_DATE untouched and only moves MODIFY_DATE.
                 SqlCommand = "Update BDE_REPORT_TEMPLATES Set TEMPLATE_DATA = @Data, DISPLAY_NAME = @DislplayName, MODIFY_DATE = @Date where REPORT = @ReportName AND TEMPLATE_ID = @TemplateName"
@@ -155,6 +155,7 @@ Public Class RtfSqlTemplate
             Cmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = Now
             Con.Open()
             Cmd.ExecuteNonQuery()
+            _TemplateExists = True
         Catch ex As Exception
             Throw
         Finally
@@ -171,6 +172,8 @@ Public Class RtfSqlTemplate
             Cmd.Parameters.Add("@TemplateName", SqlDbType.NVarChar).Value = TemplateName
             Con.Open()
             Cmd.ExecuteNonQuery()
+            _TemplateExists = False
+            _MetaDataLoaded = True
         Catch ex As Exception
             Throw
         Finally
@@ -185,7 +188,8 @@ Public Class RtfSqlTemplate
 
     Private Sub AsyncEdit()
         ' ".rtf" is appended so the shell opens the file with the application associated with RTF.
-        Dim TempFile As New FileInfo(Path.GetTempFileName & ".rtf")
+        Dim BaseTempFile As String = Path.GetTempFileName
+        Dim TempFile As New FileInfo(BaseTempFile & ".rtf")
         Try
             ' Reloads from the database first, so the editor starts from the stored copy rather
             ' than any in-memory changes.
@@ -198,9 +202,10 @@ Public Class RtfSqlTemplate
             Rtf = New Forms.Rtf.RtfDocument(FileIO.FileSystem.ReadAllText(TempFile.FullName, System.Text.Encoding.ASCII))
             Save()
         Catch ex As Exception
-            Throw
+            System.Diagnostics.Trace.TraceError(ex.ToString())
         Finally
             If TempFile.Exists Then TempFile.Delete()
+            If File.Exists(BaseTempFile) Then File.Delete(BaseTempFile)
         End Try
     End Sub
 #End Region
