@@ -108,8 +108,9 @@ Public Class RtfResourceTemplate
 
     Public Overrides Sub Load()
         Dim asm As Assembly = Assembly.GetExecutingAssembly
-        Dim sr As New StreamReader(asm.GetManifestResourceStream(_ResourceName))
-        Rtf = New RtfDocument(sr.ReadToEnd)
+        Using sr As New StreamReader(asm.GetManifestResourceStream(_ResourceName))
+            Rtf = New RtfDocument(sr.ReadToEnd)
+        End Using
     End Sub
 
     Private Shared Function GetReportSubDir(ByVal ReportType As Type) As String
