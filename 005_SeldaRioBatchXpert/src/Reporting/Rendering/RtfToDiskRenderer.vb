@@ -26,9 +26,9 @@ Namespace SeldaRio.BatchXpert.Reporting.Rendering
             ' Rtf is only read after rendering, which may prompt the user.
             If Not _report.IsRendered Then _report.RenderWithDialog()
             ' A name without extension becomes PDF, e.g. "Batch42" becomes "Batch42.pdf". The
-            ' ".rtf" test is case-sensitive, so ".RTF" also goes to PDF.
+            ' ".rtf" test ignores case, so ".RTF" is also written as RTF.
             filename = EnsureFileExtension(filename, ".pdf")
-            If filename.Extension = ".rtf" Then
+            If String.Equals(filename.Extension, ".rtf", StringComparison.OrdinalIgnoreCase) Then
                 SaveToDiskRtf(filename)
             Else
                 SaveToDiskPdf(filename)
