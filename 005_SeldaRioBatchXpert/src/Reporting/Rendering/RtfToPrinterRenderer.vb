@@ -24,8 +24,11 @@ Namespace SeldaRio.BatchXpert.Reporting.Rendering
                 Else
                     If PrintDia.ShowDialog(Application.OpenForms(0)) = DialogResult.OK Then PrintDia.Document.Print()
                 End If
+                PrintDia.Document.Dispose()
+                PrintDia.Dispose()
             Else
                 ' Prints straight away with the document's default printer settings.
+                If Not _report.IsRendered Then _report.RenderWithDialog()
                 GetPrintDocument.Print()
             End If
         End Sub
@@ -39,6 +42,8 @@ Namespace SeldaRio.BatchXpert.Reporting.Rendering
             Else
                 prvDia.ShowDialog(Application.OpenForms(0))
             End If
+            prvDia.Document.Dispose()
+            prvDia.Dispose()
         End Sub
 
         ''' <summary>
