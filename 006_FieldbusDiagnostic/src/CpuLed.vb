@@ -74,6 +74,7 @@ Public Class CpuLed
 
     Private Sub TimerBlink_Elapsed(sender As Object, e As ElapsedEventArgs) Handles TimerBlink.Elapsed
 
+        If Me.IsDisposed Then Return
         SwitchColor()
         Me.TimerBlink.Start()
 
@@ -94,6 +95,11 @@ Public Class CpuLed
         End If
 
 
+    End Sub
+
+    Private Sub CpuLed_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+        Me.TimerBlink.Stop()
+        Me.TimerBlink.Dispose()
     End Sub
 
 
