@@ -20,6 +20,9 @@ Public Class DPModulesView
     ''' All tiles are rebuilt in enumeration order, and a Nothing list leaves the panel empty.
     ''' </summary>
     Private Sub RefreshView()
+        Do While FlowModules.Controls.Count > 0
+            FlowModules.Controls(0).Dispose()
+        Loop
         FlowModules.Controls.Clear()
         If Modules IsNot Nothing Then
             For Each sm In Modules
