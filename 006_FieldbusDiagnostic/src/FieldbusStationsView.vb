@@ -58,7 +58,7 @@ Public Class FieldbusStationsView
     Private Function isProfibus() As Boolean
         ' The network type is read from the first station only, and an empty list counts as not
         ' Profibus.
-        If Stations.Count = 0 Then
+        If Stations Is Nothing OrElse Stations.Count = 0 Then
             Return False
         End If
         Return Stations.ElementAtOrDefault(0).FieldbusNetwork.FieldbusType = FieldbusNetwork.FieldbusTypeEnum.ProfiBus
