@@ -23,8 +23,8 @@ Public Class MainForm
 
     Private Sub RefreshStationStatus()
         FieldbusStationGraphView1.PLC = CurrentPlc
-        FieldbusStationGraphView1.Stations = CurrentInterface.FieldbusStations
-        FiledBusStationsListView1.Stations = CurrentInterface.FieldbusStations
+        FieldbusStationGraphView1.Stations = CurrentInterface?.FieldbusStations
+        FiledBusStationsListView1.Stations = CurrentInterface?.FieldbusStations
     End Sub
 
 
