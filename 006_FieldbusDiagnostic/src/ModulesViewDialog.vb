@@ -23,6 +23,9 @@ Public Class ModulesViewDialog
 
         Me.LabelStationTitle.Text = String.Format("{0} on {1}", Me.Station.ToString, Me.Station.FieldbusNetwork.ToString)
 
+        Me.ListViewCM.Items.Clear()
+        Me.ListViewCM.Groups.Clear()
+
         Me.RefreshControModulesListView()
 
     End Sub
@@ -34,7 +37,7 @@ Public Class ModulesViewDialog
         Dim AvailableWidth As Integer = Me.DpModulesView1.Width
         ' Example: width 720 gives 10 per line. 25 modules give floor(2.5)+1 = 3 lines and an 840
         ' px splitter. An exact multiple still adds a line: 20 modules also give 3.
-        Dim buttonsForEachLine As Integer = CInt(Math.Ceiling(AvailableWidth / singleLineHeight))
+        Dim buttonsForEachLine As Integer = CInt(Math.Max(1, Math.Floor(AvailableWidth / singleLineHeight)))
         Dim linesRequiredBy5056s As Double = Math.Floor(Me.Station.Modules.Count / buttonsForEachLine) + 1
         Dim controlHeightNeeded As Double = linesRequiredBy5056s * buttonSize
         Me.SplitContainer2.SplitterDistance = CInt(controlHeightNeeded)
