@@ -30,6 +30,7 @@ Public Class ControlModuleView
             Me.comment_textBox.DataBindings.Add("Text", DataRow, "COMMENT")
             If DataRow.Table.Columns.Contains("CODE") Then
                 Me.Symbol_textBox.DataBindings.Add("Text", DataRow, "CODE")
+                Me.Symbol_textBox.Enabled = True
             Else
                 ' Without a CODE column the symbol is derived from the table name and NO, so NO
                 ' must not be null. The box is disabled because no column would store edits.
