@@ -56,6 +56,7 @@ Public Class DataBaseDetailViewDialog
 
     Private Sub CurrentUserChanged(sender As Object, e As EventArgs)
         RefreshUser()
+        RefreshSaveButton()
     End Sub
 
     Private Sub RefreshUser()
