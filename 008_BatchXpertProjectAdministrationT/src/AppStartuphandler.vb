@@ -128,7 +128,7 @@ Public Class AppStartupHandler
 
             ' With no backup or restore flag, the normal UI starts.
             If Not BackupCmd.wasPresent And Not RestoreCmd.wasPresent Then Return False
-            If BackupCmd.wasPresent And RestoreTypeDirCmd.wasPresent Then Throw New InvalidOperationException("can not backup and restore at the same time")
+            If BackupCmd.wasPresent And RestoreCmd.wasPresent Then Throw New InvalidOperationException("can not backup and restore at the same time")
 
             Dim backup As ProjectBackupFile = Nothing
 
