@@ -12,8 +12,8 @@ Public Class BackupConfigView
     Private _ProjectBackup As ProjectBackupFile
 
     ''' <summary>
-    ''' Assigning a new backup first clears the list and grid for the old one, then refreshes only
-    ''' if the new value is not Nothing.
+    ''' Assigning a new backup first clears the list and grid for the old one, then refreshes the
+    ''' view; with Nothing the toolbar is disabled.
     ''' </summary>
     Public Property ProjectBackup As ProjectBackupFile
         Set(value As ProjectBackupFile)
@@ -36,9 +36,7 @@ Public Class BackupConfigView
     End Sub
 
     Private Sub AttachProjectBackup(ProjectBackup As ProjectBackupFile)
-        If ProjectBackup IsNot Nothing Then
-            RefreshView()
-        End If
+        RefreshView()
     End Sub
 
     ''' <summary>
