@@ -38,16 +38,20 @@ Public Class BackupSelectFile
             Globals.BackupProject.MakeBackup()
         Catch ex As Exception
             Log.Error(ex)
-            Dim errorBox As New SeldaRio.Forms.ExceptionDialog(ex)
-            errorBox.ShowDialog()
+            Throw
         End Try
     End Sub
 
     ''' <summary>
-    ''' Runs after success or failure alike, because DoWork catches every exception.
+    ''' Runs after success or failure alike; a failure arrives in e.Error.
     ''' </summary>
     Private Sub BackupWorker_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupWorker.RunWorkerCompleted
         Me.FindForm.Show()
+        If e.Error IsNot Nothing Then
+            Dim errorBox As New SeldaRio.Forms.ExceptionDialog(e.Error)
+            errorBox.ShowDialog(Me.FindForm)
+            Return
+        End If
         Me.WizzardPageManager.GoToInitialPage()
     End Sub
 
