@@ -55,8 +55,9 @@ Public Class CreateBackupTool
     End Sub
 
     Private Sub ErrorHandling(ByVal ex As Exception)
-        Dim errorDialog As New ExceptionDialog(ex)
-        errorDialog.ShowDialog()
+        Using errorDialog As New ExceptionDialog(ex)
+            errorDialog.ShowDialog()
+        End Using
     End Sub
 
     Private Sub RefreshView()
@@ -80,24 +81,26 @@ Public Class CreateBackupTool
             ' MakeBackup runs on the worker, so the chosen target name must be stored in the
             ' configuration before the worker starts.
             ProjectBackup.Filename = SaveFileDialogBackupFile.FileName
-            Dim backupStatusDialog As New ProjectBackupStatusDialog()
-            ' Started before the modal dialog, because ShowDialog blocks this thread until the
-            ' dialog closes.
-            BackupWorker.RunWorkerAsync()
-            backupStatusDialog.showdialog(ProjectBackup)
+            Using backupStatusDialog As New ProjectBackupStatusDialog()
+                ' Started before the modal dialog, because ShowDialog blocks this thread until the
+                ' dialog closes.
+                BackupWorker.RunWorkerAsync()
+                backupStatusDialog.showdialog(ProjectBackup)
+            End Using
         Catch ex As Exception
             ErrorHandling(ex)
         End Try
     End Sub
 
     Private Sub BackgroundWorkerBackup_DoWork(sender As System.Object, e As System.ComponentModel.DoWorkEventArgs) Handles BackupWorker.DoWork
-        ' Runs on the worker thread. Exceptions are caught here, so they never reach the worker's
-        ' completion result.
-        Try
-            ProjectBackup.MakeBackup()
-        Catch ex As Exception
-            ErrorHandling(ex)
-        End Try
+        ' Runs on the worker thread. Exceptions reach the worker's completion result.
+        ProjectBackup.MakeBackup()
+    End Sub
+
+    Private Sub BackgroundWorkerBackup_RunWorkerCompleted(sender As System.Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            ErrorHandling(e.Error)
+        End If
     End Sub
 
     Private Sub RibbonButtonNewEmptyConfig_Click(sender As System.Object, e As System.EventArgs) Handles RibbonButtonNewEmptyConfig.Click
@@ -158,8 +161,9 @@ Public Class CreateBackupTool
 
     Private Sub RibbonButtonProperties_Click(sender As Object, e As EventArgs) Handles RibbonButtonProperties.Click
         Try
-            Dim propDialog As BackupFilePropertiesDialog = New BackupFilePropertiesDialog(ProjectBackup)
-            propDialog.ShowDialog()
+            Using propDialog As BackupFilePropertiesDialog = New BackupFilePropertiesDialog(ProjectBackup)
+                propDialog.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrorHandling(ex)
         End Try
