@@ -109,11 +109,19 @@ Public Class RestoreBackupTool
             _BackupElementsSave = ProjectBackup.BackupElements
             ProjectBackup.BackupElements = _SelectedBackupElements
             ProjectBackup.RestoreToDirectory(FolderBrowserDialog.SelectedPath)
+        Finally
             ProjectBackup.BackupElements = _BackupElementsSave
-        Catch ex As Exception
-            ErrorHandling(ex)
         End Try
 
+    End Sub
+
+    ''' <summary>
+    ''' Shows any error from a restore worker on the UI thread.
+    ''' </summary>
+    Private Sub RestoreWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As RunWorkerCompletedEventArgs) Handles RestoreToDirWorker.RunWorkerCompleted, RestoreToOriginalWorker.RunWorkerCompleted
+        If e.Error IsNot Nothing Then
+            ErrorHandling(e.Error)
+        End If
     End Sub
 
     ''' <summary>
@@ -128,9 +136,8 @@ Public Class RestoreBackupTool
             _BackupElementsSave = ProjectBackup.BackupElements
             ProjectBackup.BackupElements = _SelectedBackupElements
             ProjectBackup.RestoreToOriginalLocation(SeldaRio.BatchXpert.Backup.Core.BackupBase.RestoreAction.Restore)
+        Finally
             ProjectBackup.BackupElements = _BackupElementsSave
-        Catch ex As Exception
-            ErrorHandling(ex)
         End Try
     End Sub
 
