@@ -40,14 +40,19 @@ Public Class RestoreConfirmation
         Catch ex As Exception
             Log.Error(ex)
 
-            Dim exceptionDialog = New ExceptionDialog(ex)
-            exceptionDialog.ShowDialog()
+            ' Passed on to RunWorkerCompleted so the dialog is shown on the UI thread.
+            Throw
         End Try
     End Sub
 
     Private Sub BackupWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupWorker.RunWorkerCompleted
 
         FindForm.Show()
+
+        If e.Error IsNot Nothing Then
+            Dim exceptionDialog = New ExceptionDialog(e.Error)
+            exceptionDialog.ShowDialog()
+        End If
 
         ' Reloaded from its file because the selection page replaced BackupElements, so a later
         ' pass starts again from the full backup.
