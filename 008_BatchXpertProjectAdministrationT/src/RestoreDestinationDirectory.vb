@@ -46,13 +46,18 @@ Public Class RestoreDestinationDirectory
         Catch ex As Exception
             Log.Error(ex)
 
-            Dim exceptionDialog = New ExceptionDialog(ex)
-            exceptionDialog.ShowDialog()
+            ' The error is handed to the completion handler so the dialog opens on the UI thread.
+            e.Result = ex
         End Try
     End Sub
 
     Private Sub BackupWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupWorker.RunWorkerCompleted
         FindForm.Show()
+        Dim ex = TryCast(e.Result, Exception)
+        If ex IsNot Nothing Then
+            Dim exceptionDialog = New ExceptionDialog(ex)
+            exceptionDialog.ShowDialog()
+        End If
         WizzardPageManager.GoToInitialPage()
     End Sub
 End Class
