@@ -21,8 +21,8 @@ Public Class WizzardPageManager
                 _CurrentPage.WizzardPageHidden()
             End If
             _CurrentPage = value
-            _CurrentPage.SetWizzardPageManager(Me)
             If (_CurrentPage IsNot Nothing) Then
+                _CurrentPage.SetWizzardPageManager(Me)
                 _CurrentPage.WizzardPageShown()
             End If ' CurrentPageChanged fired from within view container witch listens to this event
             ' Raised only after the new page is shown; the view container uses this event to swap
