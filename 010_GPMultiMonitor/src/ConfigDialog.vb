@@ -67,8 +67,9 @@ Public Class ConfigDialog
             Settings.ReadXml(SettingsFile.FullName)
 
         Catch ex As Exception
-            ' An unreadable file is only logged; the dialog continues with whatever was read.
-            Log.Debug("Failed to load settings file: {0}", ex)
+            ' An unreadable file is logged and passed on, so the dialog closes.
+            Log.Error("Failed to load settings file: {0}", ex)
+            Throw
 
         End Try
 
@@ -124,14 +125,13 @@ Public Class ConfigDialog
             If Not ComboBoxPrimScreen.Items.Contains(Settings.MultiMonitor.First.PrimMonitor) Then
                 ComboBoxPrimScreen.Items.Add(Settings.MultiMonitor.First.PrimMonitor)
             End If
-            ' FindString matches the start of an item without regard to case, so a name that
-            ' begins another name may select the earlier item.
-            ComboBoxPrimScreen.SelectedIndex = ComboBoxPrimScreen.FindString(Settings.MultiMonitor.First.PrimMonitor)
+            ' FindStringExact matches the whole item without regard to case.
+            ComboBoxPrimScreen.SelectedIndex = ComboBoxPrimScreen.FindStringExact(Settings.MultiMonitor.First.PrimMonitor)
 
             If Not ComboBoxSecScreen.Items.Contains(Settings.MultiMonitor.First.SecMonitor) Then
                 ComboBoxSecScreen.Items.Add(Settings.MultiMonitor.First.SecMonitor)
             End If
-            ComboBoxSecScreen.SelectedIndex = ComboBoxSecScreen.FindString(Settings.MultiMonitor.First.SecMonitor)
+            ComboBoxSecScreen.SelectedIndex = ComboBoxSecScreen.FindStringExact(Settings.MultiMonitor.First.SecMonitor)
         End If
 
     End Sub
@@ -298,7 +298,8 @@ Public Class ConfigDialog
     End Function
 
     ''' <summary>
-    ''' Finds the first "gpvisur" process whose window title contains the name as a substring. It
+    ''' Finds the first "gpvisur" process whose window title contains the name as a substring and
+    ''' does not belong to the other configured HMI whose longer name contains this one. It
     ''' returns False when the window is missing or the screen index is out of range, which makes
     ''' the callers retry.
     ''' </summary>
@@ -306,7 +307,7 @@ Public Class ConfigDialog
         Dim GPHMI() As Process = Process.GetProcessesByName("gpvisur")
 
         For Each p As Process In GPHMI
-            If p.MainWindowTitle.Contains(HmiWindowName) Then
+            If p.MainWindowTitle.Contains(HmiWindowName) AndAlso Not IsWindowOfOtherHMI(p.MainWindowTitle, HmiWindowName) Then
                 Log.Debug("{0} is started up, setting window position to monitor {1}", HmiWindowName, ScreenNumber)
 
                 ' ScreenNumber is an index into Screen.AllScreens: 0 for the primary HMI, 1 for
@@ -322,6 +323,15 @@ Public Class ConfigDialog
                 ' wide screen to the right of another gives X = 1920, Width = 1920.
                 MoveWindow(p.MainWindowHandle, TargetScreen.WorkingArea.X, TargetScreen.WorkingArea.Y, TargetScreen.WorkingArea.Width,
                                                 TargetScreen.WorkingArea.Height, True)
+                Return True
+            End If
+        Next
+        Return False
+    End Function
+
+    Private Function IsWindowOfOtherHMI(ByVal Title As String, ByVal HmiWindowName As String) As Boolean
+        For Each OtherName As String In {Settings.MultiMonitor.First.PrimMonitor, Settings.MultiMonitor.First.SecMonitor}
+            If OtherName <> HmiWindowName AndAlso OtherName.Contains(HmiWindowName) AndAlso Title.Contains(OtherName) Then
                 Return True
             End If
         Next
