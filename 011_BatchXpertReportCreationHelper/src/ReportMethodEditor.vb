@@ -33,11 +33,17 @@ Public Class ReportMethodEditor
     Private Sub RefreshData()
         ' Old editors are removed first, because the command is built from every control in this
         ' panel.
+        Dim oldEditors(Me.PanelParameters.Controls.Count - 1) As Control
+        Me.PanelParameters.Controls.CopyTo(oldEditors, 0)
         Me.PanelParameters.Controls.Clear()
+        For Each oldEditor As Control In oldEditors
+            oldEditor.Dispose()
+        Next
 
         If _Method Is Nothing Then
             Me.TextBoxComment.Text = ""
             RefreshCompiledCommand()
+            RefreshButtonsMenu()
             Return
         End If
 
@@ -120,7 +126,7 @@ Public Class ReportMethodEditor
                 _MethodSelection.Phase = F.SelectedPhase.BC_PHASESRow.NO
             End If
 
-            If F.SelectedParameter IsNot Nothing Then
+            If F.SelectedPhase IsNot Nothing Then
                 _MethodSelection.Step = F.SelectedPhase.NO
             End If
 
