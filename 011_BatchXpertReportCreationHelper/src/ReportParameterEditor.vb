@@ -138,6 +138,7 @@ Public Class ReportParameterEditor
         ' The control stays disabled until both the argument and the selection are set.
         If _Parameter Is Nothing Or _MethodSelection Is Nothing Then Me.Enabled = False : Exit Sub
         Me.Enabled = True
+        ErrorProvider.SetError(ComboBoxParameterValue, "")
 
         LabelParameterValue.Text = _Parameter.Name
 
@@ -372,12 +373,15 @@ Public Class ReportParameterEditor
 
     Private Sub TextBoxParameterValue_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TextBoxParameterValue.TextChanged
 
-        ' Non-numeric text is ignored. Decimal text is rounded by CInt, so "3.7" is stored as 4.
+        ' Non-numeric or out-of-range text is ignored. Decimal text is rounded by CInt, so "3.7" is stored as 4.
         If IsNumeric(TextBoxParameterValue.Text) Then
 
             If _MethodSelection IsNot Nothing Then
 
-                Value = CInt(TextBoxParameterValue.Text)
+                Try
+                    Value = CInt(TextBoxParameterValue.Text)
+                Catch ex As OverflowException
+                End Try
 
             End If
 
