@@ -168,9 +168,9 @@ Public Class ReportingFunctionDescriptionProvider
             Case BxReportFunctionFilter.Recipe_RecipeStep
                 Return GetRecipe_RecipeStep_Functions()
 
-            ' Recipe setpoint rows get the same list as batch report setpoint rows.
+            ' Recipe setpoint rows get the recipe parameter list.
             Case BxReportFunctionFilter.Recipe_Setpoint
-                Return GetBatchReport_Setpoint_Functions()
+                Return GetRecipe_RecipeParameter_Functions()
         End Select
         ' Any filter value without a case, such as ManualReport, ends here and gives an empty list
         ' instead of an exception.
@@ -238,6 +238,7 @@ Public Class ReportingFunctionDescriptionProvider
     Public Shared Function GetRecipe_RecipeClassHeader_Functions() As IEnumerable(Of ReportingFunctionDescriptionBase)
         Dim ret As List(Of ReportingFunctionDescriptionBase) = New List(Of ReportingFunctionDescriptionBase)
         ret.AddRange(GetReportingFunctions(GetType(SeldaRio.BatchXpert.DataBase.BatchConfiguration.BatchArea)))
+        ret.AddRange(GetReportingFunctions(GetType(SeldaRio.BatchXpert.DataBase.BatchConfiguration.Recipe)))
         ret.AddRange(GetReportingFunctions(GetType(SeldaRio.BatchXpert.DataBase.BatchConfiguration.RecipeClass)))
         Return ret
     End Function
