@@ -102,7 +102,7 @@ Public Class ReportingScriptTextBox
         e.ClearStyle(StringStyle)
         e.ClearStyle(LiteralNumberStyle)
 
-        e.SetStyle(KeywordStyle, "if|foreach|not", RegexOptions.Multiline)
+        e.SetStyle(KeywordStyle, "\b(if|foreach|not)\b", RegexOptions.Multiline)
         e.SetStyle(OperatorSyle, "\+|\-|\*|\\", RegexOptions.Multiline)
         e.SetStyle(StringStyle, """[^\""]*""", RegexOptions.Multiline)
 
@@ -152,6 +152,8 @@ Public Class ReportingScriptTextBox
 
 
     Private Sub InitAutoComplete()
+
+        If AutoComplete IsNot Nothing Then AutoComplete.Dispose()
 
         AutoComplete = New AutocompleteMenu(FastColoredTextBox) With {
             .MinFragmentLength = 1,
