@@ -13,13 +13,15 @@ Public Class XmlDocuProvider
     Private Shared Property DocuXml As Object
     Public Shared Function GetMethodSummary(mi As MethodInfo) As String
         If mi Is Nothing Then Return ""
-        ' Matching by prefix also catches overloads and parameter lists, so "M:Ns.Report.Sum"
+        ' Matching the name with or without a parameter list also catches overloads, so "M:Ns.Report.Sum"
         ' returns the first Sum member found.
         Dim uid = "M:" & mi.DeclaringType.FullName & "." & mi.Name
 
-        Dim xn As XmlNode = DocuXml.SelectSingleNode("//member[starts-with(@name, '" & uid & "')]")
+        Dim xn As XmlNode = DocuXml.SelectSingleNode("//member[@name='" & uid & "' or starts-with(@name, '" & uid & "(') or starts-with(@name, '" & uid & "``')]")
         If xn Is Nothing Then Return ""
-        Return xn.InnerText.Trim
+        Dim sn As XmlNode = xn.SelectSingleNode("summary")
+        If sn Is Nothing Then Return ""
+        Return sn.InnerText.Trim
     End Function
 
     Private Shared Function SetupXmlDocument() As XmlDocument
