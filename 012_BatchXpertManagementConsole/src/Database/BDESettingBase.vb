@@ -21,8 +21,8 @@ Public MustInherit Class BdeSettingBase
             DoLoad()
             Me.CheckState()
         Catch exception As Exception
-            Me.State = EnumTaskState.Failed
             Me.SettingsValue = exception.Message
+            Me.State = EnumTaskState.Failed
         End Try
 
     End Sub
