@@ -18,8 +18,8 @@ Public MustInherit Class BatchConfigSettingBase
             ' OK or Mismatch.
             Me.CheckState()
         Catch exception As Exception
-            Me.State = EnumTaskState.Failed
             Me.SettingsValue = exception.Message
+            Me.State = EnumTaskState.Failed
             Throw
         End Try
 
@@ -32,8 +32,8 @@ Public MustInherit Class BatchConfigSettingBase
             Me.CheckState()
             DoLoad()
         Catch exception As Exception
-            Me.State = EnumTaskState.Failed
             Me.SettingsValue = exception.Message
+            Me.State = EnumTaskState.Failed
             Throw     'Relay exception
         End Try
 
