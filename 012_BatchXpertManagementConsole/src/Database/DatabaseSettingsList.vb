@@ -22,8 +22,8 @@ Public MustInherit Class MaterialConfigSettingBase
             ' replaces that with OK or Mismatch.
             CheckState()
         Catch ex As Exception
-            State = EnumTaskState.Failed
             SettingsValue = ex.Message
+            State = EnumTaskState.Failed
         End Try
     End Sub
 
@@ -33,8 +33,8 @@ Public MustInherit Class MaterialConfigSettingBase
             CheckState()
             DoLoad()
         Catch ex As Exception
-            State = EnumTaskState.Failed
             SettingsValue = ex.Message
+            State = EnumTaskState.Failed
         End Try
     End Sub
 
@@ -43,8 +43,8 @@ Public MustInherit Class MaterialConfigSettingBase
             DoRestoreDefault()
             CheckState()
         Catch ex As Exception
-            State = EnumTaskState.Failed
             SettingsValue = ex.Message
+            State = EnumTaskState.Failed
         End Try
     End Sub
 
@@ -83,8 +83,8 @@ Public MustInherit Class UserConfigSettingBase
             DoLoad()
             CheckState()
         Catch ex As Exception
-            State = EnumTaskState.Failed
             SettingsValue = ex.Message
+            State = EnumTaskState.Failed
         End Try
     End Sub
 
@@ -94,8 +94,8 @@ Public MustInherit Class UserConfigSettingBase
             CheckState()
             DoLoad()
         Catch ex As Exception
-            State = EnumTaskState.Failed
             SettingsValue = ex.Message
+            State = EnumTaskState.Failed
         End Try
     End Sub
 
@@ -104,8 +104,8 @@ Public MustInherit Class UserConfigSettingBase
             DoRestoreDefault()
             CheckState()
         Catch ex As Exception
-            State = EnumTaskState.Failed
             SettingsValue = ex.Message
+            State = EnumTaskState.Failed
         End Try
     End Sub
 
