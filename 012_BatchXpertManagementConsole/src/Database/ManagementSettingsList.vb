@@ -50,6 +50,10 @@ Public Class ManagementSettingsList
 
         End Sub
 
+        Public Sub Detach()
+            RemoveHandler _Setting.PropertyChanged, AddressOf OnPropertyChanged
+        End Sub
+
         ''' <summary>
         ''' These names must match the strings ManagementSettingBase passes to OnPropertyChanged.
         ''' Any other name is ignored.
@@ -196,6 +200,9 @@ Public Class ManagementSettingsList
 
             ' A Reset event carries no old items, so all rows and mappings are dropped at once.
             Case NotifyCollectionChangedAction.Reset
+                For Each listItem As ListViewItem In _ItemToSettingRelation.Values
+                    DirectCast(listItem, SettingListItem).Detach()
+                Next
                 Me.ListView.Items.Clear()
                 _ItemToSettingRelation.Clear()
 
@@ -217,6 +224,9 @@ Public Class ManagementSettingsList
     Private Sub ReBuildList()
         Me.ListView.Items.Clear()
         Me.ListView.Groups.Clear()
+        For Each listItem As ListViewItem In _ItemToSettingRelation.Values
+            DirectCast(listItem, SettingListItem).Detach()
+        Next
         _ItemToSettingRelation.Clear()
         _ApplicationGroups.Clear()
         For Each item As ManagementSettingBase In Settings
@@ -248,6 +258,7 @@ Public Class ManagementSettingsList
 
     Private Sub RemoveItem(ByVal setting As ManagementSettingBase)
         Dim item As ListViewItem = _ItemToSettingRelation(setting)
+        DirectCast(item, SettingListItem).Detach()
         Me.ListView.Items.Remove(item)
         _ItemToSettingRelation.Remove(setting)
     End Sub
