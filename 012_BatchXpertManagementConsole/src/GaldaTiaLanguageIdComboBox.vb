@@ -53,9 +53,9 @@ Public Class GaldaTiaLanguageIdComboBox
     End Property
 
     ''' <summary>
-    ''' Visible makes the designer write the items into the form's generated code.
+    ''' Hidden keeps the designer from writing the items into the form's generated code.
     ''' </summary>
-    <DesignerSerializationVisibility(DesignerSerializationVisibility.Visible)> _
+    <DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)> _
     Public Shadows ReadOnly Property Items As System.Windows.Forms.ComboBox.ObjectCollection
         Get
             Return MyBase.Items
