@@ -47,8 +47,10 @@ Public Class Main
         Dim ToolNode As TreeNode
         Dim SubToolNode As TreeNode
 
-        ' This also runs on every culture change. Nodes are cleared but _Tools is not, so applets
-        ' from earlier builds stay in it and are still asked BeforeClose on closing.
+        ' This also runs on every culture change. The current tool, the nodes and _Tools are
+        ' cleared, so only applets from this build are shown and asked BeforeClose on closing.
+        Me.CurrentTool = Nothing
+        _Tools.Clear()
         TreeViewManagementTools.Nodes.Clear()
 
         'Home
