@@ -29,7 +29,18 @@ Public Class BatchReportView
         ' remain.
         UnitsTreeView.Clear()
         UnitEventView.Clear()
+        If PanelDetail.Controls.Count = 1 AndAlso TypeOf (PanelDetail.Controls(0)) Is SeldaRio.BatchXpert.Forms.Controls.UnitEventView Then
+            DirectCast(PanelDetail.Controls(0), SeldaRio.BatchXpert.Forms.Controls.UnitEventView).Clear()
+        End If
         BatchTreeView.LoadData()
+    End Sub
+
+    Private Sub ClearDetailPanel()
+        For i As Integer = PanelDetail.Controls.Count - 1 To 0 Step -1
+            Dim tmpItem As Control = PanelDetail.Controls(i)
+            PanelDetail.Controls.RemoveAt(i)
+            If tmpItem IsNot UnitEventView Then tmpItem.Dispose()
+        Next
     End Sub
 
     Private Sub SetupSettingsBindings()
@@ -61,7 +72,7 @@ Public Class BatchReportView
             ' The existing detail control is reused only if it is the panel's sole control and has
             ' the right type. Otherwise the panel is emptied and a new docked control is added.
             If PanelDetail.Controls.Count <> 1 OrElse Not (TypeOf (PanelDetail.Controls(0)) Is SeldaRio.BatchXpert.Forms.Controls.UnitEventView) Then
-                PanelDetail.Controls.Clear()
+                ClearDetailPanel()
 
                 tmpCtrl = New SeldaRio.BatchXpert.Forms.Controls.UnitEventView
                 PanelDetail.Controls.Add(tmpCtrl)
@@ -84,7 +95,7 @@ Public Class BatchReportView
             If UnitsTreeView.SelectedEvent IsNot Nothing Then Exit Sub
             Dim tmpCtrl As SeldaRio.BatchXpert.Forms.Controls.UnitView
             If PanelDetail.Controls.Count <> 1 OrElse Not (TypeOf (PanelDetail.Controls(0)) Is SeldaRio.BatchXpert.Forms.Controls.UnitView) Then
-                PanelDetail.Controls.Clear()
+                ClearDetailPanel()
 
                 tmpCtrl = New SeldaRio.BatchXpert.Forms.Controls.UnitView
                 PanelDetail.Controls.Add(tmpCtrl)
