@@ -181,7 +181,8 @@ Public Class BatchSummaryView
     End Sub
 
     'When the rendering of the report is done we will show the result within the print preview 
-    Private Sub RenderWorkerWorkCompleted() Handles _RenderWorker.WorkCompleted
+    Private Sub RenderWorkerWorkCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles _RenderWorker.WorkCompleted
+        If e.Error IsNot Nothing Then ErrorHandler(e.Error)
         Dim renderer = New RtfToPrinterRenderer(_Report)
         PrintPreviewControl.Document = renderer.GetPrintDocument
     End Sub
