@@ -153,15 +153,25 @@ Public Class ExportManOps
         ' Exited is raised on a worker thread only because EnableRaisingEvents is set below;
         ' EndExport marshals itself.
         AddHandler proc.Exited, Sub(sender, e)
+                                    proc.WaitForExit()
                                     EndExport()
+                                    proc.Dispose()
                                 End Sub
 
         proc.EnableRaisingEvents = True
 
-        proc.Start()
+        Try
+            proc.Start()
 
-        ' Asynchronous reading of standard error can only begin after Start.
-        proc.BeginErrorReadLine()
+            ' Asynchronous reading of standard error can only begin after Start.
+            proc.BeginErrorReadLine()
+            proc.BeginOutputReadLine()
+        Catch ex As Exception
+            WriteError(ex.Message)
+            WriteError(vbNewLine)
+            proc.Dispose()
+            EndExport()
+        End Try
 
     End Sub
 
@@ -236,7 +246,9 @@ Public Class ExportManOps
 
         ' The current selection can only be exported as RTF; the command-line tool gets no way to
         ' receive it.
-        RadioButtonSelected.DataBindings.Add(New Binding("Enabled", RadioButtonRtf, "Checked"))
+        Dim selectedBinding As New Binding("Enabled", RadioButtonRtf, "Checked")
+        AddHandler selectedBinding.Format, Sub(sender, e) e.Value = CBool(e.Value) AndAlso hasSelectedManOps
+        RadioButtonSelected.DataBindings.Add(selectedBinding)
 
     End Sub
 
