@@ -170,19 +170,23 @@ Public Class Main
             For Each t As RibbonTab In RibbonMain.Tabs
                 Dim Found As Boolean = False
                 For Each ShowOption In ShowOptions
-                    If t.Value.ToLower = ShowOption Then
+                    If t.Value.ToLower = ShowOption OrElse ShowOption = "all" Then
                         Found = True
                         Exit For
                     End If
                 Next
                 t.Visible = Found
             Next
+            Dim KeepCurrent As Boolean = False
             For Each ShowOption In ShowOptions
-                If CurrentReportView IsNot Nothing AndAlso CurrentReportView.ReportTab.Value.ToLower = ShowOption Then
+                If CurrentReportView IsNot Nothing AndAlso (CurrentReportView.ReportTab.Value.ToLower = ShowOption OrElse ShowOption = "all") Then
+                    KeepCurrent = True
                     Exit For
                 End If
             Next
-            CurrentReportView = Nothing
+            If Not KeepCurrent Then
+                CurrentReportView = Nothing
+            End If
         End If
 
         ' An unrecognised name leaves ActiveTab unchanged, but that tab is still made visible; the
@@ -295,7 +299,9 @@ Public Class Main
             Dim bcsd As New SeldaRio.BatchXpert.Forms.BxCultureSelectionDialog
             bcsd.ShowDialog()
             ' The current view reloads after the dialog closes, whatever was chosen.
-            CurrentReportView.RefreshData()
+            If CurrentReportView IsNot Nothing Then
+                CurrentReportView.RefreshData()
+            End If
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
