@@ -53,6 +53,8 @@ Public Class ManualOperationsView
             ' gives 07:50.
             newFilter.fromDate = value.StartTime.Subtract(TimeSpan.FromMinutes(10))
             Filter = newFilter
+            FilterActiveView()
+            RefreshTimeView()
             RefreshData()
         End Set
     End Property
@@ -337,6 +339,7 @@ Public Class ManualOperationsView
                 RefreshTimeView()
                 RefreshData()
             End If
+            ZeitDlg.Dispose()
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -381,6 +384,7 @@ Public Class ManualOperationsView
                 Me.ManOpGroupTreeView.Filter = SelectCriteriaDialog.ManOpFilter
                 RefreshData()
             End If
+            SelectCriteriaDialog.Dispose()
             ' The button state is refreshed even when the dialog is cancelled.
             FilterActiveView()
         Catch ex As Exception
@@ -410,11 +414,13 @@ Public Class ManualOperationsView
         If (Me.Filter.PridActive) Then
             Dim newDlg = New ExportManOps(Me.Filter.Prid)
             newDlg.ShowDialog()
+            newDlg.Dispose()
         Else
             Dim newDlg = New ExportManOps(GetManOpListToPrint())
             newDlg.FromDate = Me.Filter.fromDate
             newDlg.ToDate = Me.Filter.toDate
             newDlg.ShowDialog()
+            newDlg.Dispose()
         End If
     End Sub
 
