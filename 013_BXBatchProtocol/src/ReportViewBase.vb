@@ -106,13 +106,15 @@ Public Class ReportViewBase
     Protected Sub ErrorHandler(ByVal ex As Exception)
         ' The error is logged before the modal dialog, which blocks until the user closes it.
         Log.Error(ex)
-        Dim _msg As New ExceptionDialog(ex)
-        _msg.ShowDialog()
+        Using _msg As New ExceptionDialog(ex)
+            _msg.ShowDialog()
+        End Using
     End Sub
 
     Protected Sub ErrorHandler(ByVal ex As Exception, ByVal Message As String)
         Log.Error(ex)
-        Dim _msg As New ExceptionDialog(ex, Message)
-        _msg.ShowDialog()
+        Using _msg As New ExceptionDialog(ex, Message)
+            _msg.ShowDialog()
+        End Using
     End Sub
 End Class
