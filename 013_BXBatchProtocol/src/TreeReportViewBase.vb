@@ -149,6 +149,7 @@ Partial Public Class TreeReportViewBase
                 If fromDate > value.Time Or toDate < value.Time Then
                     If fromDate > value.Time Then fromDate = value.Time.Subtract(New TimeSpan(0, 6, 0, 0, 0))
                     If toDate < value.Time Then toDate = value.Time.Add(New TimeSpan(0, 6, 0, 0, 0))
+                    RefreshTimeView()
                     RefreshData()
                 ElseIf Not Loaded Then
                     RefreshData()
@@ -303,18 +304,19 @@ Partial Public Class TreeReportViewBase
 
     Private Sub RibbonButtonTime_Click(ByVal sender As Object, ByVal e As EventArgs) Handles RibbonButtonTime.Click
         Try
-            Dim dlg As New SeldaRio.Forms.TimeSpanSelectionDialog
-            dlg.fromDate = fromDate
-            dlg.toDate = toDate
-            ' Cancel leaves the range and the tree unchanged.
-            If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
-                fromDate = dlg.fromDate
-                toDate = dlg.toDate
-                ' The tooltip is updated before the reload, so it shows the new range even if
-                ' loading fails.
-                RefreshTimeView()
-                RefreshData()
-            End If
+            Using dlg As New SeldaRio.Forms.TimeSpanSelectionDialog
+                dlg.fromDate = fromDate
+                dlg.toDate = toDate
+                ' Cancel leaves the range and the tree unchanged.
+                If dlg.ShowDialog = Windows.Forms.DialogResult.OK Then
+                    fromDate = dlg.fromDate
+                    toDate = dlg.toDate
+                    ' The tooltip is updated before the reload, so it shows the new range even if
+                    ' loading fails.
+                    RefreshTimeView()
+                    RefreshData()
+                End If
+            End Using
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
