@@ -70,19 +70,24 @@ Public Class BDETrendGroupFile : Implements INotifyPropertyChanged
     End Function
 
     Public Sub Save()
+        Dim oldFile As String = Me.FileName
         Try
-            Dim oldFile As String = Me.FileName
             Me.FileName = BaseDirectory & Name & FileExtenstion
             Dim di As New DirectoryInfo(BaseDirectory)
             If di.Exists = False Then di.Create()
+            ' A name changed only in letter case may be the very file the write replaces, so that
+            ' old file goes first.
+            If Not String.IsNullOrEmpty(oldFile) AndAlso Path.GetFullPath(oldFile) <> Path.GetFullPath(FileName) AndAlso
+                String.Equals(Path.GetFullPath(oldFile), Path.GetFullPath(FileName), StringComparison.OrdinalIgnoreCase) Then File.Delete(oldFile)
             Dim serializer As New XMLDocumentSerializer
             serializer.SerializeToXMLDocument(Me, XMLRoot).Save(Me.FileName)
-            If Not String.IsNullOrEmpty(oldFile) AndAlso oldFile <> FileName Then
+            If Not String.IsNullOrEmpty(oldFile) AndAlso Not String.Equals(Path.GetFullPath(oldFile), Path.GetFullPath(FileName), StringComparison.OrdinalIgnoreCase) Then
                 Dim [of] As New FileInfo(oldFile)
                 If [of].Exists Then [of].Delete()
             End If
         Catch ex As Exception
             log.Error($"file {Me.FileName} could not be saved to disk", ex)
+            Me.FileName = oldFile
             Throw
         End Try
     End Sub
