@@ -47,6 +47,7 @@ Public Class BDETrendParameterItem : Inherits BDETrendItemBase
         Dim da As New SqlDataAdapter(sqlcmd)
         Dim dtplant As New DataTable
         da.Fill(dtplant)
+        If dtplant.Rows.Count = 0 Then Return New List(Of BDETrendValue)
 
         Dim strBDEValues As New XElement("String")
         strBDEValues.Add(<![CDATA[SELECT        BDE_VAL_PARAM.PARAM_VAL, BDE_VAL_PARAM.PARAM_NO, BDE_VAL.PHASE_NO, BDE_VAL.TIME_ID, BDE_UNIT.CLASS_NO, BDE_CHARGE.AREA_NO, 
