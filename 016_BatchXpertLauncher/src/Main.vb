@@ -150,7 +150,7 @@ Partial Public Class Main
             If Cmd.Instance.cmdArgNoUI.wasPresent Then
                 ' This runs after the startup or shutdown has begun. Any Show triggered by an
                 ' event is still skipped, because ShutdownStarted checks the same argument.
-                Me.Hide()
+                Me.BeginInvoke(New MethodInvoker(AddressOf Hide))
             End If
         Catch ex As Exception
             ' StartupFailed shows a modal dialog, so the form closes only after the user dismisses
