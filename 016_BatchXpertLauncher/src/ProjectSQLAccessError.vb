@@ -26,7 +26,7 @@ Public Class ProjectSQLAccessError
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If Not Exception Is Nothing Then
             Dim dialog As New ExceptionDialog(Exception)
-            Me.ShowDialog()
+            dialog.ShowDialog(Me)
         End If
 
     End Sub
