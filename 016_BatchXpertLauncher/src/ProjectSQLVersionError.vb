@@ -34,8 +34,7 @@ Public Class ProjectSQLVersionError
     Private Sub Button2_Click(sender As Object, e As EventArgs) Handles Button2.Click
         If Not Exception Is Nothing Then
             Dim dialog As New ExceptionDialog(Exception)
-            Me.Close()
-            Me.ShowDialog()
+            dialog.ShowDialog()
         End If
 
 
