@@ -174,20 +174,21 @@ Public Class ProjectStartupManager
     ''' </summary>
     Private Function LoadProjectInfo() As Project
         Try
-            Dim BatchConfigConnection = New SqlConnection(GeneralBatchXpertSettings.Instance.BatchConfigConnection)
+            Using BatchConfigConnection = New SqlConnection(GeneralBatchXpertSettings.Instance.BatchConfigConnection)
 
-            Dim PICommand As New SqlCommand("Select * from [PROJECT_INFORMATION]", BatchConfigConnection)
-            Dim Adapter As New SqlDataAdapter(PICommand)
-            Dim dT As New DataTable()
-            BatchConfigConnection.Open()
-            Adapter.Fill(dT)
-            BatchConfigConnection.Close()
+                Dim PICommand As New SqlCommand("Select * from [PROJECT_INFORMATION]", BatchConfigConnection)
+                Dim Adapter As New SqlDataAdapter(PICommand)
+                Dim dT As New DataTable()
+                BatchConfigConnection.Open()
+                Adapter.Fill(dT)
+                BatchConfigConnection.Close()
 
-            Return New Project() With {
-                .ProjectName = CStr(dT.Select("KEY = 'CLIENT_NAME'")(0)("Value")),
-                .ProjectID = CStr(dT.Select("KEY = 'PROJECT_NAME'")(0)("Value")),
-                .ProjectStarted = Now
-            }
+                Return New Project() With {
+                    .ProjectName = CStr(dT.Select("KEY = 'CLIENT_NAME'")(0)("Value")),
+                    .ProjectID = CStr(dT.Select("KEY = 'PROJECT_NAME'")(0)("Value")),
+                    .ProjectStarted = Now
+                }
+            End Using
         Catch ex As Exception
             Return New Project()
         End Try
@@ -197,18 +198,25 @@ Public Class ProjectStartupManager
         Try
             ' Only the first matching process is waited on or killed.
             Dim running = Process.GetProcessesByName("BatchXpert SyncService")
-            If (running.Length > 0) Then
-                ' Waits up to 2 minutes (120000 ms) for the -shutdown request to take effect, then
-                ' kills the process.
-                Process.Start(Path.Combine(BxInstallation.GetBatchXpertPath(), "BatchXpert SyncService.exe"), "-shutdown")
+            Try
+                If (running.Length > 0) Then
+                    ' Waits up to 2 minutes (120000 ms) for the -shutdown request to take effect, then
+                    ' kills the process.
+                    Using shutdownProcess = Process.Start(Path.Combine(BxInstallation.GetBatchXpertPath(), "BatchXpert SyncService.exe"), "-shutdown")
+                    End Using
 
-                If running(0).WaitForExit(CInt(TimeSpan.FromMinutes(2).TotalMilliseconds)) Then
-                    'graceful shutdown
-                Else
-                    'Synchronization didn't react, force it into shutdown
-                    running(0).Kill()
+                    If running(0).WaitForExit(CInt(TimeSpan.FromMinutes(2).TotalMilliseconds)) Then
+                        'graceful shutdown
+                    Else
+                        'Synchronization didn't react, force it into shutdown
+                        running(0).Kill()
+                    End If
                 End If
-            End If
+            Finally
+                For Each runningProcess In running
+                    runningProcess.Dispose()
+                Next
+            End Try
         Catch ex As Exception
             _Log.Warning("Failed to shut down synchronization: {0}", ex)
         End Try
