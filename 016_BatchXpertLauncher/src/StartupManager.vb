@@ -624,7 +624,7 @@ Public Class StartupManager
 
         onStartupStepEvent(My.Resources.CheckDatabaseIntegrity)
 
-        Dim DatabaseIntact As Boolean = False
+        Dim DatabaseIntact As Boolean = True
 
         Try
 
@@ -677,7 +677,7 @@ Public Class StartupManager
             Log.Info("check for Database Errors")
 
             'Run the sql repair console and return the information
-            Dim SqlRepair As New System.IO.FileInfo(BxInstallation.GetBatchXpertPath + "Tools\Commandline Tools\SqlRepair.exe")
+            Dim SqlRepair As New System.IO.FileInfo(BxInstallation.GetBatchXpertCommandLineToolsPath + "SqlRepair.exe")
 
             Dim BatchConfigConnection As New SqlConnectionStringBuilder(Settings.BatchConfigConnection)
 
