@@ -57,6 +57,7 @@ Public Class AlarmGroupRuntime
 
 
     Public Sub StartRuntime()
+        Dim connected As Boolean = False
         Try
             ' Stops a second start from adding every group again.
             If Running Then
@@ -65,6 +66,7 @@ Public Class AlarmGroupRuntime
             Log.Info("Start Runtime")
             _GPIntf = GpHelper.GetAppIntf()
             ConnectGp()
+            connected = True
 
             ' Runs after connecting, so each group is built with the connected interface.
             SetupValueItems()
@@ -76,6 +78,17 @@ Public Class AlarmGroupRuntime
             Log.Info("Runtime started")
         Catch ex As Exception
             Log.Error("Error during Startup of Runtime", ex)
+            Try
+                For Each ag In _AlarmGroups
+                    ag.Dispose()
+                Next
+                _AlarmGroups.Clear()
+                If connected Then
+                    _GPIntf.DisconnectFromGp()
+                End If
+            Catch cleanupEx As Exception
+                Log.Error("Error during cleanup after failed Startup of Runtime", cleanupEx)
+            End Try
         End Try
 
 
