@@ -127,17 +127,22 @@ Public Class AlarmGroupStatus
 
         ' One ControlModuleStatus per item row of this group. They are owned here and disposed
         ' with this object.
-        For Each ctrlConfig As GroupAlarms.AlarmGroupItemsRow In ConfigItem.GetAlarmGroupItemsRows
-            Dim ctrl As New ControlModuleStatus(ctrlConfig, GPInterface)
-            AddHandler ctrl.PropertyChanged, AddressOf OnControlModule_PropertyChanged
-            _CMStatuses.Add(ctrl)
-        Next
-        ' Every flag starts False, so presetting raises events only for flags that some module
-        ' already holds.
-        Preset_All()
-        ' If the variable is not ready yet, the first valid state change publishes the value,
-        ' because StatusInitialized is still False.
-        InitGPVariables()
+        Try
+            For Each ctrlConfig As GroupAlarms.AlarmGroupItemsRow In ConfigItem.GetAlarmGroupItemsRows
+                Dim ctrl As New ControlModuleStatus(ctrlConfig, GPInterface)
+                AddHandler ctrl.PropertyChanged, AddressOf OnControlModule_PropertyChanged
+                _CMStatuses.Add(ctrl)
+            Next
+            ' Every flag starts False, so presetting raises events only for flags that some module
+            ' already holds.
+            Preset_All()
+            ' If the variable is not ready yet, the first valid state change publishes the value,
+            ' because StatusInitialized is still False.
+            InitGPVariables()
+        Catch
+            Dispose(True)
+            Throw
+        End Try
     End Sub
 
     Private Sub OnControlModule_PropertyChanged(sender As Object, e As PropertyChangedEventArgs)
@@ -239,7 +244,7 @@ Public Class AlarmGroupStatus
 
     Public Sub OnValueItemStateChange(sender As Object, e As EventArgs)
         Dim item As ValueItem = sender
-        If (item.State And ItemState.DataValid) > 0 Then Log.Error(String.Format("Error on data item {0}:{1}", item.Group.GroupName, item.ItemName))
+        If (item.State And ItemState.DataValid) = 0 Then Log.Error(String.Format("Error on data item {0}:{1}", item.Group.GroupName, item.ItemName))
         ' Until the first successful write, every state change retries publishing. After that,
         ' only flag changes write.
         If Not StatusInitialized Then SetGPStatus()
