@@ -35,6 +35,10 @@ Public Class AlarmGroupsRuntimeDialog
             AddHandler AG.PropertyChanged, AddressOf OnControlModule_PropertyChanged
         End Sub
 
+        Public Sub Detach()
+            RemoveHandler AGStatus.PropertyChanged, AddressOf OnControlModule_PropertyChanged
+        End Sub
+
         Private Sub Refresh()
             SubItems(1).Text = AGStatus.Gal
             SubItems(2).Text = AGStatus.Gals
@@ -60,6 +64,7 @@ Public Class AlarmGroupsRuntimeDialog
     Private Sub RefreshData()
         ' Clearing first keeps repeated refreshes from duplicating rows; with no runtime the list
         ' stays empty.
+        DetachItems()
         ListView.Items.Clear()
         If Runtime IsNot Nothing Then
             For Each ag In Runtime.AlarmGroups
@@ -70,5 +75,23 @@ Public Class AlarmGroupsRuntimeDialog
 
     Private Sub AlarmGroupsRuntimeDialog_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         RefreshData()
+    End Sub
+
+    Private Sub DetachItems()
+        For Each item As ListViewItem In ListView.Items
+            Dim agItem = TryCast(item, AlarmGroupStatusListViewItem)
+            If agItem IsNot Nothing Then agItem.Detach()
+        Next
+    End Sub
+
+    Private Sub AlarmGroupsRuntimeDialog_FormClosed(sender As Object, e As FormClosedEventArgs) Handles MyBase.FormClosed
+        DetachItems()
+        ListView.Items.Clear()
+    End Sub
+
+    Private Sub AlarmGroupsRuntimeDialog_VisibleChanged(sender As Object, e As EventArgs) Handles MyBase.VisibleChanged
+        If Visible AndAlso ListView.Items.Count = 0 Then
+            RefreshData()
+        End If
     End Sub
 End Class
