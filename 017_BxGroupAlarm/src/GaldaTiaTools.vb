@@ -14,11 +14,15 @@ Public Class GaldaTiaTools
         ' OpenSubKey returns Nothing when the Module key is missing, so that key must already
         ' exist. CreateSubKey reuses an existing key, so registering again just overwrites the
         ' values.
-        subkey = basekey.OpenSubKey("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module", True).CreateSubKey(ModuleName)
+        Dim modulekey As RegistryKey = basekey.OpenSubKey("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module", True)
+        subkey = modulekey.CreateSubKey(ModuleName)
         subkey.SetValue("Ablauf", ModuleExeName, RegistryValueKind.String)
         subkey.SetValue("Editor", ModuleExeName, RegistryValueKind.String)
         subkey.SetValue("Menu", "BatchXpert", RegistryValueKind.String)
         subkey.SetValue("Flags", &H426, RegistryValueKind.DWord)
+        subkey.Close()
+        modulekey.Close()
+        basekey.Close()
 
 
     End Sub
@@ -34,8 +38,10 @@ Public Class GaldaTiaTools
     Public Shared Function IsModuleRegistered() As Boolean
         Dim basekey As RegistryKey
         basekey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Default)
-        Dim key As RegistryKey = basekey.OpenSubKey("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module\Group Alarm", True)
+        Dim key As RegistryKey = basekey.OpenSubKey("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module\Group Alarm", False)
+        basekey.Close()
         If key Is Nothing Then Return False
+        key.Close()
         Return True
     End Function
 
