@@ -52,7 +52,9 @@ Public Class UserSyncHandler
             Dim Roles = LoadRoles(UserXML)
             Dim Users = LoadUsers(UserXML)
             ApplyRolesToUsers(Users, Roles)
-            ExportUsersToDatabase(Users, BatchModuleID, New SqlConnection(GeneralBatchXpertSettings.Instance.BatchConfigConnection))
+            Using SyncConnection As New SqlConnection(GeneralBatchXpertSettings.Instance.BatchConfigConnection)
+                ExportUsersToDatabase(Users, BatchModuleID, SyncConnection)
+            End Using
 
             ' Raised only after a committed sync.
             RaiseEvent UsersUpdated(Me, EventArgs.Empty)
