@@ -4,9 +4,10 @@ Public Class SqlRepair
     Private Shared Log As New Logging.Logger("SqlRepair")
 
     Public Shared Function TryRepairAllDatabases(connectionString As String, Optional AllowDataloss As Boolean = False)
-        Dim conn As New SqlConnection(PrepareConnString(connectionString))
-        conn.Open()
-        Return TryRepairAllDatabases(conn, AllowDataloss)
+        Using conn As New SqlConnection(PrepareConnString(connectionString))
+            conn.Open()
+            Return TryRepairAllDatabases(conn, AllowDataloss)
+        End Using
     End Function
     Public Shared Function TryRepairAllDatabases(connection As SqlConnection, Optional AllowDataloss As Boolean = False)
         If connection.State <> System.Data.ConnectionState.Open Then
@@ -30,9 +31,10 @@ Public Class SqlRepair
     End Function
 
     Public Shared Function TryRepairDatabase(connectionString As String, DatabaseName As String, Optional AllowDataloss As Boolean = False)
-        Dim conn As New SqlConnection(PrepareConnString(connectionString))
-        conn.Open()
-        Return TryRepairDatabase(conn, DatabaseName, AllowDataloss)
+        Using conn As New SqlConnection(PrepareConnString(connectionString))
+            conn.Open()
+            Return TryRepairDatabase(conn, DatabaseName, AllowDataloss)
+        End Using
     End Function
 
     Public Shared Function TryRepairDatabase(connection As SqlConnection, DatabaseName As String, Optional AllowDataloss As Boolean = False)
@@ -125,6 +127,8 @@ Public Class SqlRepair
         Catch ex As Exception
             Log.Error(ex)
             Return False
+        Finally
+            RemoveHandler connection.InfoMessage, AddressOf InfoMessage
         End Try
 
     End Function
@@ -135,27 +139,21 @@ Public Class SqlRepair
             connection.Open()
         End If
 
-        Try
-            ' State values 4 and 5 are what this tool treats as suspect. GetSuspectDatabases uses
-            ' the same filter.
-            Dim Query As String = "Select Count(name) from sys.databases Where name = @Name AND (state = 4 or state = 5)"
-            Dim command As SqlCommand
-            command = New SqlCommand(Query, connection)
-            command.Parameters.Add("@Name", SqlDbType.NVarChar).Value = DatabaseName
+        ' State values 4 and 5 are what this tool treats as suspect. GetSuspectDatabases uses
+        ' the same filter. A query failure propagates, so TryRepairDatabase reports a failed repair.
+        Dim Query As String = "Select Count(name) from sys.databases Where name = @Name AND (state = 4 or state = 5)"
+        Dim command As SqlCommand
+        command = New SqlCommand(Query, connection)
+        command.Parameters.Add("@Name", SqlDbType.NVarChar).Value = DatabaseName
 
-            Return Not (command.ExecuteScalar() = 0)
-
-        Catch ex As Exception
-            ' Any query failure reads as not suspect, which TryRepairDatabase then reports as
-            ' success.
-            Return False
-        End Try
+        Return Not (command.ExecuteScalar() = 0)
     End Function
 
     Public Shared Function isDatabaseSuspect(connectionString As String, DatabaseName As String) As Boolean
-        Dim conn As New SqlConnection(PrepareConnString(connectionString))
-        conn.Open()
-        Return isDatabaseSuspect(conn, DatabaseName)
+        Using conn As New SqlConnection(PrepareConnString(connectionString))
+            conn.Open()
+            Return isDatabaseSuspect(conn, DatabaseName)
+        End Using
     End Function
 
     Private Shared Sub InfoMessage(sender As Object, e As SqlInfoMessageEventArgs)
@@ -166,9 +164,10 @@ Public Class SqlRepair
     End Sub
 
     Public Shared Function GetSuspectDatabases(connectionString As String) As IEnumerable(Of String)
-        Dim conn As New SqlConnection(PrepareConnString(connectionString))
-        conn.Open()
-        Return GetSuspectDatabases(conn)
+        Using conn As New SqlConnection(PrepareConnString(connectionString))
+            conn.Open()
+            Return GetSuspectDatabases(conn)
+        End Using
     End Function
 
     Public Shared Function GetSuspectDatabases(connection As SqlConnection) As IEnumerable(Of String)
