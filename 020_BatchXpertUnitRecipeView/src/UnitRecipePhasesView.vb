@@ -136,6 +136,11 @@ Public Class UnitRecipePhasesView
             Me.Refresh()
         End Sub
 
+        Friend Sub Detach()
+            RemoveHandler Me._parent.ActiveStepChanged, AddressOf OnActivePhaseChanged
+            RemoveHandler Me._parent.GAlChanged, AddressOf OnActivePhaseChanged
+        End Sub
+
 
 
     End Class
@@ -145,6 +150,10 @@ Public Class UnitRecipePhasesView
         If Me.BatchConfig IsNot Nothing Then
             Dim rd = New RecipeReader(Me._BatchConfig)
 
+            For Each item As ListViewItem In ListView.Items
+                Dim oldRow = TryCast(item, UnitPhaseListViewItem)
+                If oldRow IsNot Nothing Then oldRow.Detach()
+            Next
             ListView.Items.Clear()
 
             Dim li As ListViewItem = Nothing
