@@ -101,6 +101,7 @@ Public Class UnitSequenceView
                 ' Any exception from this conversion falls back to LangID0 instead of failing the
                 ' whole Init.
                 BatchConfig.LanguageID = [Enum].Parse(GetType(EnumLanguageID), LangID)
+                If Not [Enum].IsDefined(GetType(EnumLanguageID), BatchConfig.LanguageID) Then Throw New ArgumentOutOfRangeException("LangID")
             Catch ex As Exception
                 Log.Debug("Invalid Language ID was entered, using default LangID0. Given ID was: " & LangID)
                 BatchConfig.LanguageID = EnumLanguageID.LangID0
