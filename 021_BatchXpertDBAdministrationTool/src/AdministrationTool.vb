@@ -333,7 +333,7 @@ Public Class AdministrationTool
     End Sub
 
     Private Sub ButtonShowVersion_Click(sender As Object, e As EventArgs) Handles ButtonShowVersion.Click
-        ButtonShowBDEVersion_Click(sender, e)
+        ButtonShowBatchConfigVersion_Click(sender, e)
     End Sub
 
     Private Sub ButtonRemoveBatches_Click(sender As System.Object, e As System.EventArgs) Handles ButtonRemoveBatches.Click
@@ -351,36 +351,41 @@ Public Class AdministrationTool
                     SQLConn.Open()
                 End If
 
-                LogMessage(String.Format("Deleting batches older than {0} days", Dlg.SelectedAge.TotalDays))
+                Try
+                    LogMessage(String.Format("Deleting batches older than {0} days", Dlg.SelectedAge.TotalDays))
 
-                Dim SQLText As String
-                ' DATEADD truncates a fractional day count, and the cutoff uses the server
-                ' clock from GETDATE(). For example, a SelectedAge of 30.75 days deletes rows
-                ' whose TIME_ID is more than 30 days before the server's current time.
-                SQLText = "Delete from BDE_CHARGE where TIME_ID < DATEADD(day, -@Days, GETDATE())"
-                Dim SQLCommandDeleteBatches As New SqlClient.SqlCommand(SQLText, SQLConn)
-                SQLCommandDeleteBatches.Parameters.AddWithValue("@Days", Dlg.SelectedAge.TotalDays)
-                ' The timeout is five times whatever the command starts with. With the
-                ' SqlClient default of 30 seconds, that gives 150 seconds for a large delete.
-                SQLCommandDeleteBatches.CommandTimeout = SQLCommandDeleteBatches.CommandTimeout * 5
-                Dim DeletedRows As Integer = SQLCommandDeleteBatches.ExecuteNonQuery()
+                    Dim SQLText As String
+                    ' DATEADD truncates a fractional day count, and the cutoff uses the server
+                    ' clock from GETDATE(). For example, a SelectedAge of 30.75 days deletes rows
+                    ' whose TIME_ID is more than 30 days before the server's current time.
+                    SQLText = "Delete from BDE_CHARGE where TIME_ID < DATEADD(day, -@Days, GETDATE())"
+                    Dim DeletedRows As Integer
+                    Using SQLCommandDeleteBatches As New SqlClient.SqlCommand(SQLText, SQLConn)
+                        SQLCommandDeleteBatches.Parameters.AddWithValue("@Days", Dlg.SelectedAge.TotalDays)
+                        ' The timeout is five times whatever the command starts with. With the
+                        ' SqlClient default of 30 seconds, that gives 150 seconds for a large delete.
+                        SQLCommandDeleteBatches.CommandTimeout = SQLCommandDeleteBatches.CommandTimeout * 5
+                        DeletedRows = SQLCommandDeleteBatches.ExecuteNonQuery()
+                    End Using
 
-                LogMessage(String.Format("{0} batches where deleted", DeletedRows))
+                    LogMessage(String.Format("{0} batches where deleted", DeletedRows))
 
-                ' Transfers are deleted after batches, using the same age. If the batch delete
-                ' throws, no transfers are removed.
-                LogMessage(String.Format("Deleting batch transfers older than {0} days", Dlg.SelectedAge.TotalDays))
+                    ' Transfers are deleted after batches, using the same age. If the batch delete
+                    ' throws, no transfers are removed.
+                    LogMessage(String.Format("Deleting batch transfers older than {0} days", Dlg.SelectedAge.TotalDays))
 
-                ' Transfer age is measured by TIME_ID_START, not TIME_ID.
-                SQLText = "Delete from BDE_BATCH_TRANSFER where TIME_ID_START < DATEADD(day, -@Days, GETDATE())"
-                Dim SQLCommandDeleteTransfers As New SqlClient.SqlCommand(SQLText, SQLConn)
-                SQLCommandDeleteTransfers.Parameters.AddWithValue("@Days", Dlg.SelectedAge.TotalDays)
-                SQLCommandDeleteTransfers.CommandTimeout = SQLCommandDeleteTransfers.CommandTimeout * 5
-                DeletedRows = SQLCommandDeleteTransfers.ExecuteNonQuery()
+                    ' Transfer age is measured by TIME_ID_START, not TIME_ID.
+                    SQLText = "Delete from BDE_BATCH_TRANSFER where TIME_ID_START < DATEADD(day, -@Days, GETDATE())"
+                    Using SQLCommandDeleteTransfers As New SqlClient.SqlCommand(SQLText, SQLConn)
+                        SQLCommandDeleteTransfers.Parameters.AddWithValue("@Days", Dlg.SelectedAge.TotalDays)
+                        SQLCommandDeleteTransfers.CommandTimeout = SQLCommandDeleteTransfers.CommandTimeout * 5
+                        DeletedRows = SQLCommandDeleteTransfers.ExecuteNonQuery()
+                    End Using
 
-                LogMessage(String.Format("{0} batch transfers where deleted", DeletedRows))
-
-                SQLConn.Close()
+                    LogMessage(String.Format("{0} batch transfers where deleted", DeletedRows))
+                Finally
+                    SQLConn.Close()
+                End Try
 
                 ' This reloads the batch and manual-operation counts after the delete.
                 RefreshData()
@@ -403,21 +408,23 @@ Public Class AdministrationTool
                     SQLConn.Open()
                 End If
 
-                LogMessage(String.Format("Deleting manual operations older than {0} days", Dlg.SelectedAge.TotalDays))
+                Try
+                    LogMessage(String.Format("Deleting manual operations older than {0} days", Dlg.SelectedAge.TotalDays))
 
-                Dim SQLText As String
-                ' Manual operations use the same cutoff rule as batches: whole days before the
-                ' server's current time.
-                SQLText = "Delete from BDE_MANUAL_OP where TIME_ID < DATEADD(day, -@Days, GETDATE())"
-                Dim SQLCommandDelete As New SqlClient.SqlCommand(SQLText, SQLConn)
-                SQLCommandDelete.Parameters.AddWithValue("@Days", Dlg.SelectedAge.TotalDays)
-                ' This uses the same fivefold timeout as the batch delete.
-                SQLCommandDelete.CommandTimeout = SQLCommandDelete.CommandTimeout * 5
-                Dim DeletedRows As Integer = SQLCommandDelete.ExecuteNonQuery()
+                    Dim SQLText As String
+                    ' Manual operations use the same cutoff rule as batches: whole days before the
+                    ' server's current time.
+                    SQLText = "Delete from BDE_MANUAL_OP where TIME_ID < DATEADD(day, -@Days, GETDATE())"
+                    Dim SQLCommandDelete As New SqlClient.SqlCommand(SQLText, SQLConn)
+                    SQLCommandDelete.Parameters.AddWithValue("@Days", Dlg.SelectedAge.TotalDays)
+                    ' This uses the same fivefold timeout as the batch delete.
+                    SQLCommandDelete.CommandTimeout = SQLCommandDelete.CommandTimeout * 5
+                    Dim DeletedRows As Integer = SQLCommandDelete.ExecuteNonQuery()
 
-                LogMessage(String.Format("{0} manual operations where deleted", DeletedRows))
-
-                SQLConn.Close()
+                    LogMessage(String.Format("{0} manual operations where deleted", DeletedRows))
+                Finally
+                    SQLConn.Close()
+                End Try
 
                 RefreshData()
 
