@@ -112,13 +112,14 @@ Public Class BackupRestoreTool
             ' worker thread blocks in WaitForExit until the tool exits.
             Dim ProjectAdministrationToolStartCommand = SeldaRio.BatchXpert.Environment.BxApplications.ProjectAdministrationTool.ExeFilename
             Dim ProjectAdministrationToolArguments = SeldaRio.BatchXpert.Environment.BxApplications.ProjectAdministrationTool.ConstructBackupArguments(SaveFileDialogBxBak.FileName, "db", False, False)
-            Dim ProjectAdministrationProcess = System.Diagnostics.Process.Start(ProjectAdministrationToolStartCommand, ProjectAdministrationToolArguments)
+            Using ProjectAdministrationProcess = System.Diagnostics.Process.Start(ProjectAdministrationToolStartCommand, ProjectAdministrationToolArguments)
 
-            ProjectAdministrationProcess.WaitForExit()
+                ProjectAdministrationProcess.WaitForExit()
 
-            ' Only the exit code is checked. Any nonzero value counts as failure, and the details
-            ' are in the tool's own log.
-            If ProjectAdministrationProcess.ExitCode <> 0 Then Throw New System.Exception("There was an Error during the backup Operation. Please see log file")
+                ' Only the exit code is checked. Any nonzero value counts as failure, and the details
+                ' are in the tool's own log.
+                If ProjectAdministrationProcess.ExitCode <> 0 Then Throw New System.Exception("There was an Error during the backup Operation. Please see log file")
+            End Using
 
             EndBackupWithSuccess(BackupSuccessfullMessage.ToString("All"))
         Catch ex As Exception
@@ -346,11 +347,12 @@ Public Class BackupRestoreTool
 
             Dim ProjectAdministrationToolStartCommand = SeldaRio.BatchXpert.Environment.BxApplications.ProjectAdministrationTool.ExeFilename
             Dim ProjectAdministrationToolArguments = SeldaRio.BatchXpert.Environment.BxApplications.ProjectAdministrationTool.ConstructRestorToMachineArguments(OpenFileDialogBxBak.FileName, "database.sql", False)
-            Dim ProjectAdministrationProcess = System.Diagnostics.Process.Start(ProjectAdministrationToolStartCommand, ProjectAdministrationToolArguments)
+            Using ProjectAdministrationProcess = System.Diagnostics.Process.Start(ProjectAdministrationToolStartCommand, ProjectAdministrationToolArguments)
 
-            ProjectAdministrationProcess.WaitForExit()
+                ProjectAdministrationProcess.WaitForExit()
 
-            If ProjectAdministrationProcess.ExitCode <> 0 Then Throw New System.Exception("There was an Error during the restore Operation. Please see log file")
+                If ProjectAdministrationProcess.ExitCode <> 0 Then Throw New System.Exception("There was an Error during the restore Operation. Please see log file")
+            End Using
 
             EndRestoreWithSuccess(RestoreSuccessfullMessage.ToString("All"))
         Catch ex As Exception
