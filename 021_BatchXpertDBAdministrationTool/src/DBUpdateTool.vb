@@ -508,9 +508,9 @@ Public Partial Class DBUpdateTool
             ' Class is the SQL Server severity. Class 0 is logged as plain information, and any
             ' higher class is logged as an error.
             If Err.Class = 0 Then
-                LogMessage(e.Message)
+                LogMessage(Err.Message)
             Else
-                LogMessage(MessageLogViewEvent.EnumEventType.Error, e.Message)
+                LogMessage(MessageLogViewEvent.EnumEventType.Error, Err.Message)
             End If
         Next
     End Sub
