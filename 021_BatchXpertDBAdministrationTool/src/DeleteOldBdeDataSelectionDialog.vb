@@ -35,8 +35,9 @@ Public Class DeleteOldBdeDataSelectionDialog
     ''' </summary>
     Private Sub DateTimePickerTime_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DateTimePickerTime.ValueChanged
         ' A date fewer than 30 or more than 100000 days back falls outside the range of
-        ' NumericUpDownAge, so setting Value throws.
-        NumericUpDownAge.Value = Now.Subtract(DateTimePickerTime.Value).TotalDays
+        ' NumericUpDownAge, so the days are limited to that range.
+        Dim days As Decimal = CDec(Now.Subtract(DateTimePickerTime.Value).TotalDays)
+        NumericUpDownAge.Value = Math.Min(NumericUpDownAge.Maximum, Math.Max(NumericUpDownAge.Minimum, days))
     End Sub
 
     Private Sub NumericUpDownAge_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles NumericUpDownAge.ValueChanged
