@@ -146,27 +146,32 @@ Public Class DBLogEvent
             ' If any ERR_ column is DBNull, CInt throws and the row is rebuilt without error
             ' details. That drops all four values, not only the null one.
             Try
-                Event_ = New DBLogEvent(CDate(Data("TIME")), CStr(Data("MESSAGE")), EventType, CStr(Data("ORIGEN")), CInt(Data("ERR_NUMBER")), CInt(Data("ERR_LINE")), CInt(Data("ERR_SEVERITY")), CInt(Data("ERR_STATE")))
+                Event_ = New DBLogEvent(CDate(Data("TIME")), TextOrEmpty(Data("MESSAGE")), EventType, TextOrEmpty(Data("ORIGEN")), CInt(Data("ERR_NUMBER")), CInt(Data("ERR_LINE")), CInt(Data("ERR_SEVERITY")), CInt(Data("ERR_STATE")))
             Catch ex As Exception
-                Event_ = New DBLogEvent(CDate(Data("TIME")), CStr(Data("MESSAGE")), EventType, CStr(Data("ORIGEN")))
+                Event_ = New DBLogEvent(CDate(Data("TIME")), TextOrEmpty(Data("MESSAGE")), EventType, TextOrEmpty(Data("ORIGEN")))
             End Try
         ElseIf Data("CATEGORY") = "DEBUG" Then
             EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Debug
-            Event_ = New DBLogEvent(CDate(Data("TIME")), CStr(Data("MESSAGE")), EventType, CStr(Data("ORIGEN")))
+            Event_ = New DBLogEvent(CDate(Data("TIME")), TextOrEmpty(Data("MESSAGE")), EventType, TextOrEmpty(Data("ORIGEN")))
         ElseIf Data("CATEGORY") = "WARNING" Then
             EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Warning
-            Event_ = New DBLogEvent(CDate(Data("TIME")), CStr(Data("MESSAGE")), EventType, CStr(Data("ORIGEN")))
+            Event_ = New DBLogEvent(CDate(Data("TIME")), TextOrEmpty(Data("MESSAGE")), EventType, TextOrEmpty(Data("ORIGEN")))
         Else
             EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Info
             Dim message As String = ""
             Dim origin As String = ""
-            ' Only this branch tolerates DBNull in MESSAGE and ORIGEN; in the other branches
-            ' CStr on DBNull throws.
+            ' DBNull in MESSAGE and ORIGEN becomes an empty string, as in the other
+            ' branches.
             If Not TypeOf Data("MESSAGE") Is DBNull Then message = CStr(Data("MESSAGE"))
             If Not TypeOf Data("ORIGEN") Is DBNull Then origin = CStr(Data("ORIGEN"))
             Event_ = New DBLogEvent(CDate(Data("TIME")), message, EventType, origin)
         End If
         Return Event_
+    End Function
+
+    Private Shared Function TextOrEmpty(ByVal Value As Object) As String
+        If TypeOf Value Is DBNull Then Return ""
+        Return CStr(Value)
     End Function
 
 End Class
