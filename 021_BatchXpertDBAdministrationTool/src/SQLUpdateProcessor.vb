@@ -49,7 +49,7 @@ Public Class SQLUpdateProcessor
     ''' Matched against lowercased text with a space appended. For example, "create database
     ''' mydb" yields "mydb".
     ''' </summary>
-    Private CreateDBRegEx As Regex = New Regex("(?<=create database )" & ".*" & "(?=\s)", RegexOptions.Compiled)
+    Private CreateDBRegEx As Regex = New Regex("(?<=create database )" & "\S+" & "(?=\s)", RegexOptions.Compiled)
 #End Region
 
     Public Sub ProcessUpdateFile(ByVal updateFile As BxSQLUpdate.SQLUpdateFile)
@@ -106,12 +106,13 @@ Public Class SQLUpdateProcessor
                         Log.Debug("Processing Script file: " & f.FileName)
 
                         Dim conn3 As SqlConnection = conn
+                        Dim cmd3 As SqlCommand = cmd
 
 
                         If f.ExcludeFromTransaction Then
                             Log.Debug(String.Format("Excluding script file '{0}' from Transaction", f.FileName))
                             conn3 = New SqlConnection(_SQLConnection.ConnectionString)
-                            Dim cmd3 As SqlCommand = New SqlCommand("", conn3)
+                            cmd3 = New SqlCommand("", conn3)
                             cmd3.CommandTimeout = 120
                             Log.Debug("Opening Temporary Connection of excluded script file")
                             conn3.Open()
@@ -124,51 +125,58 @@ Public Class SQLUpdateProcessor
                         ' is cut at each GO and each piece is sent as its own batch. Block
                         ' comments were stripped first so a GO inside them does not split. A
                         ' GO after -- on the same line does not split either.
-                        Dim Blocks As String() = System.Text.RegularExpressions.Regex.Split(f.ScriptContent, "(?i-msnx:\b(?<!-{2,}.*)go[^a-zA-Z])", RegexOptions.IgnoreCase)
+                        Dim Blocks As String() = System.Text.RegularExpressions.Regex.Split(f.ScriptContent & vbCrLf, "(?i-msnx:\b(?<!-{2,}.*)go[^a-zA-Z])", RegexOptions.IgnoreCase)
                         Log.Debug("Splitting Script into " & Blocks.Length & " Blocks")
-                        For Each s As String In Blocks
-                            Dim conn2 As SqlConnection = conn
-                            Dim cmd2 As SqlCommand = cmd
-                            ' SQL Server does not allow CREATE DATABASE or ALTER DATABASE
-                            ' inside a user transaction, so such blocks need a separate
-                            ' connection.
-                            Dim excludeBlock As Boolean = ScriptBlockMustExcludeFromTransaction(s)
+                        Try
+                            For Each s As String In Blocks
+                                Dim conn2 As SqlConnection = conn3
+                                Dim cmd2 As SqlCommand = cmd3
+                                ' SQL Server does not allow CREATE DATABASE or ALTER DATABASE
+                                ' inside a user transaction, so such blocks need a separate
+                                ' connection.
+                                Dim excludeBlock As Boolean = ScriptBlockMustExcludeFromTransaction(s)
 
-                            If excludeBlock Then
-                                conn2 = New SqlConnection(_SQLConnection.ConnectionString)
-                                cmd2 = New SqlCommand("", conn2)
-                                cmd2.CommandTimeout = 120
-                                Log.Debug("Opening Temporary Connection of excluded script block")
-                                conn2.Open()
+                                If excludeBlock Then
+                                    conn2 = New SqlConnection(_SQLConnection.ConnectionString)
+                                    cmd2 = New SqlCommand("", conn2)
+                                    cmd2.CommandTimeout = 120
+                                    Log.Debug("Opening Temporary Connection of excluded script block")
+                                    conn2.Open()
+                                End If
+
+                                _SQLError = Nothing
+
+                                cmd2.CommandText = s
+                                If Type.GetType("Mono.Runtime") Is Nothing Then cmd2.NotificationAutoEnlist = True ' not implemented by Mono's SqlClient
+
+                                Try
+                                    cmd2.ExecuteNonQuery()
+                                Catch
+                                    If excludeBlock AndAlso conn2.State = ConnectionState.Open Then conn2.Close()
+                                    Throw
+                                End Try
+
+                                If excludeBlock Then
+                                    Log.Debug("Closing Temporary Connection of excluded script block")
+                                    ' Recorded only after the block succeeded, so a failed CREATE
+                                    ' is not dropped later.
+                                    CheckIfDatabaseWasCreated(cmd2)
+                                    If conn2.State = ConnectionState.Open Then conn2.Close()
+                                End If
+
+                                ' Messages that carry a nonzero class but did not throw are turned
+                                ' into an exception, so the run rolls back.
+                                If Not _SQLError Is Nothing Then
+                                    Log.Debug("SQL Message returned Error")
+                                    Throw New Exception(_SQLError.Message)
+                                End If
+                            Next
+                        Finally
+                            If f.ExcludeFromTransaction Then
+                                Log.Debug("Closing Temporary Connection of excluded script file")
+                                If conn3.State = ConnectionState.Open Then conn3.Close()
                             End If
-
-                            _SQLError = Nothing
-
-                            cmd2.CommandText = s
-                            If Type.GetType("Mono.Runtime") Is Nothing Then cmd2.NotificationAutoEnlist = True ' not implemented by Mono's SqlClient
-
-                            cmd2.ExecuteNonQuery()
-
-                            If excludeBlock Then
-                                Log.Debug("Closing Temporary Connection of excluded script block")
-                                ' Recorded only after the block succeeded, so a failed CREATE
-                                ' is not dropped later.
-                                CheckIfDatabaseWasCreated(cmd2)
-                                If conn2.State = ConnectionState.Open Then conn2.Close()
-                            End If
-
-                            ' Messages that carry a nonzero class but did not throw are turned
-                            ' into an exception, so the run rolls back.
-                            If Not _SQLError Is Nothing Then
-                                Log.Debug("SQL Message returned Error")
-                                Throw New Exception(_SQLError.Message)
-                            End If
-                        Next
-
-                        If f.ExcludeFromTransaction Then
-                            Log.Debug("Closing Temporary Connection of excluded script file")
-                            If conn3.State = ConnectionState.Open Then conn3.Close()
-                        End If
+                        End Try
 
                         RaiseEvent AfterScriptFileProcessing(Me, New UpdateProcessorFileEventArgs(f, True))
                     Catch ex As Exception
