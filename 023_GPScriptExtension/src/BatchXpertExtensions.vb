@@ -171,17 +171,28 @@ Public Class BatchXpertExtensions
         If parentForm Is Nothing Then
             Return form.ShowDialog
         End If
-        Return form.ShowDialog(parentForm)
+        Try
+            Return form.ShowDialog(parentForm)
+        Finally
+            DirectCast(parentForm, NativeWindow).ReleaseHandle()
+        End Try
     End Function
     ''' <summary>
     ''' Retrives the Winforms Window of the gpVisu Process
     ''' </summary>
     Private Function GetGPVisuWindow() As IWin32Window
         Dim gpvisuprocess As Process
-        gpvisuprocess = Process.GetProcessesByName("gpvisur").FirstOrDefault
-        If (gpvisuprocess Is Nothing) Then Return Nothing
-        Dim NativeWind As New NativeWindow
-        NativeWind.AssignHandle(gpvisuprocess.MainWindowHandle)
-        Return NativeWind
+        Dim processes As Process() = Process.GetProcessesByName("gpvisur")
+        gpvisuprocess = processes.FirstOrDefault
+        Try
+            If (gpvisuprocess Is Nothing) Then Return Nothing
+            Dim NativeWind As New NativeWindow
+            NativeWind.AssignHandle(gpvisuprocess.MainWindowHandle)
+            Return NativeWind
+        Finally
+            For Each p As Process In processes
+                p.Dispose()
+            Next
+        End Try
     End Function
 End Class
