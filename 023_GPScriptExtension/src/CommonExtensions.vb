@@ -15,27 +15,28 @@ Public Class CommonExtensions
                                 .CreateNoWindow = True,
                                 .UseShellExecute = (Output = ""),
                                 .RedirectStandardOutput = (Output <> "")}
-            Dim running As Process = Process.Start(info)
-            Dim stdOut As String = ""
-            If Output <> "" Then stdOut = running.StandardOutput.ReadToEnd
-            running.WaitForExit()
-            If Output <> "" Then
-                Dim GP_Out As ValueItem = GPHelpers.GetOrCreateValueItem(_GPIntf, Output)
-                GP_Out.Mode = ItemMode.Write
-                GP_Out.Value = stdOut
-            End If
-            If RetVal <> "" Then
-                Dim vicb As ValueItem = GPHelpers.GetOrCreateValueItem(_GPIntf, RetVal)
-                vicb.Mode = ItemMode.Write
-                vicb.Value = running.ExitCode
-            End If
+            Using running As Process = Process.Start(info)
+                Dim stdOut As String = ""
+                If Output <> "" Then stdOut = running.StandardOutput.ReadToEnd
+                running.WaitForExit()
+                If Output <> "" Then
+                    Dim GP_Out As ValueItem = GPHelpers.GetOrCreateValueItem(_GPIntf, Output)
+                    GP_Out.Mode = ItemMode.Write
+                    GP_Out.Value = stdOut
+                End If
+                If RetVal <> "" Then
+                    Dim vicb As ValueItem = GPHelpers.GetOrCreateValueItem(_GPIntf, RetVal)
+                    vicb.Mode = ItemMode.Write
+                    vicb.Value = running.ExitCode
+                End If
+            End Using
         Catch ex As Exception
             _Log.Error("error in function {0}: {1}", NameOf(Exec), ex)
         End Try
     End Sub
     Public Sub CloseAllDialogs()
         Dim frm As Form
-        For Each frm In Application.OpenForms
+        For Each frm In Application.OpenForms.Cast(Of Form)().ToList()
             If TypeOf (frm) IsNot Main Then
                 frm.Close()
             End If
