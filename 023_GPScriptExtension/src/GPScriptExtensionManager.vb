@@ -40,11 +40,15 @@ Public Class GPScriptExtensionManager
     ''' </summary>
     Public Sub start()
         SyncLock _StartupShutdownLock
+            Dim Connected As Boolean = False
             Try
                 If Running Then Return
+                _ExecuteValueItem = Nothing
+                _AliveValueItem = Nothing
                 _Log.Debug("Connecting to GaldaTia")
                 _GPIntf = New ApplicationIntf()
                 _GPIntf.ConnectToGp(Environment.CommandLine)
+                Connected = True
                 _Log.Debug("Setting up Evaluation Engine")
                 _Eval.AddEnvironmentFunctions(New BatchXpertExtensions(_GPIntf))
                 _Eval.AddEnvironmentFunctions(New CommonExtensions(_GPIntf))
@@ -60,6 +64,22 @@ Public Class GPScriptExtensionManager
                 _Running = True
             Catch ex As Exception
                 _Log.Critical("Failed to initialize Script extension {0}", ex)
+                Try
+                    _AliveTimer.Stop()
+                    RemoveHandler _AliveTimer.Elapsed, AddressOf OnAliveTimerElapsed
+                    If _ExecuteValueItem IsNot Nothing Then
+                        RemoveHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged
+                        RemoveValueItem(_ExecuteValueItem)
+                    End If
+                    If _AliveValueItem IsNot Nothing Then RemoveValueItem(_AliveValueItem)
+                Catch cleanupEx As Exception
+                    _Log.Critical("Could not release Script extension items {0}", cleanupEx)
+                End Try
+                Try
+                    If Connected Then _GPIntf.DisconnectFromGp()
+                Catch cleanupEx As Exception
+                    _Log.Critical("Could not disconnect from GaldaTia {0}", cleanupEx)
+                End Try
                 Throw
             End Try
         End SyncLock
