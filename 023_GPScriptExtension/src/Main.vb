@@ -45,7 +45,7 @@ Public Class Main
     End Sub
 
     Private Sub Main_FormClosed(sender As Object, e As FormClosedEventArgs) Handles Me.FormClosed
-        SEx.Close()
+        If SEx IsNot Nothing Then SEx.Close()
     End Sub
     Private Sub ButtonRun_Click(sender As Object, e As EventArgs) Handles ButtonRun.Click
         SEx.RunCommand(TextBoxRunCmd.Text)
