@@ -86,8 +86,11 @@ Public Class Main
                 .Settings.CpuSlot = s7conParameters.Slot
             End With
             conn.Connect()
-            conn.LoadValueList(valueList)
-            conn.Disconnect()
+            Try
+                conn.LoadValueList(valueList)
+            Finally
+                conn.Disconnect()
+            End Try
 
             ShowValues()
 
