@@ -30,9 +30,11 @@ Public Class AuditBatchConfigDataSetExporter
         ' Callers sharing this connection are serialized, so one caller never opens or closes it
         ' in the middle of another's export.
         SyncLock Conection
+            Dim openedHere As Boolean = False
             Try
                 If (Conection.State = ConnectionState.Closed) Then
                     Conection.Open()
+                    openedHere = True
                 End If
 
 
@@ -104,9 +106,11 @@ Public Class AuditBatchConfigDataSetExporter
             Catch ex As Exception
                 Throw
             Finally
-                ' The connection is closed on every exit, whether it was opened here or was
-                ' already open.
-                Conection.Close()
+                ' The connection is closed on every exit only if it was opened here; a connection
+                ' that was already open is left open for the caller.
+                If openedHere Then
+                    Conection.Close()
+                End If
             End Try
         End SyncLock
     End Function
