@@ -19,6 +19,7 @@ Public Class AuditDetailView
         End Get
         Set(value As AuditViewModelBase)
             If _AuditVM IsNot value Then
+                If _AuditVM IsNot Nothing Then RemoveHandler _AuditVM.HistoricDataLoaded, AddressOf HistoricDataLoaded
                 _AuditVM = value
                 RefreshHeaderDetails()
                 RefreshDetails()
@@ -41,8 +42,8 @@ Public Class AuditDetailView
 
             'In case of historic data we have to wait for the data to be loaded
             Me._TN = _AuditVM.GetTreeNode()
-            ' This handler is added each time a view model is set. It is removed only when the
-            ' matching tree node reports that loading has finished.
+            ' This handler is added each time a view model is set. It is removed when the
+            ' matching tree node reports that loading has finished, or when another view model is set.
             AddHandler _AuditVM.HistoricDataLoaded, AddressOf HistoricDataLoaded
 
         Else
@@ -98,8 +99,9 @@ Public Class AuditDetailView
 
     Private Sub ButtonDetail_Click(sender As System.Object, e As System.EventArgs) Handles ButtonDetail.Click
         If _AuditVM IsNot Nothing Then
-            Dim rogp As New SeldaRio.Forms.ReadOnlyPropertyGridDialog(_AuditVM.AuditHeader)
-            rogp.ShowDialog()
+            Using rogp As New SeldaRio.Forms.ReadOnlyPropertyGridDialog(_AuditVM.AuditHeader)
+                rogp.ShowDialog()
+            End Using
         End If
     End Sub
 
