@@ -69,17 +69,22 @@ Public Class AuditSettingsDialog
                 Audits.SaveChanges()
                 ' The rebuild gets 180 seconds instead of the default command timeout.
                 Audits.CommandTimeout = 180
-                Audits.ExecuteStoreCommand("EXECUTE [Audit].[pAutoAuditRebuildAll]")
-                ' Nothing returns later commands on the shared context to the provider default
-                ' timeout.
-                Audits.CommandTimeout = Nothing
+                Try
+                    Audits.ExecuteStoreCommand("EXECUTE [Audit].[pAutoAuditRebuildAll]")
+                Finally
+                    ' Nothing returns later commands on the shared context to the provider default
+                    ' timeout.
+                    Audits.CommandTimeout = Nothing
+                End Try
             Else
                 Audits.SaveChanges()
             End If
         Catch ex As Exception
             Log.Error(ex)
-            Dim dialog As New SeldaRio.Forms.ExceptionDialog(ex)
-            dialog.ShowDialog()
+            Me.Invoke(New System.Windows.Forms.MethodInvoker(Sub()
+                                                                  Dim dialog As New SeldaRio.Forms.ExceptionDialog(ex)
+                                                                  dialog.ShowDialog()
+                                                              End Sub))
         End Try
     End Sub
 
