@@ -185,6 +185,11 @@ Public Class AuditTreeView
         Set(value As AuditViewModelBase)
             ' Matches by AuditHeaderID, so a view model from another list with the same ID still
             ' selects its node. If nothing matches, the selection stays as it was.
+            If value Is Nothing Then
+                TreeView.SelectedNode = Nothing
+                _SelectedAuditViewModel = Nothing
+                Exit Property
+            End If
             For Each Node As Object In TreeView.Nodes
                 SelectTreeNode(value, Node)
             Next
