@@ -46,6 +46,10 @@ Public Class AuditingUnInstall
         PictureBoxLoading.Visible = False
         Me.ControlBox = True
 
+        If e.Error IsNot Nothing Then
+            MessageBox.Show(Me, e.Error.Message, Me.Text, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End If
+
         ' Rechecks the database rather than trusting the worker, so the form closes only once
         ' removal took effect.
         IsInstalled()
