@@ -33,8 +33,11 @@ Public Class Auditinginstalls
         Try
             InstallAuditing.Install(Audit.DefaultSql)
         Catch ex As Exception
-            Dim frd As New SeldaRio.Forms.ExceptionDialog(ex)
-            frd.ShowDialog()
+            Me.Invoke(New Action(Sub()
+                                     Using frd As New SeldaRio.Forms.ExceptionDialog(ex)
+                                         frd.ShowDialog(Me)
+                                     End Using
+                                 End Sub))
         End Try
 
     End Sub
