@@ -47,13 +47,14 @@ Public Class CMUnitAuditVM
 
     Protected Overrides Sub LoadHistoricData()
         GetHistoricAuditData(AuditHeader)
+        Dim UnitPart = If(Unit Is Nothing, String.Format("PLC{0}.UNITS.{1}", AuditHeader.PrimaryKey2, AuditHeader.PrimaryKey), String.Format("{0}: {1}", Unit.Item("CODE"), Unit.Item(GetLangFiledName)))
         If Not ControlModule Is Nothing Then
-            Name = String.Format("{0}: {1} -> {2}: {3}", Unit.Item("CODE"), Unit.Item(GetLangFiledName), ControlModule.Item("CODE"), ControlModule.Item(GetLangFiledName))
+            Name = String.Format("{0} -> {1}: {2}", UnitPart, ControlModule.Item("CODE"), ControlModule.Item(GetLangFiledName))
         Else
             ' Fallback name, e.g. PrimaryKey3 = 2, PrimaryKey5 = X and PrimaryKey4 = 7 give
             ' "PLC2.X.7".
             Dim EC = String.Format("PLC{0}.{1}.{2}", AuditHeader.PrimaryKey3, AuditHeader.PrimaryKey5, AuditHeader.PrimaryKey4)
-            Name = String.Format("{0}: {1} -> {2}", Unit.Item("CODE"), Unit.Item(GetLangFiledName), EC)
+            Name = String.Format("{0} -> {1}", UnitPart, EC)
         End If
     End Sub
 End Class
