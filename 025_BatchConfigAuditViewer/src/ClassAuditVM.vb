@@ -64,5 +64,7 @@ Public Class ClassAuditVM
             ClassName = [Class].Item(BxLanguageConverter.GetLangFiledName)
         End If
 
+        Me.Name = AreaName & " - " & ClassName
+
     End Sub
 End Class
