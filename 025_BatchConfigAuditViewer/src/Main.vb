@@ -30,7 +30,12 @@ Public Class Main
         InitializeComponent()
 
         ' This must run before ApplySettings so values stored by an earlier build are read.
-        My.Settings.Upgrade()
+        ' It runs only while this build has no stored value of its own. Reading a setting first loads
+        ' the stored values, so that PropertyValues holds them.
+        Dim storedShowBatchTree As Boolean = My.Settings.ShowBatchTree
+        If My.Settings.PropertyValues("ShowBatchTree").UsingDefaultValue Then
+            My.Settings.Upgrade()
+        End If
 
         ' This comes after InitializeComponent because ShowBatchTreeview reads and writes
         ' SplitContainer2. It also replaces the 90-day fromDate default.
@@ -142,10 +147,10 @@ Public Class Main
 
         Dim _ListFound As New List(Of AuditHeader)
 
-        ' The one-day default is the threshold until the first related insert is seen, so every
+        ' The minimum-date default is the threshold until the first related insert is seen, so no
         ' earlier matching insert counts as found.
-        Dim lastTime As DateTime = Now
-        Dim lastTimePlus2Sec As DateTime = lastTime.AddDays(1)
+        Dim lastTime As DateTime = DateTime.MinValue
+        Dim lastTimePlus2Sec As DateTime = DateTime.MinValue
 
         For Each AudH As AuditHeader In ListToSearch
             ' This relies on the list being ordered by AuditDate, so the last related insert seen
