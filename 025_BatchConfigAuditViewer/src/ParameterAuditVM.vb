@@ -38,7 +38,6 @@ Public Class ParameterAuditVM
         sqlCmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
         sqlCmd.Parameters.Add("@ID", SqlDbType.Int).Value = AuditHeader.PrimaryKey
 
-        sqlCmd.CommandTimeout = 5 * sqlCmd.CommandTimeout
         CM = ExecuteHistoricalQuery(sqlCmd)
         ' Each lookup runs only if the previous one found a row. The chain is parameter, then
         ' BC_PHASE_ID, then BC_CLASS_NO, then BC_AREA_NO.
