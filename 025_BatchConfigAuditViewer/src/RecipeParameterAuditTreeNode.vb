@@ -147,7 +147,7 @@ Public Class RecipeParameterAuditTreeNode
                     Cmd.CommandTimeout = 5 * Cmd.CommandTimeout
                     Cmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
                     Cmd.Parameters.Add("@NO", SqlDbType.Int).Value = Recipe.Item("BC_RECIPE_NO")
-                    Cmd.Parameters.Add("@AREA", SqlDbType.Int).Value = [Class].Item("BC_AREA_NO")
+                    Cmd.Parameters.Add("@AREA", SqlDbType.Int).Value = If([Class] IsNot Nothing, [Class].Item("BC_AREA_NO"), DBNull.Value)
                     Tbl = New DataTable
                     Adp = New SqlClient.SqlDataAdapter(Cmd)
                     Adp.Fill(Tbl)
