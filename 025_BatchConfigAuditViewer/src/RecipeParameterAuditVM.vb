@@ -66,7 +66,7 @@ Public Class RecipeParameterAuditVM
     Protected Overrides Sub InspectAuditDetail(ByVal AuditDetail As AuditDetail)
         Call MyBase.InspectAuditDetail(AuditDetail)
 
-        If AuditDetail.ColumnName = "[VAL]" AndAlso Parameter IsNot Nothing AndAlso CInt(Parameter("BC_PARAM_TYPE")) = 4 Then 'enumerated parameter
+        If AuditDetail.ColumnName = "[VAL]" AndAlso Parameter IsNot Nothing AndAlso EnumerationValues IsNot Nothing AndAlso CInt(Parameter("BC_PARAM_TYPE")) = 4 Then 'enumerated parameter
             'if enumerated use the enum text
             If IsNumeric(AuditDetail.NewValue) Then
                 ' The IsNumeric check keeps the filter expression numeric. NewValue "3" gives the
@@ -118,7 +118,7 @@ Public Class RecipeParameterAuditVM
             If tbl.Rows.Count > 0 Then Parameter = tbl.Rows(0)
             ' Enum values are loaded only for type 4. For other types EnumerationValues stays
             ' Nothing, and InspectAuditDetail checks the same type before reading it.
-            If CInt(Parameter("BC_PARAM_TYPE")) = 4 Then
+            If Parameter IsNot Nothing AndAlso CInt(Parameter("BC_PARAM_TYPE")) = 4 Then
                 SqlQuery = New System.Data.SqlClient.SqlCommand("Select * from BC_ENUM_VALS_TableRecovery (@Date) where BC_ENUM_NO = @ID")
                 SqlQuery.CommandTimeout *= 5
                 SqlQuery.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
@@ -166,7 +166,7 @@ Public Class RecipeParameterAuditVM
                     SqlQuery.CommandTimeout *= 5
                     SqlQuery.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
                     SqlQuery.Parameters.Add("@NO", SqlDbType.Int).Value = Recipe("BC_RECIPE_NO")
-                    SqlQuery.Parameters.Add("@AREA", SqlDbType.Int).Value = [Class]("BC_AREA_NO")
+                    SqlQuery.Parameters.Add("@AREA", SqlDbType.Int).Value = If([Class] IsNot Nothing, [Class]("BC_AREA_NO"), DBNull.Value)
                     tbl = ExecuteHistoricalQuery(SqlQuery)
                     If tbl.Rows.Count > 0 Then RecipeText = tbl.Rows(0)
 
