@@ -157,7 +157,7 @@ Public Class RecipeStepAuditTreeNode
                 SqlCommand.CommandTimeout = 5 * SqlCommand.CommandTimeout
                 SqlCommand.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
                 SqlCommand.Parameters.Add("@NO", SqlDbType.Int).Value = Me.Recipe("BC_RECIPE_NO")
-                SqlCommand.Parameters.Add("@AREA", SqlDbType.Int).Value = Me.[Class]("BC_AREA_NO")
+                SqlCommand.Parameters.Add("@AREA", SqlDbType.Int).Value = If(Me.[Class] Is Nothing, DBNull.Value, Me.[Class]("BC_AREA_NO"))
 
                 DataTable = New DataTable
                 DataAdapter = New SqlDataAdapter(SqlCommand)
