@@ -66,7 +66,7 @@ Public Class RecipeStepAuditVM
                 cmd.CommandTimeout = 5 * cmd.CommandTimeout
                 cmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
                 cmd.Parameters.Add("@NO", SqlDbType.Int).Value = Me.Recipe("BC_RECIPE_NO")
-                cmd.Parameters.Add("@AREA", SqlDbType.Int).Value = Me.Class("BC_AREA_NO")
+                cmd.Parameters.Add("@AREA", SqlDbType.Int).Value = If(Me.Class Is Nothing, DBNull.Value, Me.Class("BC_AREA_NO"))
                 dt = ExecuteHistoricalQuery(cmd)
                 If dt.Rows.Count > 0 Then
                     Me.RecipeText = dt.Rows(0)
