@@ -79,7 +79,7 @@ Public Class CMDatabaseExporter
                     Dim row As DataRow = Nothing
                     If dict.TryGetValue(GetLookupKey(tag, cm), row) Then
                         row.Item("TAG_VALUE") = tag.Value
-                        row.Item("TAG_DATE") = cm.LastOnlineUpdate
+                        row.Item("TAG_DATE") = Now
                     Else
                         dataSet.BC_CM_TAG_VALUES.AddBC_CM_TAG_VALUESRow(cm.GetType.Name, cm.No, cm.PlcNo, tag.Name, tag.Value, Now)
                     End If
