@@ -212,6 +212,7 @@ Public Class CMListView
         If ListView.SelectedItems.Count > 0 Then
             startIndex = ListView.SelectedItems(0).Index + 1
         End If
+        If startIndex >= ListView.Items.Count Then Return
         Dim item As ListViewItem = ListView.FindItemWithText(text, True, startIndex, True)
         If item IsNot Nothing Then
             ListView.SelectedIndices.Clear()
@@ -236,8 +237,9 @@ Public Class CMListView
     Private Sub CMListView_DoubleClick(sender As Object, e As EventArgs) Handles ListView.DoubleClick
         If ListView.SelectedItems.Count > 0 Then
             ' Only the first selected item is shown, and the dialog is modal.
-            Dim frm = New CMBaseDetailDialog(ListView.SelectedItems(0))
-            frm.ShowDialog()
+            Using frm = New CMBaseDetailDialog(ListView.SelectedItems(0))
+                frm.ShowDialog()
+            End Using
         End If
     End Sub
 End Class
