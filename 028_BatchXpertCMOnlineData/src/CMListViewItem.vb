@@ -172,9 +172,8 @@ Public Class CMListViewItemDefault
             End If
 
             ' Colour priority runs alarm coming, alarm gone, simulated, ignored, maintenance
-            ' pending, then in maintenance. There is no Else branch, so when none of these
-            ' apply, any colours set earlier, such as the operator-message blue, stay on the
-            ' row.
+            ' pending, in maintenance, then operator message. When none of these apply, the
+            ' row returns to its normal colours.
             If PlcTagData.GAl Then
                 BackColor = Color.Salmon
                 ForeColor = Color.Red
@@ -193,6 +192,12 @@ Public Class CMListViewItemDefault
             ElseIf isInMaintenance Then
                 BackColor = Color.Black
                 ForeColor = Color.White
+            ElseIf PlcTagData.Tags.ContainsKey("OpMsg") AndAlso PlcTagData.Tags("OpMsg").Value = True Then
+                BackColor = Color.Blue
+                ForeColor = Color.White
+            Else
+                ForeColor = SystemColors.WindowText
+                BackColor = SystemColors.Window
             End If
         End If
     End Sub
@@ -286,6 +291,9 @@ Public Class CMListViewItemUnit
             ElseIf isMaintenancePending Then
                 ForeColor = Color.Black
                 BackColor = Color.Cyan
+            ElseIf PlcTagData.Tags.ContainsKey("OpMsg") AndAlso PlcTagData.Tags("OpMsg").Value = True Then
+                ForeColor = Color.White
+                BackColor = Color.Blue
             Else
                 ForeColor = Color.Black
                 BackColor = Color.White
