@@ -19,70 +19,72 @@ Public Class CMXlsxExporter
         If Not Me.Filename.Directory.Exists Then Me.Filename.Directory.Create()
         Dim ds = New TagValuesDataSet
 
-        Dim xlsxPackage As New OfficeOpenXml.ExcelPackage(Me.Filename)
-        Dim xlsxWorkbook = xlsxPackage.Workbook
-        Dim xlsxWorksheet As OfficeOpenXml.ExcelWorksheet = Nothing
-        For Each sheet As OfficeOpenXml.ExcelWorksheet In xlsxWorkbook.Worksheets
+        Using xlsxPackage As New OfficeOpenXml.ExcelPackage(Me.Filename)
+            Dim xlsxWorkbook = xlsxPackage.Workbook
+            Dim xlsxWorksheet As OfficeOpenXml.ExcelWorksheet = Nothing
+            For Each sheet As OfficeOpenXml.ExcelWorksheet In xlsxWorkbook.Worksheets
 
-            If sheet.Name = "Tag Values" Then
+                If sheet.Name = "Tag Values" Then
 
-                xlsxWorksheet = sheet
-                Exit For
-            End If
-        Next
-        ' The old sheet is removed and created again, so rows from an earlier export never pile up
-        ' under the new ones.
-        If Not xlsxWorksheet Is Nothing Then xlsxWorkbook.Worksheets.Delete(xlsxWorksheet)
-        xlsxWorksheet = xlsxWorkbook.Worksheets.Add("Tag Values")
-        ' The header takes row 1, so the first data row lands in row 2.
-        Me.ApendRow(xlsxWorksheet, {"Cm.Type", "Cm.No", "Cm.PlcNo", "Tag.Name", "Tag.Value", "Date"})
-
-        Dim cmCount As Integer = 0
-        For Each cm As CMBase In cms
-            ' Returns before Save, so a cancelled export leaves the workbook file unchanged.
-            If Me.CancelationPending Then Exit Sub
-
-            ' Counted before the module filter, so the progress number includes modules that are
-            ' filtered out.
-            cmCount += 1
-            If Not Me.CheckExportFilterModule(cm) Then Continue For
-
-            'Write DataRows
-            For Each tag In cm.Tags.Values
-                If Not Me.CheckExportFilterTag(tag) Then Continue For
-                Me.ApendRow(xlsxWorksheet, {cm.GetType().Name, CStr(cm.No), CStr(cm.PlcNo), tag.Name, CStr(tag.Value), CStr(Now)})
+                    xlsxWorksheet = sheet
+                    Exit For
+                End If
             Next
-            Me.OnModuleExported(New CMExporterBase.ModuleExportedEventArgs(cm, cmCount, cms.Count))
-        Next
+            ' The old sheet is removed and created again, so rows from an earlier export never pile up
+            ' under the new ones.
+            If Not xlsxWorksheet Is Nothing Then xlsxWorkbook.Worksheets.Delete(xlsxWorksheet)
+            xlsxWorksheet = xlsxWorkbook.Worksheets.Add("Tag Values")
+            ' The header takes row 1, so the first data row lands in row 2.
+            Me.ApendRow(xlsxWorksheet, {"Cm.Type", "Cm.No", "Cm.PlcNo", "Tag.Name", "Tag.Value", "Date"})
 
-        xlsxPackage.Save()
+            Dim cmCount As Integer = 0
+            For Each cm As CMBase In cms
+                ' Returns before Save, so a cancelled export leaves the workbook file unchanged.
+                If Me.CancelationPending Then Exit Sub
+
+                ' Counted before the module filter, so the progress number includes modules that are
+                ' filtered out.
+                cmCount += 1
+                If Not Me.CheckExportFilterModule(cm) Then Continue For
+
+                'Write DataRows
+                For Each tag In cm.Tags.Values
+                    If Not Me.CheckExportFilterTag(tag) Then Continue For
+                    Me.ApendRow(xlsxWorksheet, {cm.GetType().Name, CStr(cm.No), CStr(cm.PlcNo), tag.Name, CStr(tag.Value), CStr(Now)})
+                Next
+                Me.OnModuleExported(New CMExporterBase.ModuleExportedEventArgs(cm, cmCount, cms.Count))
+            Next
+
+            xlsxPackage.Save()
+        End Using
     End Sub
 
     Public Overrides Sub ExportModule(ByVal cm As SeldaRio.BatchXpert.PLC.ControlModules.CMBase)
         If Not Me.Filename.Directory.Exists Then Me.Filename.Directory.Create()
         Dim ds = New TagValuesDataSet
 
-        Dim xlsxPackage As New OfficeOpenXml.ExcelPackage(Me.Filename)
-        Dim existingSheet As OfficeOpenXml.ExcelWorksheet = Nothing
-        For Each sheet As OfficeOpenXml.ExcelWorksheet In xlsxPackage.Workbook.Worksheets
-            If sheet.Name = "Tag Values" Then
-                existingSheet = sheet
-                Exit For
-            End If
-        Next
-        ' Same replace-the-sheet step as ExportModules, so the sheet only ever holds this one
-        ' module.
-        If Not existingSheet Is Nothing Then xlsxPackage.Workbook.Worksheets.Delete(existingSheet)
-        Dim xlsxWorksheet = xlsxPackage.Workbook.Worksheets.Add("Tag Values")
-        Me.ApendRow(xlsxWorksheet, {"Cm.Type", "Cm.No", "Cm.PlcNo", "Tag.Name", "Tag.Value", "Date"})
+        Using xlsxPackage As New OfficeOpenXml.ExcelPackage(Me.Filename)
+            Dim existingSheet As OfficeOpenXml.ExcelWorksheet = Nothing
+            For Each sheet As OfficeOpenXml.ExcelWorksheet In xlsxPackage.Workbook.Worksheets
+                If sheet.Name = "Tag Values" Then
+                    existingSheet = sheet
+                    Exit For
+                End If
+            Next
+            ' Same replace-the-sheet step as ExportModules, so the sheet only ever holds this one
+            ' module.
+            If Not existingSheet Is Nothing Then xlsxPackage.Workbook.Worksheets.Delete(existingSheet)
+            Dim xlsxWorksheet = xlsxPackage.Workbook.Worksheets.Add("Tag Values")
+            Me.ApendRow(xlsxWorksheet, {"Cm.Type", "Cm.No", "Cm.PlcNo", "Tag.Name", "Tag.Value", "Date"})
 
-        'Write DataRows
-        For Each tag In cm.Tags.Values
-            If Not Me.CheckExportFilterTag(tag) Then Continue For
-            Me.ApendRow(xlsxWorksheet, {cm.GetType().Name, CStr(cm.No), CStr(cm.PlcNo), tag.Name, CStr(tag.Value), CStr(Now)})
-        Next
-        Me.OnModuleExported(New CMExporterBase.ModuleExportedEventArgs(cm, 1, 1))
-        xlsxPackage.Save()
+            'Write DataRows
+            For Each tag In cm.Tags.Values
+                If Not Me.CheckExportFilterTag(tag) Then Continue For
+                Me.ApendRow(xlsxWorksheet, {cm.GetType().Name, CStr(cm.No), CStr(cm.PlcNo), tag.Name, CStr(tag.Value), CStr(Now)})
+            Next
+            Me.OnModuleExported(New CMExporterBase.ModuleExportedEventArgs(cm, 1, 1))
+            xlsxPackage.Save()
+        End Using
     End Sub
 
     ''' <summary>
