@@ -357,6 +357,7 @@ Public Class Main
         Me.RibbonButtonToCSV.Enabled = False
         Me.RibbonButtonToExcel.Enabled = False
         Me.RibbonButtonToServer.Enabled = False
+        Me.RibbonButtonToXml.Enabled = False
     End Sub
     Private Sub EndAsyncOperation()
         Me.RibbonPanelProgressOnline.Visible = False
@@ -364,6 +365,7 @@ Public Class Main
         Me.RibbonButtonToCSV.Enabled = True
         Me.RibbonButtonToExcel.Enabled = True
         Me.RibbonButtonToServer.Enabled = True
+        Me.RibbonButtonToXml.Enabled = True
     End Sub
 
     Private Function GetSelectedModuleList() As List(Of CMBase)
@@ -419,7 +421,7 @@ Public Class Main
                 ' has no reader throws KeyNotFoundException. That exception ends up in the Catch
                 ' below and stops auto refresh.
                 Me.CMReaders(PlcNo).ReadModules(PlcToModules(PlcNo))
-                LogOnlineStatistics(swMain.Elapsed, list.Count)
+                LogOnlineStatistics(swMain.Elapsed, PlcToModules(PlcNo).Count)
             Next
         Catch ex As Exception
             Log.Error(Me.ltConectionError.ToString, ex)
