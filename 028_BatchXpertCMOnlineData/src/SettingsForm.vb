@@ -5,8 +5,8 @@ Public Class SettingsForm
     End Sub
 
     Private Sub LoadSetting()
-        ' Setting Value raises ValueChanged, which rebuilds the font from family and size only, so
-        ' a saved style can be lost here. A size outside the control's range throws.
+        ' Setting Value raises ValueChanged, which rebuilds the font from family, size and style.
+        ' A size outside the control's range throws.
         numericUpDownTVFontSize.Value = My.Settings.TreeViewFont.Size
         numericUpDownDVFontSize.Value = My.Settings.DetailViewFont.Size
         ' The stored value is used directly as an index, so it must be 0 or 1 for the two items.
@@ -27,6 +27,7 @@ Public Class SettingsForm
         fontDialog.Font = My.Settings.TreeViewFont
         If fontDialog.ShowDialog() = DialogResult.OK Then
             My.Settings.TreeViewFont = fontDialog.Font
+            numericUpDownTVFontSize.Value = CDec(fontDialog.Font.Size)
         End If
 
     End Sub
@@ -44,11 +45,11 @@ Public Class SettingsForm
     End Sub
 
     Private Sub NumericUpDownTVFontSize_ValueChanged(sender As Object, e As EventArgs) Handles numericUpDownTVFontSize.ValueChanged
-        My.Settings.TreeViewFont = New Font(My.Settings.TreeViewFont.FontFamily.Name, CSng(numericUpDownTVFontSize.Value))
+        My.Settings.TreeViewFont = New Font(My.Settings.TreeViewFont.FontFamily.Name, CSng(numericUpDownTVFontSize.Value), My.Settings.TreeViewFont.Style)
     End Sub
 
     Private Sub NumericUpDownDVFontSize_ValueChanged(sender As Object, e As EventArgs) Handles numericUpDownDVFontSize.ValueChanged
-        My.Settings.DetailViewFont = New Font(My.Settings.DetailViewFont.FontFamily.Name, CSng(numericUpDownDVFontSize.Value))
+        My.Settings.DetailViewFont = New Font(My.Settings.DetailViewFont.FontFamily.Name, CSng(numericUpDownDVFontSize.Value), My.Settings.DetailViewFont.Style)
         My.Settings.RibbonFont = New Font(My.Settings.RibbonFont.FontFamily.Name, CSng(numericUpDownDVFontSize.Value + 1))
         My.Settings.RibbonTabFont = New Font(My.Settings.RibbonTabFont.FontFamily.Name, CSng(numericUpDownDVFontSize.Value + 1))
     End Sub
