@@ -95,10 +95,11 @@ Public Class BaseMaterialListView
     Private Sub BindingNavigatorAddNewItem_Click(sender As Object, e As EventArgs) Handles BindingNavigatorAddNewItem.Click
         ' The new row is added to the list only when the dialog returns OK. On cancel it never
         ' reaches the list.
-        Dim dialog As New DetailViewDialog(New BaseMaterialVM(TypedViewModel.TypedModel.NewM_MATERIAL_BASICRow, TypedViewModel.MaterialConfig))
-        If dialog.ShowDialog = DialogResult.OK Then
-            TypedViewModel.TypedModel.Rows.Add(DirectCast(dialog.ViewModel.Model, DataRow))
-        End If
+        Using dialog As New DetailViewDialog(New BaseMaterialVM(TypedViewModel.TypedModel.NewM_MATERIAL_BASICRow, TypedViewModel.MaterialConfig))
+            If dialog.ShowDialog = DialogResult.OK Then
+                TypedViewModel.TypedModel.Rows.Add(DirectCast(dialog.ViewModel.Model, DataRow))
+            End If
+        End Using
     End Sub
 
     Private Sub RefreshNameTexts()

@@ -66,11 +66,12 @@ Public Class BaseMaterialVM
         row.Item("M_MATERIAL_BASIC_NO") = Me.TypedModel.NO
 
 
-        Dim DialogView As New DetailViewDialog(New MaterialTypeVM(CType(row, Global.SeldaRio.BatchXpert.MaterialDataSet.M_MATERIAL_TYPERow), Me.MaterialConfig))
-        ' The row stays detached until OK, so a cancelled dialog leaves the table unchanged.
-        If DialogView.ShowDialog() = DialogResult.OK Then
-            table.Rows.Add(row)
-        End If
+        Using DialogView As New DetailViewDialog(New MaterialTypeVM(CType(row, Global.SeldaRio.BatchXpert.MaterialDataSet.M_MATERIAL_TYPERow), Me.MaterialConfig))
+            ' The row stays detached until OK, so a cancelled dialog leaves the table unchanged.
+            If DialogView.ShowDialog() = DialogResult.OK Then
+                table.Rows.Add(row)
+            End If
+        End Using
 
     End Sub
 End Class

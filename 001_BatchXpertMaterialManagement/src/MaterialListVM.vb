@@ -85,11 +85,12 @@ Public Class MaterialListVM
         Dim newrow = GetNewMaterialRow()
         If MaterialType IsNot Nothing Then newrow("M_MATERIAL_TYPE_NO") = MaterialType.NO
         If Supplier IsNot Nothing Then newrow("M_SUPPLIER_NO") = Supplier.NO
-        Dim Dialog = New DetailViewDialog(New MaterialVM(newrow, MaterialConfig))
-        ' The row reaches the table only when the dialog returns OK.
-        If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            TypedModel.Table.Rows.Add(DirectCast(Dialog.ViewModel.Model, DataRow))
-        End If
+        Using Dialog = New DetailViewDialog(New MaterialVM(newrow, MaterialConfig))
+            ' The row reaches the table only when the dialog returns OK.
+            If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                TypedModel.Table.Rows.Add(DirectCast(Dialog.ViewModel.Model, DataRow))
+            End If
+        End Using
 
     End Sub
 

@@ -55,11 +55,12 @@ Public Class MaterialTypeListVM
         TrySetBaseMaterial(DataRowNew)
 
 
-        Dim DetailViewDialog As New DetailViewDialog(New MaterialTypeVM(DataRowNew, MaterialConfig))
-        ' The row joins the table only on OK, so a cancel leaves the table untouched.
-        If DetailViewDialog.ShowDialog() = DialogResult.OK Then
-            DataTable.AddM_MATERIAL_TYPERow(DetailViewDialog.ViewModel.Model)
-        End If
+        Using DetailViewDialog As New DetailViewDialog(New MaterialTypeVM(DataRowNew, MaterialConfig))
+            ' The row joins the table only on OK, so a cancel leaves the table untouched.
+            If DetailViewDialog.ShowDialog() = DialogResult.OK Then
+                DataTable.AddM_MATERIAL_TYPERow(DetailViewDialog.ViewModel.Model)
+            End If
+        End Using
 
     End Sub
 

@@ -42,10 +42,11 @@ Public Class MaterialVM
         Dim nvw = TypedModel.Table.NewRow
         nvw("M_MATERIAL_TYPE_NO") = TypedModel.M_MATERIAL_TYPE_NO
         nvw("M_SUPPLIER_NO") = TypedModel.M_SUPPLIER_NO
-        Dim Dialog = New DetailViewDialog(New MaterialVM(nvw, MaterialConfig))
-        ' On cancel the row is never added to the table and is discarded.
-        If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            TypedModel.Table.Rows.Add(nvw)
-        End If
+        Using Dialog = New DetailViewDialog(New MaterialVM(nvw, MaterialConfig))
+            ' On cancel the row is never added to the table and is discarded.
+            If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                TypedModel.Table.Rows.Add(nvw)
+            End If
+        End Using
     End Sub
 End Class

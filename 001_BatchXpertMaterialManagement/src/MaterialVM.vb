@@ -19,10 +19,11 @@ Public Class BaseMaterialListVM
     Public Sub NewDialog() Implements INewDialog.NewDialog
         ' The new row stays detached until the dialog returns OK, so a cancelled dialog leaves
         ' the table unchanged.
-        Dim Dialog As New DetailViewDialog(New BaseMaterialVM(TypedModel.NewM_MATERIAL_BASICRow, MaterialConfig))
-        If Dialog.ShowDialog = DialogResult.OK Then
-            TypedModel.AddM_MATERIAL_BASICRow(Dialog.ViewModel.Model)
-        End If
+        Using Dialog As New DetailViewDialog(New BaseMaterialVM(TypedModel.NewM_MATERIAL_BASICRow, MaterialConfig))
+            If Dialog.ShowDialog = DialogResult.OK Then
+                TypedModel.AddM_MATERIAL_BASICRow(Dialog.ViewModel.Model)
+            End If
+        End Using
     End Sub
 
     Public Overrides ReadOnly Property AlowDelete As Boolean

@@ -36,11 +36,12 @@ Public Class SupplierListVM
 
     Public Sub NewDialog() Implements INewDialog.NewDialog
         Dim nvw = TypedModel.Table.NewRow
-        Dim Dialog = New DetailViewDialog(New SupplierVM(nvw, MaterialConfig))
-        ' The row is added to the table only when the dialog returns OK.
-        If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
-            TypedModel.Table.Rows.Add(nvw)
-        End If
+        Using Dialog = New DetailViewDialog(New SupplierVM(nvw, MaterialConfig))
+            ' The row is added to the table only when the dialog returns OK.
+            If Dialog.ShowDialog() = Windows.Forms.DialogResult.OK Then
+                TypedModel.Table.Rows.Add(nvw)
+            End If
+        End Using
     End Sub
 
 End Class

@@ -47,10 +47,11 @@ Public Class SupplierVM
         ' The supplier number is set before the dialog opens, so the contact is linked to this
         ' supplier while it is edited.
         SupplierContactRow.M_SUPPLIER_NO = TypedModel.NO
-        Dim SupplierContactDV As New DetailViewDialog(New SupplierContactVM(SupplierContactRow, Me.MaterialConfig))
-        If SupplierContactDV.ShowDialog() = DialogResult.OK Then
-            Me.MaterialConfig.DataSet.M_SUPPLIER_CONTACT.AddM_SUPPLIER_CONTACTRow(DirectCast(SupplierContactDV.ViewModel.Model, MaterialDataSet.M_SUPPLIER_CONTACTRow))
-        End If
+        Using SupplierContactDV As New DetailViewDialog(New SupplierContactVM(SupplierContactRow, Me.MaterialConfig))
+            If SupplierContactDV.ShowDialog() = DialogResult.OK Then
+                Me.MaterialConfig.DataSet.M_SUPPLIER_CONTACT.AddM_SUPPLIER_CONTACTRow(DirectCast(SupplierContactDV.ViewModel.Model, MaterialDataSet.M_SUPPLIER_CONTACTRow))
+            End If
+        End Using
     End Sub
 
     Public Overrides Function ToString() As String

@@ -291,10 +291,11 @@ Partial Public Class ViewModelBase
     ''' </summary>
     Protected Sub HandleError(ex As Exception)
         LogError(ex)
-        Dim dia As New SeldaRio.Forms.ExceptionDialog(ex)
-        ' The error is logged before the modal dialog opens. The caller is blocked until the user
-        ' closes it.
-        dia.ShowDialog()
+        Using dia As New SeldaRio.Forms.ExceptionDialog(ex)
+            ' The error is logged before the modal dialog opens. The caller is blocked until the user
+            ' closes it.
+            dia.ShowDialog()
+        End Using
     End Sub
 
     ''' <summary>
