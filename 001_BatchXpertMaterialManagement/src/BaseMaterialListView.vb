@@ -58,6 +58,10 @@ Public Class BaseMaterialListView
 
     End Sub
 
+    Private Sub BaseMaterialsView_Disposed(sender As Object, e As System.EventArgs) Handles Me.Disposed
+        RemoveHandler Globals.LoginManager.CurrentUserChanged, AddressOf LoginManager_CurrentUserChanged
+    End Sub
+
     Private Sub TearDownViewModelBinding()
         If TypedViewModel Is Nothing Then Return
 

@@ -36,6 +36,10 @@ Public Class MaterialListView
     AddHandler Globals.LoginManager.CurrentUserChanged, AddressOf Me.LoginManager_CurrentUserChanged
   End Sub
 
+  Private Sub MaterialsView_Disposed(sender As Object, e As EventArgs) Handles Me.Disposed
+    RemoveHandler Globals.LoginManager.CurrentUserChanged, AddressOf Me.LoginManager_CurrentUserChanged
+  End Sub
+
   Private Sub TearDownViewModelBinding()
     If Me.TypedViewModel IsNot Nothing Then
       Me.BindingSource.DataSource = Nothing

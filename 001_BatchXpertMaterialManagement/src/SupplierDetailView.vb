@@ -66,6 +66,10 @@ Public Class SupplierDetailView
     RefreshContactsUserRights()
   End Sub
 
+  Private Sub SupplierDetailView_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+    RemoveHandler Globals.LoginManager.CurrentUserChanged, AddressOf LoginManger_CurrentUserChanged
+  End Sub
+
   Private Sub RefreshContactsUserRights()
     ' The rights are set on the view itself, so grid and navigator refuse adding, editing or
     ' deleting without them.
