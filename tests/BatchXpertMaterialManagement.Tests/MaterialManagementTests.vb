@@ -12,6 +12,7 @@ Public Class MaterialManagementTests
 
     Private ReadOnly _Db As MaterialFixture
     Private _Main As Main
+    Private ReadOnly _Answers As New List(Of EventHandler)
 
     Public Sub New(db As MaterialFixture)
         _Db = db
@@ -26,6 +27,9 @@ Public Class MaterialManagementTests
     End Function
 
     Public Sub Dispose() Implements IDisposable.Dispose
+        For Each handler In _Answers
+            RemoveHandler Application.Idle, handler
+        Next
         LoginManager.Instance.DoLogout()
         _Main.Dispose()
     End Sub
@@ -60,7 +64,7 @@ Public Class MaterialManagementTests
     End Sub
 
     ''' <summary>Runs the action on the first open form of type T when the message loop (also a modal one) idles.</summary>
-    Private Shared Sub Answer(Of T As Form)(action As Action(Of T))
+    Private Sub Answer(Of T As Form)(action As Action(Of T))
         Dim handler As EventHandler = Nothing
         handler = Sub(s, e)
                       Dim form = Application.OpenForms.OfType(Of T)().FirstOrDefault()
@@ -69,10 +73,11 @@ Public Class MaterialManagementTests
                       action(form)
                   End Sub
         AddHandler Application.Idle, handler
+        _Answers.Add(handler)
     End Sub
 
     ''' <summary>Answers the New dialog that opens next with this English name and OK.</summary>
-    Private Shared Sub AnswerNewDialog(text As String)
+    Private Sub AnswerNewDialog(text As String)
         Answer(Of DetailViewDialog)(Sub(dlg)
                                         Dim name = CType(dlg.Controls.Find("TextBoxText_0", True).Single(), TextBox)
                                         name.Text = text
