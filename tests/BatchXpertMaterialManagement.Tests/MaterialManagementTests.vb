@@ -232,4 +232,22 @@ Public Class MaterialManagementTests
         Assert.True(name.ReadOnly)
         Assert.False(Item(Of RibbonButton)("RibbonButtonNew").Enabled)
     End Sub
+
+    <Fact>
+    Public Sub Preview_AfterNew_ShowsTheOpenView()
+        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
+        SelectNode("Pale malt")
+        AnswerNewDialog("Vienna malt")
+        Item(Of RibbonButton)("RibbonButtonNew").PerformClick()
+        Dim failed As String = Nothing
+        Answer(Of SeldaRio.Forms.ExceptionDialog)(Sub(dlg)
+                                                     failed = dlg.Text
+                                                     dlg.Close()
+                                                 End Sub)
+        Answer(Of PrintPreviewDialog)(Sub(dlg) dlg.Close())
+        Item(Of RibbonButton)("RibbonButtonPreview").PerformClick()
+
+        Assert.Null(failed)
+    End Sub
+
 End Class
