@@ -250,4 +250,12 @@ Public Class MaterialManagementTests
         Assert.Null(failed)
     End Sub
 
+    <Fact>
+    Public Sub Escape_WithNoFieldFocused_IsIgnored()
+        SelectNode("Pilsner malt")
+        Dim view = _Main.Controls.Find("PanelView", True).Single().Controls.OfType(Of DetailViewBase)().Single()
+        view.ActiveControl = Nothing
+        Dim msg As New Message()
+        GetType(DetailViewBase).GetMethod("ProcessCmdKey", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(view, {msg, Keys.Escape})
+    End Sub
 End Class
