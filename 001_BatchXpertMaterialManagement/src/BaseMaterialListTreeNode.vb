@@ -19,7 +19,7 @@ Public Class BaseMaterialListTreeNode
 
         LoadChildren(TypedViewModel)
 
-        ContextMenuStrip = DirectCast(New MaterialsTreeNodeContextMenu, System.Windows.Forms.ContextMenuStrip)
+        ContextMenuStrip = New MaterialsTreeNodeContextMenu
 
         ' The node reloads its children when the shared MaterialGrouping setting changes.
         AddHandler My.Settings.PropertyChanged, AddressOf Settings_PropertyChanged 'Notices if the materialgrouping option has changed and thus reloads the tree under this node as appropriate

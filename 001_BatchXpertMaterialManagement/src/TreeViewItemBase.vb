@@ -96,7 +96,7 @@ Public Class TreeViewItemBase
             'Add Nodes by Filter
             For ii As Integer = 0 To dv.Count - 1
                 Dim drv As DataRowView = dv.Item(ii)
-                Dim vm As ViewModelBase = VMCreate.Invoke(DirectCast(drv.Row, data.DataRow))
+                Dim vm As ViewModelBase = VMCreate.Invoke(drv.Row)
                 Nodes.Add(vm.TreeNodeView)
             Next
 
@@ -126,7 +126,7 @@ Public Class TreeViewItemBase
             Case System.ComponentModel.ListChangedType.ItemAdded
                 ' A new row gets a view model from the same factory and is inserted at its
                 ' position in the view.
-                Dim vm As ViewModelBase = VMCreate.Invoke(CType(DV.Item(e.NewIndex).Row, data.DataRow))
+                Dim vm As ViewModelBase = VMCreate.Invoke(DV.Item(e.NewIndex).Row)
                 Me.Nodes.Insert(e.NewIndex, vm.TreeNodeView)
 
             Case System.ComponentModel.ListChangedType.ItemDeleted
