@@ -591,7 +591,7 @@ Public Class FileSyncManager
                 Return
             End If
             For Each f In dir.GetFiles("*.*", SearchOption.AllDirectories) : f.Delete() : Next
-            For Each d In dir.GetDirectories("*", SearchOption.AllDirectories) : d.Delete(True) : Next
+            For Each d In dir.GetDirectories("*", SearchOption.TopDirectoryOnly) : d.Delete(True) : Next
             dir.Delete(True)
         Catch e As Exception
             _Log.Error("Failed to clear Directory of directory '{0}' with error {1}", dir.FullName, e)
