@@ -75,6 +75,7 @@ Public Class FileTransferService
             Log.[Error]($"Failed to add File transfer entry for file '{fileTransferEntry.Stream.Name}' from client '{fileTransferEntry.Client.SessionId}'")
             FileTransfersClient.TryRemove(fileTransferEntry.Token, fileTransferEntry)
             FileTransfersTotal.TryRemove(fileTransferEntry.Token, fileTransferEntry)
+            fileTransferEntry.Stream.Close()
             Throw
         End Try
     End Sub
