@@ -215,6 +215,7 @@ Public Class DatabaseSyncManager
 
 
     Private Sub ActualizeDatabaseFrom(Server As SyncServerChannel)
+        Dim ftc As FileTransferChannel = Nothing
         Try
             Dim file As BackupedFileName = Server.SyncServer.RequestDatabaseBackup(Me._DBName)
             ' Nothing means the peer has no finished backup for its current date yet. The request
@@ -222,7 +223,7 @@ Public Class DatabaseSyncManager
             If file Is Nothing Then Exit Sub
 
             _Log.Debug("Starting to actualize database '{1}' from server '{0}'", Server.NodeInfo.HostName, Me._DBName)
-            Dim ftc As New FileTransferChannel
+            ftc = New FileTransferChannel
             _Log.Debug("Connecting to File transfer Service...")
             Dim Connection As IFileTransferService = ftc.Connect(Server.NodeInfo.HostName, Server.NodeInfo.FileTransferPort)
 
@@ -265,6 +266,7 @@ Public Class DatabaseSyncManager
             Throw
         Catch ex As Exception
             _Log.Error("Failed to Actualize database {2} from server {0} with error {1}", Server.NodeInfo.HostName, ex, Me._DBName)
+            If ftc IsNot Nothing Then ftc.Disconnect()
         Finally
             ' Runs on every exit, including the early return when no backup is offered and
             ' failures before the tracker was stopped.

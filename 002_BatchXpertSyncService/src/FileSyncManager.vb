@@ -239,6 +239,7 @@ Public Class FileSyncManager
     End Function
 
     Private Sub LoadFileFrom(Server As SyncServerChannel, FileName As String)
+        Dim c As FileTransferChannel = Nothing
         Try
             ' The peer copies the file into its own sync directory first. Nothing means it could
             ' not, and the round ends without an update.
@@ -247,7 +248,7 @@ Public Class FileSyncManager
                 Return
             End If
             _Log.Debug("Starting to actualize file '{1}' from server '{0}'", Server.NodeInfo.HostName, FileName)
-            Dim c As New FileTransferChannel
+            c = New FileTransferChannel
             _Log.Debug("Connecting to File transfer Service...")
             Dim fts = c.Connect(Server.NodeInfo.HostName, Server.NodeInfo.FileTransferPort)
             Dim tmpname As New FileInfo(Path.Combine(SyncDirectory.FullName, back.BackupName))
@@ -284,16 +285,18 @@ Public Class FileSyncManager
             Throw
         Catch e As Exception
             _Log.Error("Failed to Actualize File {2} from server {0} with error {1}", Server.NodeInfo.HostName, e, FileName)
+            If c IsNot Nothing Then c.Disconnect()
         End Try
     End Sub
     Private Sub LoadDirectoryFrom(Server As SyncServerChannel, Directory As String, NewestDate As DateTime)
+        Dim c As FileTransferChannel = Nothing
         Try
             Dim back = Server.SyncServer.RequestDirectoryBackup(Directory)
             If back Is Nothing Then
                 Return
             End If
             _Log.Debug("Starting to actualize file '{1}' from server '{0}'", Server.NodeInfo.HostName, Directory)
-            Dim c As New FileTransferChannel
+            c = New FileTransferChannel
             _Log.Debug("Connecting to File transfer Service...")
             Dim fts = c.Connect(Server.NodeInfo.HostName, Server.NodeInfo.FileTransferPort)
             Dim localBase = ExpandFileNameToLoacalFileName(Directory)
@@ -334,6 +337,7 @@ Public Class FileSyncManager
             Throw
         Catch e As Exception
             _Log.Error("Failed to Actualize Directory {2} from server {0} with error {1}", Server.NodeInfo.HostName, e, Directory)
+            If c IsNot Nothing Then c.Disconnect()
         End Try
     End Sub
 
