@@ -187,7 +187,7 @@ Public NotInheritable Class SyncFixture
 
     ''' <summary>a free port, never the same twice, below Linux's ephemeral range (32768 and up): a node binds its ports seconds
     ''' after they are chosen, and a port of that range can meanwhile become the local port of an outgoing connection</summary>
-    Private Shared Function FreePort() As Integer
+    Public Shared Function FreePort() As Integer
         Do
             Dim port As Integer = _Random.Next(20000, 32000)
             If Not _Ports.Add(port) Then Continue Do

@@ -63,4 +63,21 @@ Public Class SyncServiceTests
         Assert.True(second.WaitForExit(20000), "the second start did not hand over")
         Assert.True(node.WaitForExit(20000), "the running node did not end")
     End Sub
+
+    <Fact>
+    Public Sub UnreachablePeerOrDatabaseIsTriedAgain()
+        ' A peer that is down: the failed connect leaves no open channel behind.
+        Dim channel As New BatchXpert_SyncService.SyncServerChannel
+        Assert.ThrowsAny(Of Exception)(Function() channel.Connect(New Uri("net.tcp://127.0.0.1:" & SyncFixture.FreePort() & "/BatchXpert/SyncService")))
+        Assert.Equal(ServiceModel.CommunicationState.Closed, channel.State)
+
+        ' A database that is down at the start: the tracker is not started, so its next check provisions it.
+        Dim tracker As New BatchXpert_SyncService.DatabaseChangeTracker("Data Source=127.0.0.1," & SyncFixture.FreePort() & ";Initial Catalog=BatchConfig;User ID=sa;Password=sa;Connect Timeout=2")
+        Dim failed As Boolean
+        AddHandler tracker.Failed, Sub(s, e) failed = True
+        tracker.Start()
+        Assert.True(SyncFixture.WaitFor(Function() failed, 30), "the check did not fail")
+        Assert.False(SyncFixture.WaitFor(Function() tracker.Status <> BatchXpert_SyncService.DatabaseChangeTracker.EnumStatus.Starting, 2), "the tracker was started")
+        tracker.Stop()
+    End Sub
 End Class
