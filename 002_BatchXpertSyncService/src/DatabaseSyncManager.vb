@@ -10,7 +10,7 @@ Imports SeldaRio.BatchXpert.Configuration
 ''' </summary>
 Public Class DatabaseSyncManager
     Private Shared _Log As New Logger("DatabaseSyncManager")
-    Private _DBChangeTrackera As DatabaseChangeTracker
+    Private _DBChangeTracker As DatabaseChangeTracker
     Private _DBName As String
     Private _Running As Boolean = False
     Private _SyncService As SyncService
@@ -48,10 +48,10 @@ Public Class DatabaseSyncManager
 
     Public Property ConString As String
         Get
-            Return _DBChangeTrackera.ConString
+            Return _DBChangeTracker.ConString
         End Get
         Set(value As String)
-            Me._DBChangeTrackera.ConString = value
+            Me._DBChangeTracker.ConString = value
             ' The catalog named here becomes _DBName, which is sent to peers and used in backup
             ' file names. The connection string must therefore name an initial catalog.
             Dim ConStringBuilder As New SqlConnectionStringBuilder(value)
@@ -66,7 +66,7 @@ Public Class DatabaseSyncManager
     End Sub
     Public Sub New(Sync As SyncService)
         Me._SyncService = Sync
-        Me._DBChangeTrackera = New DatabaseChangeTracker
+        Me._DBChangeTracker = New DatabaseChangeTracker
     End Sub
 
     Public Sub Start()
@@ -87,17 +87,17 @@ Public Class DatabaseSyncManager
 
     Public ReadOnly Property CurrentLocalDatabaseDate() As Date?
         Get
-            Return Me._DBChangeTrackera?.DatabaseChangeDate
+            Return Me._DBChangeTracker?.DatabaseChangeDate
         End Get
     End Property
 
 
     Public Sub BeginLocalDatabaseChangeTracking()
         Try
-            Me._DBChangeTrackera.Start()
+            Me._DBChangeTracker.Start()
             ' The handler is attached only after the tracker started. If Start throws, no handler
             ' is added.
-            AddHandler _DBChangeTrackera.DatabaseChanged, AddressOf OnDatabaseChanged
+            AddHandler _DBChangeTracker.DatabaseChanged, AddressOf OnDatabaseChanged
             _Log.Debug("started Database Change tracker for database '{0}'", Me._DBName)
         Catch ex As Exception
             _Log.Error("Error while starting Database Synchronization for '{0}' with error: {1}", Me._DBName, ex)
@@ -106,9 +106,9 @@ Public Class DatabaseSyncManager
 
     Public Sub StopLocalDatabaseChangeTracking()
         Try
-            If Me._DBChangeTrackera IsNot Nothing Then
-                Me._DBChangeTrackera.[Stop]()
-                RemoveHandler _DBChangeTrackera.DatabaseChanged, AddressOf OnDatabaseChanged
+            If Me._DBChangeTracker IsNot Nothing Then
+                Me._DBChangeTracker.[Stop]()
+                RemoveHandler _DBChangeTracker.DatabaseChanged, AddressOf OnDatabaseChanged
             End If
             _Log.Debug("stopped Database Change tracker for database '{0}'", Me._DBName)
         Catch ex As Exception
@@ -253,7 +253,7 @@ Public Class DatabaseSyncManager
 
             'from this point on, we need to prevent the database from being actualized again, since we
             'are about to induce a database change by actualizing the current database.
-            Me._DBChangeTrackera.Stop()
+            Me._DBChangeTracker.Stop()
 
             _Log.Debug("Starting to restore database {0}", Me._DBName)
             SeldaRio.SQL.SQLTools.RestoreDatabaseFromFile(Me.ConString, targetFilename)
@@ -270,7 +270,7 @@ Public Class DatabaseSyncManager
         Finally
             ' Runs on every exit, including the early return when no backup is offered and
             ' failures before the tracker was stopped.
-            Me._DBChangeTrackera.Start()
+            Me._DBChangeTracker.Start()
         End Try
     End Sub
 
@@ -430,7 +430,7 @@ Public Class DatabaseSyncManager
     End Sub
 
     Private Sub OnDatabaseChanged(sender As Object, e As EventArgs)
-        _Log.Info("database '{1}' was changed. Current date is {0}", _DBChangeTrackera.DatabaseChangeDate, _DBName)
+        _Log.Info("database '{1}' was changed. Current date is {0}", _DBChangeTracker.DatabaseChangeDate, _DBName)
         ' A local change makes every stored backup stale. Deleting them forces the next request to
         ' build one for the new date.
         DeleteObsoleteBackups(_DBName)
