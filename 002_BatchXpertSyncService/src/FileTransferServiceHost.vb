@@ -50,11 +50,11 @@ Public Class FileTransferServiceHost
             Log.Debug("TCP Endpoint Created")
 
             'Server Konfiguration ändern
-            Dim bhbi = _Host.Description.Behaviors.Find(Of ServiceBehaviorAttribute)()
-            bhbi.ConcurrencyMode = ConcurrencyMode.Multiple
-            bhbi.AutomaticSessionShutdown = True
-            bhbi.IncludeExceptionDetailInFaults = True
-            bhbi.InstanceContextMode = InstanceContextMode.PerSession
+            Dim serviceBehaviorAttribute = _Host.Description.Behaviors.Find(Of ServiceBehaviorAttribute)()
+            serviceBehaviorAttribute.ConcurrencyMode = ConcurrencyMode.Multiple
+            serviceBehaviorAttribute.AutomaticSessionShutdown = True
+            serviceBehaviorAttribute.IncludeExceptionDetailInFaults = True
+            serviceBehaviorAttribute.InstanceContextMode = InstanceContextMode.PerSession
 
             Settings.FragmentLength = CInt(tcpBinding.ReaderQuotas.MaxStringContentLength * 0.7)
 
