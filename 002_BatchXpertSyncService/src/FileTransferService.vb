@@ -54,7 +54,6 @@ Public Class FileTransferService
 
         Dim FS As New FileStream(FilePath, FileMode.Open, FileAccess.Read)
 
-        Dim TokenID As Guid = Guid.NewGuid
         Dim Entry = New FileTransferEntry With
             {
                       .Stream = FS
