@@ -87,9 +87,9 @@ Public Class SyncServerChannel
             If _Settings.EndpointAddress = "" Then
                 _Settings.EndpointAddress = "net.pipe://" & Environment.MachineName & "/" & SyncServerHost.SyncServerName
             End If
-            Dim superUri As New Uri(_Settings.EndpointAddress)
+            Dim endpointUri As New Uri(_Settings.EndpointAddress)
 
-            Select Case superUri.Scheme
+            Select Case endpointUri.Scheme
                 Case Uri.UriSchemeHttp
                     _Channel = New ServiceModel.DuplexChannelFactory(Of ISyncServer)(Me._CallbackHandler, New ServiceModel.WSDualHttpBinding, New ServiceModel.EndpointAddress(_Settings.EndpointAddress))
                 Case Uri.UriSchemeHttps
