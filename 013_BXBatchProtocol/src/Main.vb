@@ -42,13 +42,15 @@ Public Class Main
 #Region "PrivateMembers"
 
     Private Sub ErrorHandler(ByVal ex As Exception)
-        Dim d As New ExceptionDialog(ex)
-        d.ShowDialog()
+        Using d As New ExceptionDialog(ex)
+            d.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ErrorHandler(ByVal ex As Exception, ByVal Message As String)
-        Dim d As New ExceptionDialog(ex, Message)
-        d.ShowDialog()
+        Using d As New ExceptionDialog(ex, Message)
+            d.ShowDialog()
+        End Using
     End Sub
 
     Private _Reports As New Dictionary(Of RibbonTab, ReportViewBase)
@@ -341,6 +343,7 @@ Public Class Main
                 Dim export As ExportManOps
                 export = New ExportManOps(view.SelectedBatch.Prid)
                 export.ShowDialog()
+                export.Dispose()
             Else
                 Dim fromView As ReportViewBase = _Reports(RibbonMain.ActiveTab)
                 Dim toView As ReportViewBase = _Reports(CType(e.ClickedItem.Tag, RibbonTab))
