@@ -144,4 +144,13 @@ Public Class ReportTests
 
         Assert.Contains("A Unknown name 'NoSuchValue' at position 1 B C  D", content)
     End Sub
+
+    <Fact>
+    Public Sub UpperCaseRtfExtensionIsSavedAsRtf()
+        Dim report As New RtfBatchTraceReport(DatabaseMockupProvider.GetBatchReportMockup())
+        report.Render()
+        Dim file As New FileInfo(Path.Combine(_Folder.DataFolder, "upper.RTF"))
+        report.GetFileRenderer().SaveToDisk(file)
+        Assert.StartsWith("{\rtf", IO.File.ReadAllText(file.FullName))
+    End Sub
 End Class
