@@ -217,6 +217,30 @@ Public Class ProtocolTests
         export.Close()
     End Sub
 
+    ''' <summary>
+    ''' Without selected operations the Selected choice stays off while RTF is checked; with the export tool missing a
+    ''' CSV export shows the failure and ends.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportWithoutSelectionOrToolEnds()
+        Dim export As New ExportManOps(New List(Of ManOpEvent))
+        export.Show()
+        Assert.False(Member(Of RadioButton)(export, "RadioButtonSelected").Enabled)
+
+        Dim tool = Path.Combine(_Fixture.Bde.Folder, "install", "BxExportHistoricData.exe")
+        Dim status = Member(Of TextBox)(export, "TextBoxError")
+        Member(Of RadioButton)(export, "RadioButtonCsv").Checked = True
+        Member(Of SeldaRio.Forms.FileNameSelectionTextBox)(export, "FileNameSelectionTextBox").FileNameString = OutputFile("Export.csv")
+        IO.File.Move(tool, tool & ".away")
+        Try
+            Member(Of Button)(export, "ButtonExport").PerformClick()
+            WaitFor(Function() status.Text.Contains("Done"))
+        Finally
+            IO.File.Move(tool & ".away", tool)
+        End Try
+        export.Close()
+    End Sub
+
     <Fact>
     Public Sub BatchSummaryTemplateIsAddedRenderedSavedAndDeleted()
         Dim view = Activate(Of BatchSummaryView)("_BatchSummary")
