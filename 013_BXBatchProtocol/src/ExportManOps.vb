@@ -178,7 +178,7 @@ Public Class ExportManOps
     Private Sub ExportByRtfReport()
         Try
 
-            Dim manOps As Object = Nothing
+            Dim manOps As IList(Of ManOpEvent) = Nothing
 
             If RadioButtonSelected.Checked Then
                 manOps = selectedManOps
@@ -194,7 +194,7 @@ Public Class ExportManOps
                 manOps = Batch.GetBatch(Globals.BDE, CInt(NumericUpDownPrid.Value)).GetManualOperations()
             End If
 
-            With New RtfManOpReport(CType(manOps, IList(Of ManOpEvent)))
+            With New RtfManOpReport(manOps)
                 .Render()
                 .GetFileRenderer.SaveToDisk(FileNameSelectionTextBox.FileName)
             End With
