@@ -15,6 +15,7 @@ Public MustInherit Class WizzardViewContainer
     Private Sub _WizzardPageManager_CurrentPageChanged(sender As System.Object, e As System.EventArgs) Handles _WizzardPageManager.CurrentPageChanged
         ' Removes the old page before adding the new one.
         Me.Controls.Clear() 'Needed for Other WizzardPageViews whitch add other Components to the container after InitializeComponent is run
+        If Me.WizzardPageManager.CurrentPage Is Nothing Then Return
         Me.Controls.Add(Me.WizzardPageManager.CurrentPage())
         ' Makes the page fill the container.
         Me.WizzardPageManager.CurrentPage.Dock = DockStyle.Fill
