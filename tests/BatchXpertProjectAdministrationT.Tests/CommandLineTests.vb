@@ -38,6 +38,13 @@ Public Class CommandLineTests
     End Sub
 
     <Fact>
+    Public Sub BackupAndRestoreTogetherAreRefused()
+        Dim backup As String = Path.Combine(_Project.Folder, "out", "Both.bxbak")
+        Assert.Equal(-1, _Project.RunTool("-backup", "-restore", "-template=db", "-dest=""" & backup & """", "-silent"))
+        Assert.False(File.Exists(backup))
+    End Sub
+
+    <Fact>
     Public Sub RestoreBringsBackDeletedFilesAndRows()
         Dim backup As String = Path.Combine(_Project.Folder, "out", "Restore.bxbak")
         Assert.Equal(0, _Project.RunTool("-backup", "-template=full", "-dest=""" & backup & """", "-silent"))
