@@ -39,6 +39,29 @@ Public Class ReportCreationHelperTests
         Assert.Equal("<%PhaseEvent(2,1)%>", Find(Of TextBox)(editor, "TextBoxCommand").Text)
     End Sub
 
+    <Fact>
+    Public Sub TokenBuilder_IgnoresAStepNumberBeyondTheIntegerRange()
+        Dim editor As New ReportMethodEditor
+        editor.Method = GetType(BatchSumReader).GetMethod("StepEvent")
+        Dim stepEditor = Find(Of Panel)(editor, "PanelParameters").Controls.OfType(Of ReportParameterEditor)().Single(Function(p) p.Parameter.Name = "StepNo")
+        Dim stepText = Find(Of TextBox)(stepEditor, "TextBoxParameterValue")
+
+        stepText.Text = "7"
+        stepText.Text = "99999999999"
+
+        Assert.Equal("<%StepEvent(0,7,0)%>", Find(Of TextBox)(editor, "TextBoxCommand").Text)
+    End Sub
+
+    <Fact>
+    Public Sub RecipeSections_OfferTheRecipeLevelsThatEncloseThem()
+        Dim levels = Function(section As ReportingFunctionDescriptionProvider.BxReportFunctionFilter) ReportingFunctionDescriptionProvider.GetBatchXpertFunction(section).Select(Function(f) f.Parent).ToList()
+
+        Assert.Contains(GetType(BatchConfiguration.Recipe), levels(ReportingFunctionDescriptionProvider.BxReportFunctionFilter.Recipe_RecipeClassHeader))
+        Dim setpoint = levels(ReportingFunctionDescriptionProvider.BxReportFunctionFilter.Recipe_Setpoint)
+        Assert.Contains(GetType(BatchConfiguration.RecipeParameter), setpoint)
+        Assert.DoesNotContain(GetType(BatchReport.UnitParameter), setpoint)
+    End Sub
+
     Private Sub UnitSample(UnitNo As Integer)
     End Sub
 
