@@ -16,13 +16,31 @@ Public Class WindowTests
 
     <Fact>
     Public Sub WizardMakesADatabaseBackup()
+        ' A file stands where the first backup's folder would be, so that backup can't be written.
+        Dim failing As String = Path.Combine(_Project.Project, "Notes.txt", "Wizard.bxbak")
         Dim backup As String = Path.Combine(_Project.Folder, "out", "Wizard.bxbak")
         Using wizard As New WizzardMain()
             wizard.Show()
             Dim container = CType(wizard.Controls.Find("ProjectBackupWizzard1", True).Single(), ProjectBackupWizzard)
             Click(wizard, "ButtonBackup")
             Click(wizard, "Button2")
-            CType(wizard.Controls.Find("FileNameSelectionTextBox", True).Single(), FileNameSelectionTextBox).FileNameString = backup
+            Dim fileName = CType(wizard.Controls.Find("FileNameSelectionTextBox", True).Single(), FileNameSelectionTextBox)
+            fileName.FileNameString = failing
+            Dim errorShown As Boolean = False
+            Dim closeError As New Timer With {.Interval = 200}
+            AddHandler closeError.Tick, Sub()
+                                            For Each dialog In Application.OpenForms.OfType(Of ExceptionDialog)().ToList()
+                                                errorShown = True
+                                                dialog.Close()
+                                            Next
+                                        End Sub
+            closeError.Start()
+            Click(wizard, "ButtonNext")
+            WaitFor(Function() errorShown AndAlso wizard.Visible)
+            closeError.Stop()
+            ' A failed backup keeps the wizard on its file page.
+            Assert.IsType(Of BackupSelectFile)(container.WizzardPageManager.CurrentPage)
+            fileName.FileNameString = backup
             Click(wizard, "ButtonNext")
             ' The wizard hides while the backup runs and comes back on its start page.
             WaitFor(Function() wizard.Visible AndAlso TypeOf container.WizzardPageManager.CurrentPage Is WelcomePage)
