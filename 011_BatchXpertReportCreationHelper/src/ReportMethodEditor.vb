@@ -109,29 +109,29 @@ Public Class ReportMethodEditor
     ''' <summary>
     ''' This is Shared, so every editor opens the same dialog instance.
     ''' </summary>
-    Private Shared F As New SelectPhaseIDDialog
+    Private Shared PhaseDialog As New SelectPhaseIDDialog
     Private Sub ButtonBrowseParameters_Click(sender As System.Object, e As System.EventArgs) Handles ButtonBrowseParameters.Click
         Try
             If _MethodSelection Is Nothing Then Return
             ' If the dialog is cancelled, the current selection is left unchanged.
-            If Not F.ShowDialog = Windows.Forms.DialogResult.OK Then Return
+            If Not PhaseDialog.ShowDialog = Windows.Forms.DialogResult.OK Then Return
 
             ' Only items the dialog returned are copied, and the other numbers keep their earlier
             ' values.
-            If F.SelectedClass IsNot Nothing Then
-                _MethodSelection.Class = F.SelectedClass.NO
+            If PhaseDialog.SelectedClass IsNot Nothing Then
+                _MethodSelection.Class = PhaseDialog.SelectedClass.NO
             End If
 
-            If F.SelectedPhase IsNot Nothing Then
-                _MethodSelection.Phase = F.SelectedPhase.BC_PHASESRow.NO
+            If PhaseDialog.SelectedPhase IsNot Nothing Then
+                _MethodSelection.Phase = PhaseDialog.SelectedPhase.BC_PHASESRow.NO
             End If
 
-            If F.SelectedPhase IsNot Nothing Then
-                _MethodSelection.Step = F.SelectedPhase.NO
+            If PhaseDialog.SelectedPhase IsNot Nothing Then
+                _MethodSelection.Step = PhaseDialog.SelectedPhase.NO
             End If
 
-            If F.SelectedParameter IsNot Nothing Then
-                _MethodSelection.Parameter = F.SelectedParameter.BC_PARAMSRow.NO
+            If PhaseDialog.SelectedParameter IsNot Nothing Then
+                _MethodSelection.Parameter = PhaseDialog.SelectedParameter.BC_PARAMSRow.NO
             End If
             RefreshCompiledCommand()
         Catch ex As Exception
