@@ -10,7 +10,7 @@ Public Class XmlDocuProvider
         DocuXml = SetupXmlDocument()
     End Sub
 
-    Private Shared Property DocuXml As Object
+    Private Shared Property DocuXml As XmlDocument
     Public Shared Function GetMethodSummary(mi As MethodInfo) As String
         If mi Is Nothing Then Return ""
         ' Matching the name with or without a parameter list also catches overloads, so "M:Ns.Report.Sum"
