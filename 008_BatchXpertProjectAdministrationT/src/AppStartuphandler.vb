@@ -146,7 +146,7 @@ Public Class AppStartupHandler
                 Else
                     ' Accepted templates are full, visu, db and trend. Any other name ends with
                     ' exit code -1.
-                    Select Case DirectCast(Me.TemplateCmd, CommandLine.StringCmdArgument).Value
+                    Select Case Me.TemplateCmd.Value
                         Case "full" : backup = New Templates.FullBatchXpertSystemBackup()
                         Case "visu" : backup = New Templates.SystemVisuBackup()
                         Case "db" : backup = New Templates.DatabaseSystemBackup
@@ -156,7 +156,7 @@ Public Class AppStartupHandler
                     End Select
                 End If
 
-                If DirectCast(Me.ApendDateCmd, CommandLine.BooleanCmdArguement).Value Then
+                If Me.ApendDateCmd.Value Then
                     ' The timestamp goes before the extension and uses underscores because colons
                     ' are not allowed in Windows file names.
                     Me.DestinationCmd.Value = SeldaRio.FileSystem.FileTools.ApendFileNameWithoutExtension(Me.DestinationCmd.Value, (" " & DateTime.Now.ToString("yyyy.MM.dd HH_mm")))
@@ -165,7 +165,7 @@ Public Class AppStartupHandler
 
                 ' When True, the job runs on a thread pool thread while the modal status dialog
                 ' blocks here. Otherwise it runs synchronously on this thread.
-                If DirectCast(Me.ShowUICmd, CommandLine.BooleanCmdArguement).Value Then
+                If Me.ShowUICmd.Value Then
                     System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoBackup, backup)
                     Dim vDlg As New UI.ProjectBackupStatusDialog()
                     vDlg.showdialog(backup)
@@ -211,7 +211,7 @@ Public Class AppStartupHandler
                 End If
 
                 If restoreTypeString = "dir" Then
-                    If DirectCast(Me.ShowUICmd, CommandLine.BooleanCmdArguement).Value Then
+                    If Me.ShowUICmd.Value Then
                         ' QueueUserWorkItem passes a single state object, so the backup and the
                         ' target directory are packed as items 0 and 1.
                         System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreToDir, New Object() {backup, Me.DestinationCmd.Value})
@@ -221,7 +221,7 @@ Public Class AppStartupHandler
                         DoRestoreToDir(New Object() {backup, Me.DestinationCmd.Value})
                     End If
                 Else
-                    If DirectCast(Me.ShowUICmd, CommandLine.BooleanCmdArguement).Value Then
+                    If Me.ShowUICmd.Value Then
                         System.Threading.ThreadPool.QueueUserWorkItem(AddressOf DoRestoreToOrg, backup)
                         Dim vDlg As New UI.ProjectBackupStatusDialog()
                         vDlg.showdialog(backup)

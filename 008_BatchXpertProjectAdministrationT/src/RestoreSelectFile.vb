@@ -48,8 +48,8 @@ Public Class RestoreSelectFile
 
 
                 If globals.RestoreProject.FileVersion.FileVersion > New Version("1.1.0.0") Then
-                    TextBoxDate.Text = CType(Globals.RestoreProject.ProjectBackupMetadata, SeldaRio.BatchXpert.Backup.Core.BackupMetadata).DateCreated.ToString()
-                    TextBoxComment.Text = CType(Globals.RestoreProject.ProjectBackupMetadata, SeldaRio.BatchXpert.Backup.Core.BackupMetadata).Comment
+                    TextBoxDate.Text = Globals.RestoreProject.ProjectBackupMetadata.DateCreated.ToString()
+                    TextBoxComment.Text = Globals.RestoreProject.ProjectBackupMetadata.Comment
                     PanelFileInfo.Visible = True
                 Else
                     PanelFileInfo.Visible = False
