@@ -34,8 +34,8 @@ Public MustInherit Class BdeSettingBase
             ' Reads the stored value back after the state check on the saved one.
             DoLoad()
         Catch exception As Exception
-            Me.State = EnumTaskState.Failed
             Me.SettingsValue = exception.Message
+            Me.State = EnumTaskState.Failed
         End Try
 
     End Sub
@@ -45,8 +45,8 @@ Public MustInherit Class BdeSettingBase
             DoRestoreDefault()
             Me.CheckState()
         Catch exception As Exception
-            Me.State = EnumTaskState.Failed
             Me.SettingsValue = exception.Message
+            Me.State = EnumTaskState.Failed
         End Try
 
     End Sub

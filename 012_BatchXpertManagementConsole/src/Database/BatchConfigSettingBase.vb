@@ -44,8 +44,8 @@ Public MustInherit Class BatchConfigSettingBase
             DoRestoreDefault()
             Me.CheckState()
         Catch exception As Exception
-            Me.State = EnumTaskState.Failed
             Me.SettingsValue = exception.Message
+            Me.State = EnumTaskState.Failed
             Throw     'Relay exception
         End Try
 
