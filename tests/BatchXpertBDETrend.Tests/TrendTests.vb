@@ -132,6 +132,17 @@ Public Class TrendTests
     End Sub
 
     <Fact>
+    Public Sub SavingLoadedGroupsKeepsTheirFilesAlsoWhenANameChangesOnlyInCase()
+        ShowGroup("Keep")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Keep")))
+
+        CType(Tree.SelectedNode.Tag, BDETrendGroupFile).Name = "KEEP"
+        Click("RibbonButtonSave")
+        Assert.Single(Directory.GetFiles(Path.GetDirectoryName(GroupFile("Keep"))), Function(f) Path.GetFileName(f).ToUpperInvariant() = "KEEP.BDETRD")
+    End Sub
+
+    <Fact>
     Public Sub RecordedValuesAreChartedByTimeOrBatchAndFiltered()
         ShowGroup("Chart")
         Click("RibbonButtonLoadData")
