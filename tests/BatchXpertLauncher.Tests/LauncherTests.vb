@@ -104,6 +104,20 @@ Public Class LauncherTests
     End Sub
 
     <Fact>
+    Public Sub StartupWithTheDatabaseCheckRunsSqlRepair()
+        GeneralBatchXpertSettings.Instance.StartupCheckDatabases = True
+        Dim run As New LauncherRun
+        Try
+            run.WaitForTray()
+            Assert.True(File.Exists(Path.Combine(SeldaRio.BatchXpert.Environment.BxInstallation.GetLogfilePath(), "SqlRepair.log")))
+        Finally
+            GeneralBatchXpertSettings.Instance.StartupCheckDatabases = False
+            run.ShutDown()
+            _Plant.EndRuntime()
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub TrayMenuStartsTheProgramOfTheInstallation()
         Dim form As New Main
         Dim menu = CType(GetType(Main).GetProperty("ContextMenuStripNotifyIcon", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(form), ContextMenuStrip)
