@@ -31,9 +31,6 @@ Public Class RecipeAuditVM
         Command.CommandTimeout = 5 * Command.CommandTimeout
         Command.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
         Command.Parameters.Add("@ID", SqlDbType.Int).Value = AuditHeader.PrimaryKey
-        ' Multiplied again, so the timeout is 25 times the default, 750 seconds with the default
-        ' of 30.
-        Command.CommandTimeout = 5 * Command.CommandTimeout
 
         Dim DT = ExecuteHistoricalQuery(Command)
         If DT.Rows.Count > 0 Then

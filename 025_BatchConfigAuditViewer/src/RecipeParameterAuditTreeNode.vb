@@ -75,7 +75,6 @@ Public Class RecipeParameterAuditTreeNode
         Cmd.CommandTimeout = 5 * Cmd.CommandTimeout
         Cmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
         Cmd.Parameters.Add("@ID", SqlDbType.Int).Value = AuditHeader.PrimaryKey
-        Cmd.CommandTimeout = 5 * Cmd.CommandTimeout
         Dim Tbl = New DataTable
         Dim Adp = New SqlClient.SqlDataAdapter(Cmd)
         Adp.Fill(Tbl)
@@ -88,7 +87,6 @@ Public Class RecipeParameterAuditTreeNode
             Cmd.CommandTimeout = 5 * Cmd.CommandTimeout
             Cmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
             Cmd.Parameters.Add("@ID", SqlDbType.Int).Value = RecipeParameter.Item("BC_PARAM_ID")
-            Cmd.CommandTimeout = 5 * Cmd.CommandTimeout
             Tbl = New DataTable
             Adp = New SqlClient.SqlDataAdapter(Cmd)
             Adp.Fill(Tbl)

@@ -98,12 +98,9 @@ Public Class RecipeParameterAuditVM
         'Load the Parameter from BC_RECIPE_PARAMS and then the parameter from BC_RECIPE_PARAMS and then the phase
 
         Dim SqlQuery = New System.Data.SqlClient.SqlCommand("Select * from " + AuditHeader.TableName.Replace("[", "").Replace("]", "") + "_TableRecoveryRow (@Date,@ID) where ID = @ID")
-        ' Together with the second multiply below, the timeout is 25 times the default: 30 s
-        ' becomes 750 s. The later lookups that multiply once get 150 s.
         SqlQuery.CommandTimeout *= 5
         SqlQuery.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
         SqlQuery.Parameters.Add("@ID", SqlDbType.Int).Value = AuditHeader.PrimaryKey
-        SqlQuery.CommandTimeout *= 5
         Dim tbl = ExecuteHistoricalQuery(SqlQuery)
 
         If tbl.Rows.Count > 0 Then
@@ -113,7 +110,6 @@ Public Class RecipeParameterAuditVM
             SqlQuery.CommandTimeout *= 5
             SqlQuery.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
             SqlQuery.Parameters.Add("@ID", SqlDbType.Int).Value = RecipeParameter("BC_PARAM_ID")
-            SqlQuery.CommandTimeout *= 5
             tbl = ExecuteHistoricalQuery(SqlQuery)
             If tbl.Rows.Count > 0 Then Parameter = tbl.Rows(0)
             ' Enum values are loaded only for type 4. For other types EnumerationValues stays
@@ -123,7 +119,6 @@ Public Class RecipeParameterAuditVM
                 SqlQuery.CommandTimeout *= 5
                 SqlQuery.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
                 SqlQuery.Parameters.Add("@ID", SqlDbType.Int).Value = Parameter("BC_ENUM_NO")
-                SqlQuery.CommandTimeout *= 5
                 EnumerationValues = ExecuteHistoricalQuery(SqlQuery)
             End If
 

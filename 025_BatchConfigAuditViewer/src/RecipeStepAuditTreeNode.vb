@@ -83,8 +83,6 @@ Public Class RecipeStepAuditTreeNode
         SqlCommand.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
         SqlCommand.Parameters.Add("@ID", SqlDbType.Int).Value = AuditHeader.PrimaryKey
 
-        SqlCommand.CommandTimeout = 5 * SqlCommand.CommandTimeout
-
         Dim DataAdapter As SqlDataAdapter
         Dim DataTable As DataTable
 

@@ -30,7 +30,6 @@ Public Class RecipeStepAuditVM
         cmd.CommandTimeout = 5 * cmd.CommandTimeout
         cmd.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
         cmd.Parameters.Add("@ID", SqlDbType.Int).Value = AuditHeader.PrimaryKey
-        cmd.CommandTimeout = 5 * cmd.CommandTimeout
         Dim dt As DataTable = ExecuteHistoricalQuery(cmd)
         ' If the step row is not found, nothing else is loaded and every field stays Nothing.
         If dt.Rows.Count > 0 Then
