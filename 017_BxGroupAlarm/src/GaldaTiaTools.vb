@@ -33,6 +33,7 @@ Public Class GaldaTiaTools
         subkey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Default)
         ' This path must match ModuleName. DeleteSubKeyTree throws when the key is absent.
         subkey.DeleteSubKeyTree("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module\Group Alarm")
+        subkey.Close()
     End Sub
 
     Public Shared Function IsModuleRegistered() As Boolean
