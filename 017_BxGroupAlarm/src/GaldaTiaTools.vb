@@ -29,11 +29,11 @@ Public Class GaldaTiaTools
 
     Public Shared Sub UnregisterModule()
 
-        Dim subkey As RegistryKey
-        subkey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Default)
+        Dim basekey As RegistryKey
+        basekey = RegistryKey.OpenBaseKey(RegistryHive.LocalMachine, RegistryView.Default)
         ' This path must match ModuleName. DeleteSubKeyTree throws when the key is absent.
-        subkey.DeleteSubKeyTree("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module\Group Alarm")
-        subkey.Close()
+        basekey.DeleteSubKeyTree("SOFTWARE\Wow6432Node\VELVIBEX\GaldaTia\8\Module\Group Alarm")
+        basekey.Close()
     End Sub
 
     Public Shared Function IsModuleRegistered() As Boolean
