@@ -60,6 +60,27 @@ Public Class GroupAlarmTests
     End Sub
 
     <Fact>
+    Public Sub FailedStartReleasesTheGroupsBuiltSoFar()
+        Dim configuration As New BxGroupAlarm.GroupAlarms
+        Dim group1 = configuration.AlarmGroup.AddAlarmGroupRow("AG1", "Group 1", "", "", "")
+        configuration.AlarmGroupItems.AddAlarmGroupItemsRow(group1, 1, "Act", 1)
+        Dim group2 = configuration.AlarmGroup.AddAlarmGroupRow("AG2", "Group 2", "", "", "")
+        Dim unnumbered = configuration.AlarmGroupItems.AddAlarmGroupItemsRow(group2, 1, "Act", 2)
+        unnumbered("MODULE_NO") = DBNull.Value     ' the second group cannot be built
+
+        Using runtime As New BxGroupAlarm.AlarmGroupRuntime(configuration)
+            runtime.StartRuntime()
+            Assert.False(runtime.Running)
+            Assert.Empty(runtime.AlarmGroups)
+
+            unnumbered.MODULE_NO = 2
+            runtime.StartRuntime()
+            Assert.True(runtime.Running)
+            Assert.Equal({"AG1", "AG2"}, runtime.AlarmGroups.Select(Function(g) g.ConigItem.ID))
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub EditorSavesAndReloadsTheConfiguration()
         Dim editor As New BxGroupAlarm.AlarmGroupsConfigurationDialog
         editor.Show()
