@@ -53,6 +53,8 @@ Public Class AuditViewerTests
         _Db.Execute("UPDATE BC_PHASES SET TEXT_0 = 'Filling' WHERE ID = 1")
         Thread.Sleep(2100)
         _Db.Execute("UPDATE BC_AREAS SET TEXT_0 = 'Plant' WHERE NO = 1")
+        ' a recipe for a recipe text that exists already, so no recipe text insert comes with it
+        _Db.Execute("INSERT INTO BC_RECIPES (ID, BC_RECIPE_NO, BC_CLASS_NO) VALUES (1, 1, 1)")
 
         Using main As New Main()
             main.ShowBatchTreeview = False
@@ -68,6 +70,7 @@ Public Class AuditViewerTests
             ' the area is named as it was when the phase changed
             Assert.Equal("Production - Tank - Filling", node.Text)
             Assert.Contains(node.Nodes.Cast(Of TreeNode)(), Function(n) n.Text = "Text (language 1): Dosing -> Filling")
+            Assert.Contains(AllNodes(tree.Nodes).OfType(Of AuditTreeNode)(), Function(n) n.AuditVM.AuditHeader.TableName = "[dbo].[BC_RECIPES]")
         End Using
     End Sub
 
