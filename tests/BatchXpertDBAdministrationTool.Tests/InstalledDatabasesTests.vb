@@ -71,6 +71,13 @@ Public Class InstalledDatabasesTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub LogWithAWarningWithoutOriginIsLoaded()
+        _Sql.Scalar("BDE", "INSERT INTO BDE_LOG (TIME, CATEGORY, MESSAGE) VALUES (GETDATE(), 'WARNING', 'Disk almost full')")
+        Dim events = DBLogEventProvider.GetLogEvents(New SeldaRio.BatchXpert.DataBase.BDE(_Sql.ConnectionString("BDE")))
+        Assert.Contains(events, Function(logEvent) logEvent.Message = "Disk almost full" AndAlso logEvent.Origen = "")
+    End Sub
+
     Private Shared Function WaitFor(value As Func(Of String), expected As String) As String
         Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
         While value() <> expected AndAlso DateTime.Now < deadline
