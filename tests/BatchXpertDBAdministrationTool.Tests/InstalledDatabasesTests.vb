@@ -78,6 +78,14 @@ Public Class InstalledDatabasesTests
         Assert.Contains(events, Function(logEvent) logEvent.Message = "Disk almost full" AndAlso logEvent.Origen = "")
     End Sub
 
+    <Fact>
+    Public Sub AgeDialogTakesADateLessThanThirtyDaysBackAsThirtyDays()
+        Using dialog As New DeleteOldBdeDataSelectionDialog()
+            dialog.SelectedDate = DateTime.Now.AddDays(-7)
+            Assert.Equal(30, dialog.SelectedAge.TotalDays)
+        End Using
+    End Sub
+
     Private Shared Function WaitFor(value As Func(Of String), expected As String) As String
         Dim deadline As DateTime = DateTime.Now.AddSeconds(20)
         While value() <> expected AndAlso DateTime.Now < deadline
