@@ -38,7 +38,7 @@ Module GPHelpers
         If Group Is Nothing Then
             Group = New ItemGroup() With {.GroupName = groupName}
             gp.Groups.Add(Group)
-            Group.Mode = CType(2, ItemGroupMode)
+            Group.Mode = ItemGroupMode.TransmitOnChange
         End If
         Dim Item As ValueItem = gp.GetItemByNames(groupName, itemName)
         If Item Is Nothing Then

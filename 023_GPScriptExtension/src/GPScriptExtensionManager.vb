@@ -55,10 +55,10 @@ Public Class GPScriptExtensionManager
                 _Log.Debug("Connecting to Execute Variable")
                 _ExecuteValueItem = GetOrCreateValueItem(_GPIntf, _GroupName, _ExecVarName)
                 AddHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged
-                _ExecuteValueItem.Mode = CType(3, ItemMode)
+                _ExecuteValueItem.Mode = ItemMode.Update
                 _Log.Debug("Connecting to Alive Variable")
                 _AliveValueItem = GetOrCreateValueItem(_GPIntf, _GroupName, _AliveVarName)
-                _AliveValueItem.Mode = CType(3, ItemMode)
+                _AliveValueItem.Mode = ItemMode.Update
                 AddHandler _AliveTimer.Elapsed, AddressOf OnAliveTimerElapsed
                 _AliveTimer.Start()
                 _Running = True
@@ -91,8 +91,8 @@ Public Class GPScriptExtensionManager
             ' The timer is stopped first so no new ticks write to the Alive item after it is
             ' removed.
             _AliveTimer.Stop()
-            _ExecuteValueItem.Mode = CType(0, ItemMode)
-            _AliveValueItem.Mode = CType(0, ItemMode)
+            _ExecuteValueItem.Mode = ItemMode.None
+            _AliveValueItem.Mode = ItemMode.None
             RemoveHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged
             RemoveHandler _AliveTimer.Elapsed, AddressOf OnAliveTimerElapsed
             RemoveValueItem(_ExecuteValueItem)
