@@ -42,21 +42,21 @@ Public Class CommandLineHandler
   ''' action flag is given.
   ''' </summary>
   Public Shared Sub ExcecuteCommandline()
-    Dim pArser As New CommandLineParser
-    pArser.Arguments.Add(BackupCmdArg)
-    pArser.Arguments.Add(BackupAllCmdArg)
-    pArser.Arguments.Add(RestoreCmdArg)
-    pArser.Arguments.Add(RestoreAllCmdArg)
-    pArser.Arguments.Add(UpdateCmdArg)
-    pArser.Arguments.Add(FilenameCmdArg)
-    pArser.Arguments.Add(SQLCmdArg)
-    pArser.Arguments.Add(BDECmdArg)
-    pArser.Arguments.Add(BCCmdArg)
-    pArser.Arguments.Add(DateCmdArg)
-    pArser.Arguments.Add(SilentCmdArg)
+    Dim parser As New CommandLineParser
+    parser.Arguments.Add(BackupCmdArg)
+    parser.Arguments.Add(BackupAllCmdArg)
+    parser.Arguments.Add(RestoreCmdArg)
+    parser.Arguments.Add(RestoreAllCmdArg)
+    parser.Arguments.Add(UpdateCmdArg)
+    parser.Arguments.Add(FilenameCmdArg)
+    parser.Arguments.Add(SQLCmdArg)
+    parser.Arguments.Add(BDECmdArg)
+    parser.Arguments.Add(BCCmdArg)
+    parser.Arguments.Add(DateCmdArg)
+    parser.Arguments.Add(SilentCmdArg)
 
     Try
-      pArser.Parse(Environment.GetCommandLineArgs().Skip(1))
+      parser.Parse(Environment.GetCommandLineArgs().Skip(1))
       Dim Action As EnumAction = EnumAction.None
       Dim sqlstring As String = ""
       ' Each action check throws if an earlier one already set Action, so any two action flags
@@ -125,10 +125,10 @@ Public Class CommandLineHandler
     Catch ex As ArgumentNullException
       ' This must stay above the ArgumentException catch, because ArgumentNullException derives
       ' from it. Here only the help is printed, without the message.
-      pArser.PrintHelp()
+      parser.PrintHelp()
     Catch ex As ArgumentException
       CommandLineTools.WriteExceptionToConsole(ex)
-      pArser.PrintHelp()
+      parser.PrintHelp()
     End Try
     ' This is reached after a completed action or an argument error. The Do routines call
     ' Environment.Exit(-1) on failure before control gets here.
