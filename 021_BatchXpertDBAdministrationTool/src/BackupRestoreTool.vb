@@ -75,12 +75,12 @@ Public Class BackupRestoreTool
 
         ' All four dialogs start in the backup folder. The click handlers also prepend this path
         ' to the suggested file name.
-        Dim IntallationPath As String = SeldaRio.BatchXpert.Environment.BxInstallation.GetBatchXpertDataBaseBackupPath
-        SaveFileDialog.InitialDirectory = IntallationPath
-        OpenFileDialog.InitialDirectory = IntallationPath
+        Dim BackupPath As String = SeldaRio.BatchXpert.Environment.BxInstallation.GetBatchXpertDataBaseBackupPath
+        SaveFileDialog.InitialDirectory = BackupPath
+        OpenFileDialog.InitialDirectory = BackupPath
 
-        SaveFileDialogBxBak.InitialDirectory = IntallationPath
-        OpenFileDialogBxBak.InitialDirectory = IntallationPath
+        SaveFileDialogBxBak.InitialDirectory = BackupPath
+        OpenFileDialogBxBak.InitialDirectory = BackupPath
 
     End Sub
 
