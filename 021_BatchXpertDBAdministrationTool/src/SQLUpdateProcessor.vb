@@ -105,17 +105,17 @@ Public Class SQLUpdateProcessor
 
                         Log.Debug("Processing Script file: " & f.FileName)
 
-                        Dim conn3 As SqlConnection = conn
-                        Dim cmd3 As SqlCommand = cmd
+                        Dim fileConn As SqlConnection = conn
+                        Dim fileCmd As SqlCommand = cmd
 
 
                         If f.ExcludeFromTransaction Then
                             Log.Debug(String.Format("Excluding script file '{0}' from Transaction", f.FileName))
-                            conn3 = New SqlConnection(_SQLConnection.ConnectionString)
-                            cmd3 = New SqlCommand("", conn3)
-                            cmd3.CommandTimeout = 120
+                            fileConn = New SqlConnection(_SQLConnection.ConnectionString)
+                            fileCmd = New SqlCommand("", fileConn)
+                            fileCmd.CommandTimeout = 120
                             Log.Debug("Opening Temporary Connection of excluded script file")
-                            conn3.Open()
+                            fileConn.Open()
                         End If
 
 
@@ -129,30 +129,30 @@ Public Class SQLUpdateProcessor
                         Log.Debug("Splitting Script into " & Blocks.Length & " Blocks")
                         Try
                             For Each s As String In Blocks
-                                Dim conn2 As SqlConnection = conn3
-                                Dim cmd2 As SqlCommand = cmd3
+                                Dim blockConn As SqlConnection = fileConn
+                                Dim blockCmd As SqlCommand = fileCmd
                                 ' SQL Server does not allow CREATE DATABASE or ALTER DATABASE
                                 ' inside a user transaction, so such blocks need a separate
                                 ' connection.
                                 Dim excludeBlock As Boolean = ScriptBlockMustExcludeFromTransaction(s)
 
                                 If excludeBlock Then
-                                    conn2 = New SqlConnection(_SQLConnection.ConnectionString)
-                                    cmd2 = New SqlCommand("", conn2)
-                                    cmd2.CommandTimeout = 120
+                                    blockConn = New SqlConnection(_SQLConnection.ConnectionString)
+                                    blockCmd = New SqlCommand("", blockConn)
+                                    blockCmd.CommandTimeout = 120
                                     Log.Debug("Opening Temporary Connection of excluded script block")
-                                    conn2.Open()
+                                    blockConn.Open()
                                 End If
 
                                 _SQLError = Nothing
 
-                                cmd2.CommandText = s
-                                If Type.GetType("Mono.Runtime") Is Nothing Then cmd2.NotificationAutoEnlist = True ' not implemented by Mono's SqlClient
+                                blockCmd.CommandText = s
+                                If Type.GetType("Mono.Runtime") Is Nothing Then blockCmd.NotificationAutoEnlist = True ' not implemented by Mono's SqlClient
 
                                 Try
-                                    cmd2.ExecuteNonQuery()
+                                    blockCmd.ExecuteNonQuery()
                                 Catch
-                                    If excludeBlock AndAlso conn2.State = ConnectionState.Open Then conn2.Close()
+                                    If excludeBlock AndAlso blockConn.State = ConnectionState.Open Then blockConn.Close()
                                     Throw
                                 End Try
 
@@ -160,8 +160,8 @@ Public Class SQLUpdateProcessor
                                     Log.Debug("Closing Temporary Connection of excluded script block")
                                     ' Recorded only after the block succeeded, so a failed CREATE
                                     ' is not dropped later.
-                                    CheckIfDatabaseWasCreated(cmd2)
-                                    If conn2.State = ConnectionState.Open Then conn2.Close()
+                                    CheckIfDatabaseWasCreated(blockCmd)
+                                    If blockConn.State = ConnectionState.Open Then blockConn.Close()
                                 End If
 
                                 ' Messages that carry a nonzero class but did not throw are turned
@@ -174,7 +174,7 @@ Public Class SQLUpdateProcessor
                         Finally
                             If f.ExcludeFromTransaction Then
                                 Log.Debug("Closing Temporary Connection of excluded script file")
-                                If conn3.State = ConnectionState.Open Then conn3.Close()
+                                If fileConn.State = ConnectionState.Open Then fileConn.Close()
                             End If
                         End Try
 
