@@ -220,9 +220,9 @@ Public Class SQLUpdateProcessor
             ' failed.
             If msg.Class <> 0 Then
                 _SQLError = msg
-                _Log.Error(e.Message)
+                _Log.Error(msg.Message)
             Else
-                _Log.Debug(e.Message)
+                _Log.Debug(msg.Message)
             End If
         Next
     End Sub
