@@ -125,6 +125,29 @@ Public Class FieldbusDiagnosticTests
         Assert.NotNull(about)
     End Sub
 
+    <Fact>
+    Public Sub ARefreshAfterTheNetworksFailedToLoadShowsTheCpu()
+        ' The station lists can't be read: loading the networks fails (its error dialog is closed), none is selected.
+        _StandIns.WriteSeed(station5Ok:=False, stationLists:=False)
+        Dim closer As New Windows.Forms.Timer With {.Interval = 200}
+        AddHandler closer.Tick, Sub()
+                                    Dim shown As Form = Application.OpenForms.OfType(Of SeldaRio.Forms.ExceptionDialog)().FirstOrDefault()
+                                    If shown IsNot Nothing Then closer.Stop() : shown.Close()
+                                End Sub
+        closer.Start()
+        Dim form As MainForm = Open("/PlcNo=2")
+        Assert.Null(Field(Of ToolStripComboBox)(form, "cbInterface").SelectedItem)
+
+        Field(Of ToolStripMenuItem)(form, "OnceToolStripMenuItem").PerformClick()
+        Dim tiles As Control.ControlCollection = Field(Of FlowLayoutPanel)(Field(Of FieldbusStationsView)(form, "FieldbusStationGraphView1"), "FlowPanel").Controls
+        Dim until As Date = Date.Now.AddSeconds(8)
+        While tiles.Count = 0 AndAlso Date.Now < until
+            Thread.Sleep(50)
+            Application.DoEvents()
+        End While
+        Assert.IsType(Of CpuView)(tiles.Cast(Of Control)().Single())
+    End Sub
+
     Public Sub Dispose() Implements IDisposable.Dispose
         For Each f In Application.OpenForms.Cast(Of Form)().ToArray()
             f.Close()

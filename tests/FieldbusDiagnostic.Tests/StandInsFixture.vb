@@ -57,9 +57,10 @@ Public NotInheritable Class StandInsFixture
     ''' <summary>
     ''' (Re)writes the PLC's diagnostic lists: station 3 has an input module (slot 4, byte 0); station 5 an input
     ''' module (slot 4, byte 16) and an output module with an error (slot 5, byte 20); LEDs SF (fast), RUN and BF1
-    ''' (slow) lit. The file is replaced in one step, so the running stand-in never reads half of it.
+    ''' (slow) lit. Without station lists (0x0094) no network's stations can be read. The file is replaced in one
+    ''' step, so the running stand-in never reads half of it.
     ''' </summary>
-    Public Sub WriteSeed(station5Ok As Boolean)
+    Public Sub WriteSeed(station5Ok As Boolean, Optional stationLists As Boolean = True)
         Dim bitmap As String = " 00 00 00 00 00 00 00 00 00 00 00 00 00 00 00"
         Dim lines As String() = {
             "CPU 0 2",
@@ -83,7 +84,7 @@ Public NotInheritable Class StandInsFixture
             "SZL 0074 0000 00 0B 01 02",
             "SZL 0074 0000 00 0C 00 00"}
         Dim temp As String = _SeedFile & ".new"
-        File.WriteAllLines(temp, lines)
+        File.WriteAllLines(temp, lines.Where(Function(l) stationLists OrElse Not l.StartsWith("SZL 0094")))
         If File.Exists(_SeedFile) Then File.Replace(temp, _SeedFile, Nothing) Else File.Move(temp, _SeedFile)
     End Sub
 
