@@ -106,7 +106,7 @@ Public Class DataBaseDetailViewDialog
 
     Private Sub DataBaseDetailViewDialog_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
-            If Data.isDirty Then
+            If Data.isDirty AndAlso LoginHelper.HasRight(BatchXpert.UserRights.EditDataBaseSettings) Then
                 If MsgBox(LocalizedTextUnsavedChanges.ToString, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     Data.Save()
                 End If
