@@ -40,4 +40,21 @@ Public Class DetailViewTests
             Assert.Equal("Inlet valve", _Db.Scalar("SELECT TEXT_0 FROM BC_ACT WHERE BC_PLC_NO = 1 AND NO = 1"))
         End Using
     End Sub
+
+    <Fact>
+    Public Sub LoggingOutAfterAnEditDisablesSave()
+        SetCommandLine("/User=engineer", "/TableName=BC_ACT", "/NO=1", "/PLC=1")
+        Using dialog As New DataBaseDetailViewDialog()
+            dialog.Show()
+            Application.DoEvents()
+            Dim text As TextBox = Field(Of TextBox)(Field(Of ControlModuleView)(dialog, "_ControlModuleViewvb1"), "_comment_textBox")
+            text.Text = "checked"
+            text.DataBindings("Text").WriteValue()
+            Dim save As ToolStripButton = Field(Of ToolStripButton)(dialog, "_ToolStripButtonSave")
+            Assert.True(save.Enabled)
+
+            Field(Of ToolStripButton)(dialog, "_ToolStripButtonLogout").PerformClick()
+            Assert.False(save.Enabled)
+        End Using
+    End Sub
 End Class
