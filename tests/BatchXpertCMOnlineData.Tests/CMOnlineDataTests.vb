@@ -77,7 +77,43 @@ Public Class CMOnlineDataTests
         ' Find: the next row whose text starts with "T1".
         window.Invoke(Sub() list.FindNext("T1"))
         Assert.Equal("T101", CStr(window.Invoke(Function() list.SelectedItems.Single().Text)))
-        Close(window, ui)
+        ' From the last row there is nothing further: the selection stays.
+        Try
+            window.Invoke(Sub() list.FindNext("R1"))
+            window.Invoke(Sub() list.FindNext("R1"))
+            Assert.Equal("R1", CStr(window.Invoke(Function() list.SelectedItems.Single().Text)))
+        Finally
+            Close(window, ui)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AUnitWithAnOperatorMessageIsShownBlue()
+        ' Unit R1 has an operator message (DB26.DBX19.2).
+        Dim plc As New SeldaRio.PLC.S7.S7Connection()
+        plc.Settings.TCPSettings.Address = CStr(_Plant.Sql.Query("BatchConfig", "SELECT PLC_ADDRESS FROM BC_PLCS WHERE NO = 1").Single()(0))
+        plc.Settings.CpuSlot = 2
+        plc.Connect()
+        Dim message As New SeldaRio.PLC.S7.S7Value("OpMsg", "DB26.DBB19") With {.Value = 4}
+        plc.WriteValue(message)
+        Dim ui As Thread = Nothing
+        Dim window As Main = Nothing
+        Try
+            window = Open(ui)
+            Dim tree As TreeView = CType(window.Invoke(Function() Find(Of TreeView)(window)), TreeView)
+            Dim view As ListView = CType(window.Invoke(Function() Find(Of ListView)(Find(Of CMListView)(window))), ListView)
+            Dim rows As Func(Of String()) = Function() CType(window.Invoke(Function() view.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text & " " & i.SubItems(2).Text & " " & i.BackColor.Name).ToArray()), String())
+            window.Invoke(Sub()
+                              tree.SelectedNode = tree.Nodes(1)
+                              Find(Of Ribbon)(window).Tabs(0).Panels(0).Items(0).PerformClick()
+                          End Sub)
+            WaitFor(Function() rows()(4) = "R1 Op. Message Blue", Function() String.Join("|", rows()))
+        Finally
+            message.Value = 0
+            plc.WriteValue(message)
+            plc.Disconnect()
+            If window IsNot Nothing Then Close(window, ui)
+        End Try
     End Sub
 
     <Fact>
