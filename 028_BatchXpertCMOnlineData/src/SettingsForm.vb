@@ -36,6 +36,7 @@ Public Class SettingsForm
         fontDialog.Font = My.Settings.DetailViewFont
         If fontDialog.ShowDialog() = DialogResult.OK Then
             My.Settings.DetailViewFont = fontDialog.Font
+            numericUpDownDVFontSize.Value = CDec(fontDialog.Font.Size)
             ' Ribbon fonts keep their own family but stay one point above the detail view, e.g. 9
             ' gives 10.
             My.Settings.RibbonFont = New Font(My.Settings.RibbonFont.FontFamily.Name, fontDialog.Font.Size + 1)
