@@ -45,6 +45,17 @@ Public Class MultiMonitorTests
     End Sub
 
     <Fact>
+    Public Sub AnUnreadableSettingsFileClosesTheEditorInsteadOfOfferingDefaults()
+        Directory.CreateDirectory(Path.Combine(_GaldaTia.DataFolder, "MultiMon"))
+        File.WriteAllText(Path.Combine(_GaldaTia.DataFolder, "MultiMon", "Settings.xml"), "<MultiMonitorSettings><MultiMonitor>")
+        Dim editor As New ConfigDialog
+        editor.Show()
+        Application.DoEvents()
+        Assert.False(editor.Visible)
+        editor.Dispose()
+    End Sub
+
+    <Fact>
     Public Sub RuntimeModeCopiesTheNewerVisuGpAndStartsThePrimaryHmi()
         Dim settings As New MultiMonitorSettings
         Dim row = settings.MultiMonitor.NewMultiMonitorRow
