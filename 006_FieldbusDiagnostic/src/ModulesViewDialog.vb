@@ -32,14 +32,14 @@ Public Class ModulesViewDialog
 
     Private Sub AdjustGraphicViewHeight()
 
-        Dim singleLineHeight As Integer = 72
-        Dim buttonSize As Integer = 280
+        Dim buttonWidth As Integer = 72
+        Dim lineHeight As Integer = 280
         Dim AvailableWidth As Integer = Me.DpModulesView1.Width
         ' Example: width 720 gives 10 per line. 25 modules give floor(2.5)+1 = 3 lines and an 840
         ' px splitter. An exact multiple still adds a line: 20 modules also give 3.
-        Dim buttonsForEachLine As Integer = CInt(Math.Max(1, Math.Floor(AvailableWidth / singleLineHeight)))
-        Dim linesRequiredBy5056s As Double = Math.Floor(Me.Station.Modules.Count / buttonsForEachLine) + 1
-        Dim controlHeightNeeded As Double = linesRequiredBy5056s * buttonSize
+        Dim buttonsForEachLine As Integer = CInt(Math.Max(1, Math.Floor(AvailableWidth / buttonWidth)))
+        Dim linesRequired As Double = Math.Floor(Me.Station.Modules.Count / buttonsForEachLine) + 1
+        Dim controlHeightNeeded As Double = linesRequired * lineHeight
         Me.SplitContainer2.SplitterDistance = CInt(controlHeightNeeded)
 
     End Sub
