@@ -17,7 +17,6 @@ Public Class CMXlsxExporter
         Me.CancelationPending = False
         ' The directory must exist before ExcelPackage can save to this path.
         If Not Me.Filename.Directory.Exists Then Me.Filename.Directory.Create()
-        Dim ds = New TagValuesDataSet
 
         Using xlsxPackage As New OfficeOpenXml.ExcelPackage(Me.Filename)
             Dim xlsxWorkbook = xlsxPackage.Workbook
@@ -61,7 +60,6 @@ Public Class CMXlsxExporter
 
     Public Overrides Sub ExportModule(ByVal cm As SeldaRio.BatchXpert.PLC.ControlModules.CMBase)
         If Not Me.Filename.Directory.Exists Then Me.Filename.Directory.Create()
-        Dim ds = New TagValuesDataSet
 
         Using xlsxPackage As New OfficeOpenXml.ExcelPackage(Me.Filename)
             Dim existingSheet As OfficeOpenXml.ExcelWorksheet = Nothing
