@@ -19,7 +19,7 @@ Public Class BaseMaterialListTreeNode
 
         LoadChildren(TypedViewModel)
 
-        ContextMenuStrip = DirectCast(New MaterialsTreeNodeContextMenu, System.Windows.Forms.ContextMenuStrip)
+        ContextMenuStrip = New MaterialsTreeNodeContextMenu
 
         ' The node reloads its children when the shared MaterialGrouping setting changes.
         AddHandler My.Settings.PropertyChanged, AddressOf Settings_PropertyChanged 'Notices if the materialgrouping option has changed and thus reloads the tree under this node as appropriate
@@ -57,6 +57,12 @@ Public Class BaseMaterialListTreeNode
     ''' If so, reloads all items and their children (i.e. basematerials).
     ''' </summary>
     Private Sub Settings_PropertyChanged(sender As Object, e As System.ComponentModel.PropertyChangedEventArgs)
+
+        ' A node that is no longer part of a tree stops listening to the shared settings.
+        If TreeView Is Nothing Then
+            RemoveHandler My.Settings.PropertyChanged, AddressOf Settings_PropertyChanged
+            Return
+        End If
 
         ' Changes to any other setting leave the children as they are.
         If e.PropertyName = "MaterialGrouping" Then

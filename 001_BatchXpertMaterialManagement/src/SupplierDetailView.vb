@@ -66,9 +66,14 @@ Public Class SupplierDetailView
     RefreshContactsUserRights()
   End Sub
 
+  Private Sub SupplierDetailView_Disposed(ByVal sender As Object, ByVal e As EventArgs) Handles Me.Disposed
+    RemoveHandler Globals.LoginManager.CurrentUserChanged, AddressOf LoginManger_CurrentUserChanged
+  End Sub
+
   Private Sub RefreshContactsUserRights()
     ' The rights are set on the view itself, so grid and navigator refuse adding, editing or
     ' deleting without them.
+    If dvSupplierContacts Is Nothing Then Return
     dvSupplierContacts.AllowNew = Globals.LoginManager.CurrentUserHasRight("MAT.ADD_SUPPLIER_CONTACT")
     dvSupplierContacts.AllowEdit = Globals.LoginManager.CurrentUserHasRight("MAT.EDIT_SUPPLIER_CONTACT")
     dvSupplierContacts.AllowDelete = Globals.LoginManager.CurrentUserHasRight("MAT.REMOVE_SUPPLIER_CONTACT")

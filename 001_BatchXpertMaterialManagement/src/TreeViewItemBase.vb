@@ -37,6 +37,19 @@ Public Class TreeViewItemBase
         RefreshView()
     End Sub
 
+    Private Sub ReleaseChildren()
+        For Each node As Object In Nodes
+            ReleaseNode(node)
+        Next
+    End Sub
+    Private Shared Sub ReleaseNode(node As Object)
+        Dim item As TreeViewItemBase = TryCast(node, TreeViewItemBase)
+        If item Is Nothing Then Return
+        RemoveHandler item.ViewModel.ModelDataChanged, AddressOf item.ViewModel_ModelDataChanged
+        RemoveHandler UICultureChanger.UICultureChanged, AddressOf item.CultureChanger_CurrentCultureChanged
+        item.UnBindChildren()
+    End Sub
+
 #Region "Bind Child Elements"
 
     'Bind Child Elements ++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++++
@@ -83,7 +96,7 @@ Public Class TreeViewItemBase
             'Add Nodes by Filter
             For ii As Integer = 0 To dv.Count - 1
                 Dim drv As DataRowView = dv.Item(ii)
-                Dim vm As ViewModelBase = VMCreate.Invoke(DirectCast(drv.Row, data.DataRow))
+                Dim vm As ViewModelBase = VMCreate.Invoke(drv.Row)
                 Nodes.Add(vm.TreeNodeView)
             Next
 
@@ -101,6 +114,7 @@ Public Class TreeViewItemBase
         If dv IsNot Nothing Then RemoveHandler dv.ListChanged, AddressOf OnDataView_ListChanged
 
         'Clear nodes to prevent rebinding
+        ReleaseChildren()
         Nodes.Clear()
 
         _VMCreate = Nothing
@@ -112,12 +126,13 @@ Public Class TreeViewItemBase
             Case System.ComponentModel.ListChangedType.ItemAdded
                 ' A new row gets a view model from the same factory and is inserted at its
                 ' position in the view.
-                Dim vm As ViewModelBase = VMCreate.Invoke(CType(DV.Item(e.NewIndex).Row, data.DataRow))
+                Dim vm As ViewModelBase = VMCreate.Invoke(DV.Item(e.NewIndex).Row)
                 Me.Nodes.Insert(e.NewIndex, vm.TreeNodeView)
 
             Case System.ComponentModel.ListChangedType.ItemDeleted
                 ' For a deleted item, NewIndex is the index the row had in the view, so the node
                 ' at that index is removed.
+                ReleaseNode(Me.Nodes(e.NewIndex))
                 Me.Nodes.RemoveAt(e.NewIndex)
 
             Case System.ComponentModel.ListChangedType.ItemMoved
@@ -129,6 +144,7 @@ Public Class TreeViewItemBase
             Case System.ComponentModel.ListChangedType.Reset
                 ' A reset only clears the nodes. They are not rebuilt until BindChildrenToDataView
                 ' runs again.
+                ReleaseChildren()
                 Me.Nodes.Clear()
         End Select
     End Sub

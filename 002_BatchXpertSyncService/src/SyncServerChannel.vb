@@ -76,16 +76,20 @@ Public Class SyncServerChannel
     Public Function Connect() As ISyncServer
         Try
             If State <> ServiceModel.CommunicationState.Closed Then
-                Return _SyncServer
+                Dim _Proxy = TryCast(_SyncServer, ServiceModel.ICommunicationObject)
+                If State <> ServiceModel.CommunicationState.Faulted AndAlso (_Proxy Is Nothing OrElse _Proxy.State < ServiceModel.CommunicationState.Closing) Then
+                    Return _SyncServer
+                End If
+                _Channel.Abort()
             End If
             Me._TimerServerCheck.Stop()
 
             If _Settings.EndpointAddress = "" Then
                 _Settings.EndpointAddress = "net.pipe://" & Environment.MachineName & "/" & SyncServerHost.SyncServerName
             End If
-            Dim superUri As New Uri(_Settings.EndpointAddress)
+            Dim endpointUri As New Uri(_Settings.EndpointAddress)
 
-            Select Case superUri.Scheme
+            Select Case endpointUri.Scheme
                 Case Uri.UriSchemeHttp
                     _Channel = New ServiceModel.DuplexChannelFactory(Of ISyncServer)(Me._CallbackHandler, New ServiceModel.WSDualHttpBinding, New ServiceModel.EndpointAddress(_Settings.EndpointAddress))
                 Case Uri.UriSchemeHttps
@@ -114,11 +118,15 @@ Public Class SyncServerChannel
             Return _SyncServer
 
         Catch ex As Exception
+            If _Channel IsNot Nothing Then
+                _Channel.Abort()
+            End If
             Throw
         End Try
     End Function
 
     Public Sub Disconnect()
+        Me._TimerServerCheck.Stop()
         _Channel.Close()
 
     End Sub

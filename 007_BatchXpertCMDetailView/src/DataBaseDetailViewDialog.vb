@@ -56,6 +56,7 @@ Public Class DataBaseDetailViewDialog
 
     Private Sub CurrentUserChanged(sender As Object, e As EventArgs)
         RefreshUser()
+        RefreshSaveButton()
     End Sub
 
     Private Sub RefreshUser()
@@ -105,7 +106,7 @@ Public Class DataBaseDetailViewDialog
 
     Private Sub DataBaseDetailViewDialog_FormClosing(sender As Object, e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If e.CloseReason = CloseReason.UserClosing Then
-            If Data.isDirty Then
+            If Data.isDirty AndAlso LoginHelper.HasRight(BatchXpert.UserRights.EditDataBaseSettings) Then
                 If MsgBox(LocalizedTextUnsavedChanges.ToString, MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                     Data.Save()
                 End If

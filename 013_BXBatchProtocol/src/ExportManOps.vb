@@ -153,22 +153,32 @@ Public Class ExportManOps
         ' Exited is raised on a worker thread only because EnableRaisingEvents is set below;
         ' EndExport marshals itself.
         AddHandler proc.Exited, Sub(sender, e)
+                                    proc.WaitForExit()
                                     EndExport()
+                                    proc.Dispose()
                                 End Sub
 
         proc.EnableRaisingEvents = True
 
-        proc.Start()
+        Try
+            proc.Start()
 
-        ' Asynchronous reading of standard error can only begin after Start.
-        proc.BeginErrorReadLine()
+            ' Asynchronous reading of standard error can only begin after Start.
+            proc.BeginErrorReadLine()
+            proc.BeginOutputReadLine()
+        Catch ex As Exception
+            WriteError(ex.Message)
+            WriteError(vbNewLine)
+            proc.Dispose()
+            EndExport()
+        End Try
 
     End Sub
 
     Private Sub ExportByRtfReport()
         Try
 
-            Dim manOps As Object = Nothing
+            Dim manOps As IList(Of ManOpEvent) = Nothing
 
             If RadioButtonSelected.Checked Then
                 manOps = selectedManOps
@@ -184,7 +194,7 @@ Public Class ExportManOps
                 manOps = Batch.GetBatch(Globals.BDE, CInt(NumericUpDownPrid.Value)).GetManualOperations()
             End If
 
-            With New RtfManOpReport(CType(manOps, IList(Of ManOpEvent)))
+            With New RtfManOpReport(manOps)
                 .Render()
                 .GetFileRenderer.SaveToDisk(FileNameSelectionTextBox.FileName)
             End With
@@ -236,7 +246,9 @@ Public Class ExportManOps
 
         ' The current selection can only be exported as RTF; the command-line tool gets no way to
         ' receive it.
-        RadioButtonSelected.DataBindings.Add(New Binding("Enabled", RadioButtonRtf, "Checked"))
+        Dim selectedBinding As New Binding("Enabled", RadioButtonRtf, "Checked")
+        AddHandler selectedBinding.Format, Sub(sender, e) e.Value = CBool(e.Value) AndAlso hasSelectedManOps
+        RadioButtonSelected.DataBindings.Add(selectedBinding)
 
     End Sub
 

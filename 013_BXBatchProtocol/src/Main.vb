@@ -42,13 +42,15 @@ Public Class Main
 #Region "PrivateMembers"
 
     Private Sub ErrorHandler(ByVal ex As Exception)
-        Dim d As New ExceptionDialog(ex)
-        d.ShowDialog()
+        Using d As New ExceptionDialog(ex)
+            d.ShowDialog()
+        End Using
     End Sub
 
     Private Sub ErrorHandler(ByVal ex As Exception, ByVal Message As String)
-        Dim d As New ExceptionDialog(ex, Message)
-        d.ShowDialog()
+        Using d As New ExceptionDialog(ex, Message)
+            d.ShowDialog()
+        End Using
     End Sub
 
     Private _Reports As New Dictionary(Of RibbonTab, ReportViewBase)
@@ -170,19 +172,23 @@ Public Class Main
             For Each t As RibbonTab In RibbonMain.Tabs
                 Dim Found As Boolean = False
                 For Each ShowOption In ShowOptions
-                    If t.Value.ToLower = ShowOption Then
+                    If t.Value.ToLower = ShowOption OrElse ShowOption = "all" Then
                         Found = True
                         Exit For
                     End If
                 Next
                 t.Visible = Found
             Next
+            Dim KeepCurrent As Boolean = False
             For Each ShowOption In ShowOptions
-                If CurrentReportView IsNot Nothing AndAlso CurrentReportView.ReportTab.Value.ToLower = ShowOption Then
+                If CurrentReportView IsNot Nothing AndAlso (CurrentReportView.ReportTab.Value.ToLower = ShowOption OrElse ShowOption = "all") Then
+                    KeepCurrent = True
                     Exit For
                 End If
             Next
-            CurrentReportView = Nothing
+            If Not KeepCurrent Then
+                CurrentReportView = Nothing
+            End If
         End If
 
         ' An unrecognised name leaves ActiveTab unchanged, but that tab is still made visible; the
@@ -295,7 +301,9 @@ Public Class Main
             Dim bcsd As New SeldaRio.BatchXpert.Forms.BxCultureSelectionDialog
             bcsd.ShowDialog()
             ' The current view reloads after the dialog closes, whatever was chosen.
-            CurrentReportView.RefreshData()
+            If CurrentReportView IsNot Nothing Then
+                CurrentReportView.RefreshData()
+            End If
         Catch ex As Exception
             ErrorHandler(ex)
         End Try
@@ -335,6 +343,7 @@ Public Class Main
                 Dim export As ExportManOps
                 export = New ExportManOps(view.SelectedBatch.Prid)
                 export.ShowDialog()
+                export.Dispose()
             Else
                 Dim fromView As ReportViewBase = _Reports(RibbonMain.ActiveTab)
                 Dim toView As ReportViewBase = _Reports(CType(e.ClickedItem.Tag, RibbonTab))

@@ -40,26 +40,46 @@ Public Class GPScriptExtensionManager
     ''' </summary>
     Public Sub start()
         SyncLock _StartupShutdownLock
+            Dim Connected As Boolean = False
             Try
                 If Running Then Return
+                _ExecuteValueItem = Nothing
+                _AliveValueItem = Nothing
                 _Log.Debug("Connecting to GaldaTia")
                 _GPIntf = New ApplicationIntf()
                 _GPIntf.ConnectToGp(Environment.CommandLine)
+                Connected = True
                 _Log.Debug("Setting up Evaluation Engine")
                 _Eval.AddEnvironmentFunctions(New BatchXpertExtensions(_GPIntf))
                 _Eval.AddEnvironmentFunctions(New CommonExtensions(_GPIntf))
                 _Log.Debug("Connecting to Execute Variable")
                 _ExecuteValueItem = GetOrCreateValueItem(_GPIntf, _GroupName, _ExecVarName)
                 AddHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged
-                _ExecuteValueItem.Mode = CType(3, ItemMode)
+                _ExecuteValueItem.Mode = ItemMode.Update
                 _Log.Debug("Connecting to Alive Variable")
                 _AliveValueItem = GetOrCreateValueItem(_GPIntf, _GroupName, _AliveVarName)
-                _AliveValueItem.Mode = CType(3, ItemMode)
+                _AliveValueItem.Mode = ItemMode.Update
                 AddHandler _AliveTimer.Elapsed, AddressOf OnAliveTimerElapsed
                 _AliveTimer.Start()
                 _Running = True
             Catch ex As Exception
                 _Log.Critical("Failed to initialize Script extension {0}", ex)
+                Try
+                    _AliveTimer.Stop()
+                    RemoveHandler _AliveTimer.Elapsed, AddressOf OnAliveTimerElapsed
+                    If _ExecuteValueItem IsNot Nothing Then
+                        RemoveHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged
+                        RemoveValueItem(_ExecuteValueItem)
+                    End If
+                    If _AliveValueItem IsNot Nothing Then RemoveValueItem(_AliveValueItem)
+                Catch cleanupEx As Exception
+                    _Log.Critical("Could not release Script extension items {0}", cleanupEx)
+                End Try
+                Try
+                    If Connected Then _GPIntf.DisconnectFromGp()
+                Catch cleanupEx As Exception
+                    _Log.Critical("Could not disconnect from GaldaTia {0}", cleanupEx)
+                End Try
                 Throw
             End Try
         End SyncLock
@@ -71,8 +91,8 @@ Public Class GPScriptExtensionManager
             ' The timer is stopped first so no new ticks write to the Alive item after it is
             ' removed.
             _AliveTimer.Stop()
-            _ExecuteValueItem.Mode = CType(0, ItemMode)
-            _AliveValueItem.Mode = CType(0, ItemMode)
+            _ExecuteValueItem.Mode = ItemMode.None
+            _AliveValueItem.Mode = ItemMode.None
             RemoveHandler _ExecuteValueItem.OnValue, AddressOf onExecVarValueChanged
             RemoveHandler _AliveTimer.Elapsed, AddressOf OnAliveTimerElapsed
             RemoveValueItem(_ExecuteValueItem)
