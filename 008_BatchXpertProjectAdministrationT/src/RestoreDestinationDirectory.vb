@@ -40,22 +40,20 @@ Public Class RestoreDestinationDirectory
 
     Private Sub BackupWorker_DoWork(ByVal sender As Object, ByVal e As System.ComponentModel.DoWorkEventArgs) Handles BackupWorker.DoWork
         Try
-            ' Errors are caught here, so RunWorkerCompleted always sees a normal finish.
             RestoreProject.RestoreToDirectory(CStr(e.Argument))
 
         Catch ex As Exception
             Log.Error(ex)
 
-            ' The error is handed to the completion handler so the dialog opens on the UI thread.
-            e.Result = ex
+            ' Passed on to RunWorkerCompleted so the dialog is shown on the UI thread.
+            Throw
         End Try
     End Sub
 
     Private Sub BackupWorker_RunWorkerCompleted(ByVal sender As Object, ByVal e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles BackupWorker.RunWorkerCompleted
         FindForm.Show()
-        Dim ex = TryCast(e.Result, Exception)
-        If ex IsNot Nothing Then
-            Dim exceptionDialog = New ExceptionDialog(ex)
+        If e.Error IsNot Nothing Then
+            Dim exceptionDialog = New ExceptionDialog(e.Error)
             exceptionDialog.ShowDialog()
         End If
         WizzardPageManager.GoToInitialPage()

@@ -158,13 +158,7 @@ Public Class DBLogEvent
             Event_ = New DBLogEvent(CDate(Data("TIME")), TextOrEmpty(Data("MESSAGE")), EventType, TextOrEmpty(Data("ORIGEN")))
         Else
             EventType = SeldaRio.Forms.MessageLogViewEvent.EnumEventType.Info
-            Dim message As String = ""
-            Dim origin As String = ""
-            ' DBNull in MESSAGE and ORIGEN becomes an empty string, as in the other
-            ' branches.
-            If Not TypeOf Data("MESSAGE") Is DBNull Then message = CStr(Data("MESSAGE"))
-            If Not TypeOf Data("ORIGEN") Is DBNull Then origin = CStr(Data("ORIGEN"))
-            Event_ = New DBLogEvent(CDate(Data("TIME")), message, EventType, origin)
+            Event_ = New DBLogEvent(CDate(Data("TIME")), TextOrEmpty(Data("MESSAGE")), EventType, TextOrEmpty(Data("ORIGEN")))
         End If
         Return Event_
     End Function

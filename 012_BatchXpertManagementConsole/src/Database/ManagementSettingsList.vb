@@ -200,9 +200,7 @@ Public Class ManagementSettingsList
 
             ' A Reset event carries no old items, so all rows and mappings are dropped at once.
             Case NotifyCollectionChangedAction.Reset
-                For Each listItem As ListViewItem In _ItemToSettingRelation.Values
-                    DirectCast(listItem, SettingListItem).Detach()
-                Next
+                DetachItems()
                 Me.ListView.Items.Clear()
                 _ItemToSettingRelation.Clear()
 
@@ -224,13 +222,17 @@ Public Class ManagementSettingsList
     Private Sub ReBuildList()
         Me.ListView.Items.Clear()
         Me.ListView.Groups.Clear()
-        For Each listItem As ListViewItem In _ItemToSettingRelation.Values
-            DirectCast(listItem, SettingListItem).Detach()
-        Next
+        DetachItems()
         _ItemToSettingRelation.Clear()
         _ApplicationGroups.Clear()
         For Each item As ManagementSettingBase In Settings
             AddItem(item)
+        Next
+    End Sub
+
+    Private Sub DetachItems()
+        For Each listItem As ListViewItem In _ItemToSettingRelation.Values
+            DirectCast(listItem, SettingListItem).Detach()
         Next
     End Sub
 
