@@ -48,6 +48,15 @@ Public Class CMOnlineDataTests
         Return window
     End Function
 
+    ''' <summary>A connection of the test's own to PLC 1, the plant's PLC stand-in.</summary>
+    Private Function ConnectPlc() As SeldaRio.PLC.S7.S7Connection
+        Dim plc As New SeldaRio.PLC.S7.S7Connection()
+        plc.Settings.TCPSettings.Address = CStr(_Plant.Sql.Query("BatchConfig", "SELECT PLC_ADDRESS FROM BC_PLCS WHERE NO = 1").Single()(0))
+        plc.Settings.CpuSlot = 2
+        plc.Connect()
+        Return plc
+    End Function
+
     Private Shared Sub Close(window As Main, ui As Thread)
         window.Invoke(Sub() window.Close())
         Assert.True(ui.Join(TimeSpan.FromSeconds(20)), "the window did not close")
@@ -90,10 +99,7 @@ Public Class CMOnlineDataTests
     <Fact>
     Public Sub AUnitWithAnOperatorMessageIsShownBlue()
         ' Unit R1 has an operator message (DB26.DBX19.2).
-        Dim plc As New SeldaRio.PLC.S7.S7Connection()
-        plc.Settings.TCPSettings.Address = CStr(_Plant.Sql.Query("BatchConfig", "SELECT PLC_ADDRESS FROM BC_PLCS WHERE NO = 1").Single()(0))
-        plc.Settings.CpuSlot = 2
-        plc.Connect()
+        Dim plc As SeldaRio.PLC.S7.S7Connection = ConnectPlc()
         Dim message As New SeldaRio.PLC.S7.S7Value("OpMsg", "DB26.DBB19") With {.Value = 4}
         plc.WriteValue(message)
         Dim ui As Thread = Nothing
@@ -129,10 +135,7 @@ Public Class CMOnlineDataTests
         WaitFor(Function() CBool(window.Invoke(Function() list.SelectedCMList.All(Function(i) i.PlcTagData.LastOnlineUpdate > DateTime.MinValue))))
 
         ' Meanwhile the PLC lost actuator 1's switch count (DB16.DInt24); the download writes back the 1500 read.
-        Dim plc As New SeldaRio.PLC.S7.S7Connection()
-        plc.Settings.TCPSettings.Address = CStr(_Plant.Sql.Query("BatchConfig", "SELECT PLC_ADDRESS FROM BC_PLCS WHERE NO = 1").Single()(0))
-        plc.Settings.CpuSlot = 2
-        plc.Connect()
+        Dim plc As SeldaRio.PLC.S7.S7Connection = ConnectPlc()
         Dim count As New SeldaRio.PLC.S7.S7Value("SwCntVal", "DB16.DInt24") With {.Value = 0}
         plc.WriteValue(count)
         window.BeginInvoke(Sub()

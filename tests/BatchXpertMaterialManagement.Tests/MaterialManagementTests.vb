@@ -99,6 +99,15 @@ Public Class MaterialManagementTests
         SelectNode("Pale malt")
         AnswerNewDialog("Vienna malt")
         Item(Of RibbonButton)("RibbonButtonNew").PerformClick()
+        ' Print preview after New takes the newly opened view.
+        Dim failed As String = Nothing
+        Answer(Of SeldaRio.Forms.ExceptionDialog)(Sub(dlg)
+                                                     failed = dlg.Text
+                                                     dlg.Close()
+                                                 End Sub)
+        Answer(Of PrintPreviewDialog)(Sub(dlg) dlg.Close())
+        Item(Of RibbonButton)("RibbonButtonPreview").PerformClick()
+        Assert.Null(failed)
         Item(Of RibbonButton)("RibbonButtonSave").PerformClick()
         _Main.Dispose()
 
@@ -231,23 +240,6 @@ Public Class MaterialManagementTests
         Dim name = CType(_Main.Controls.Find("TextBoxText_0", True).Single(), TextBox)
         Assert.True(name.ReadOnly)
         Assert.False(Item(Of RibbonButton)("RibbonButtonNew").Enabled)
-    End Sub
-
-    <Fact>
-    Public Sub Preview_AfterNew_ShowsTheOpenView()
-        Assert.True(LoginManager.Instance.Login("editor", "editor-pw"))
-        SelectNode("Pale malt")
-        AnswerNewDialog("Vienna malt")
-        Item(Of RibbonButton)("RibbonButtonNew").PerformClick()
-        Dim failed As String = Nothing
-        Answer(Of SeldaRio.Forms.ExceptionDialog)(Sub(dlg)
-                                                     failed = dlg.Text
-                                                     dlg.Close()
-                                                 End Sub)
-        Answer(Of PrintPreviewDialog)(Sub(dlg) dlg.Close())
-        Item(Of RibbonButton)("RibbonButtonPreview").PerformClick()
-
-        Assert.Null(failed)
     End Sub
 
     <Fact>
