@@ -349,6 +349,15 @@ Public Class FileSyncManager
         Return Path.GetFullPath(fullPath).StartsWith(basePath, StringComparison.OrdinalIgnoreCase)
     End Function
 
+    ''' <summary>
+    ''' A name from a peer starts with a placeholder such as "&lt;VisuDir&gt;" and must resolve inside the folder that
+    ''' the placeholder stands for. An absolute name, or one that climbs out with "..", does not.
+    ''' </summary>
+    Private Function IsInsidePlaceholderDirectory(fileName As String) As Boolean
+        Dim placeholder = fileName.Substring(0, fileName.IndexOf(">"c) + 1)
+        Return placeholder.StartsWith("<") AndAlso IsInsideDirectory(ExpandFileNameToLoacalFileName(fileName), ExpandFileNameToLoacalFileName(placeholder))
+    End Function
+
     Private Sub TransferFile(srv As IFileTransferService, sourceFileName As String, destinationFilename As String)
         _Log.Debug("Beginning to transfer file '{0}' from server", sourceFileName)
         ' The first fragment comes with BeginFileDownload. The rest are fetched by token while
@@ -461,6 +470,12 @@ Public Class FileSyncManager
             End If
             'create a backupFileName
             Dim tmpBackupFile = CreateLocalBackupNameForFile(fileName, tmp.LastWriteTimeUtc)
+            ' The name comes from the peer: as on the download side, the file must stay inside the folder of its
+            ' placeholder and the copy inside SyncDirectory.
+            If Not IsInsidePlaceholderDirectory(fileName) OrElse Not IsInsideDirectory(tmpBackupFile.FullName, SyncDirectory.FullName) Then
+                _Log.Warning("The requested file '{0}' is outside of its folder", fileName)
+                Return Nothing
+            End If
             'check if file allready exists
             If Not tmpBackupFile.Exists Then
                 If Not tmpBackupFile.Exists Then
@@ -503,6 +518,11 @@ Public Class FileSyncManager
             Dim lastdate = GetLastDirectoryChange(directory)
             'create a backupDirectoryName
             Dim tmpBackupDir = CreateLocalBackupNameForDirectory(directory, lastdate)
+            ' Checked as in RequestFileBackup.
+            If Not IsInsidePlaceholderDirectory(directory) OrElse Not IsInsideDirectory(tmpBackupDir.FullName, SyncDirectory.FullName) Then
+                _Log.Warning("The requested Directory '{0}' is outside of its folder", directory)
+                Return Nothing
+            End If
             'check if file allready exists
             If Not tmpBackupDir.Exists Then
                 tmpBackupDir.Create()

@@ -54,6 +54,13 @@ Public Class SyncServiceTests
     End Sub
 
     <Fact>
+    Public Sub BackupRequestOutsideItsFolderIsRefused()
+        ' A peer asks for a file or folder beside the project: nothing is copied or served.
+        Assert.Null(F.Service.RequestFileBackup("<VisuDir>\..\..\Installation\BatchXpert.config"))
+        Assert.Null(F.Service.RequestDirectoryBackup("<BxProjDir>\..\Installation"))
+    End Sub
+
+    <Fact>
     Public Sub SecondStartWithShutdownEndsTheRunningNode()
         ' A node of its own (on C's SQL Server stand-in), ended the way the launcher ends it.
         Dim d As SyncFixture.Node = F.NewNode("D", "P-2", F.C.SqlPort)
