@@ -283,19 +283,20 @@ Public Class DatabaseSyncManager
         _Log.Debug("Beginning to transfer file '{0}' from server", sourceFileName)
         Dim FirstFragment As FileFragment = srv.BeginFileDownload(sourceFileName)
         Dim targetfile As New IO.FileInfo(destinationFilename)
-        Dim TargetStream As IO.FileStream = targetfile.Create()
+        ' Closed also when a fragment fails, so the next transfer can write the file again.
+        Using TargetStream As IO.FileStream = targetfile.Create()
 
-        Dim data As Byte()
-        data = Convert.FromBase64String(FirstFragment.DataBase64)
-        TargetStream.Write(data, FirstFragment.FragmentOffset, data.Length)
-        _BytesRecived += data.Length
-        While FirstFragment.MoreData
-            FirstFragment = srv.DownloadFragment(FirstFragment.token)
+            Dim data As Byte()
             data = Convert.FromBase64String(FirstFragment.DataBase64)
-            TargetStream.Write(data, 0, data.Length)
+            TargetStream.Write(data, FirstFragment.FragmentOffset, data.Length)
             _BytesRecived += data.Length
-        End While
-        TargetStream.Close()
+            While FirstFragment.MoreData
+                FirstFragment = srv.DownloadFragment(FirstFragment.token)
+                data = Convert.FromBase64String(FirstFragment.DataBase64)
+                TargetStream.Write(data, 0, data.Length)
+                _BytesRecived += data.Length
+            End While
+        End Using
         _Log.Debug("Transfer finished for file '{0}' from server and saved as '{1}'", sourceFileName, destinationFilename)
     End Sub
 

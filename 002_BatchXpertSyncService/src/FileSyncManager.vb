@@ -365,24 +365,24 @@ Public Class FileSyncManager
         Dim frag = srv.BeginFileDownload(sourceFileName)
 
         Dim tmpInfo As New FileInfo(destinationFilename)
-        ' Create truncates an existing file of the same name.
-        Dim fs = tmpInfo.Create()
-        Dim c = Convert.FromBase64String(frag.DataBase64)
-        fs.Write(c, frag.FragmentOffset, c.Length)
+        ' Create truncates an existing file of the same name. The file is closed also when a fragment fails.
+        Using fs = tmpInfo.Create()
+            Dim c = Convert.FromBase64String(frag.DataBase64)
+            fs.Write(c, frag.FragmentOffset, c.Length)
 
-        ' Counts decoded bytes, not Base64 text. The total is reset only in Start.
-        _BytesRecived += c.Length
-
-        While frag.MoreData
-            frag = srv.DownloadFragment(frag.token)
-            c = Convert.FromBase64String(frag.DataBase64)
-            fs.Write(c, 0, c.Length)
-
+            ' Counts decoded bytes, not Base64 text. The total is reset only in Start.
             _BytesRecived += c.Length
-        End While
+
+            While frag.MoreData
+                frag = srv.DownloadFragment(frag.token)
+                c = Convert.FromBase64String(frag.DataBase64)
+                fs.Write(c, 0, c.Length)
+
+                _BytesRecived += c.Length
+            End While
 
 
-        fs.Close()
+        End Using
 
         _Log.Debug("Transfer finished for file '{0}' from server and saved as '{1}'", sourceFileName, destinationFilename)
     End Sub

@@ -61,6 +61,38 @@ Public Class SyncServiceTests
     End Sub
 
     <Fact>
+    Public Sub TransferThatBreaksOffLeavesTheFileClosed()
+        ' The peer goes away after the first fragment: the file that was begun can be opened and written again.
+        Dim target As String = Path.Combine(F.A.Folder, "Tmp", "broken.bak")
+        For Each field In {"BatchConfigSync", "VisuFileSync"}
+            Dim manager = GetType(BatchXpert_SyncService.SyncService).GetField(field, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(F.Service)
+            Dim transfer = manager.GetType().GetMethod("TransferFile", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+            Assert.Throws(Of Reflection.TargetInvocationException)(Function() transfer.Invoke(manager, {New BrokenTransfer, "broken.bak", target}))
+            File.Open(target, FileMode.Create, FileAccess.ReadWrite, FileShare.None).Close()
+        Next
+    End Sub
+
+    ''' <summary>a peer's file transfer service that sends one fragment and then fails</summary>
+    Private Class BrokenTransfer
+        Implements BatchXpert_SyncService.IFileTransferService
+        Public Function BeginFileDownload(name As String) As BatchXpert_SyncService.FileFragment Implements BatchXpert_SyncService.IFileTransferService.BeginFileDownload
+            Return New BatchXpert_SyncService.FileFragment With {.DataBase64 = "AAAA", .MoreData = True}
+        End Function
+        Public Function DownloadFragment(token As Guid) As BatchXpert_SyncService.FileFragment Implements BatchXpert_SyncService.IFileTransferService.DownloadFragment
+            Throw New ServiceModel.CommunicationException("the peer went away")
+        End Function
+        Public Function ResumeFileDownload(name As String, offset As Integer) As BatchXpert_SyncService.FileFragment Implements BatchXpert_SyncService.IFileTransferService.ResumeFileDownload
+            Throw New NotSupportedException()
+        End Function
+        Public Function GetFileNames(folder As String) As String() Implements BatchXpert_SyncService.IFileTransferService.GetFileNames
+            Throw New NotSupportedException()
+        End Function
+        Public Function GetDirectoryNames(folder As String) As String() Implements BatchXpert_SyncService.IFileTransferService.GetDirectoryNames
+            Throw New NotSupportedException()
+        End Function
+    End Class
+
+    <Fact>
     Public Sub SecondStartWithShutdownEndsTheRunningNode()
         ' A node of its own (on C's SQL Server stand-in), ended the way the launcher ends it.
         Dim d As SyncFixture.Node = F.NewNode("D", "P-2", F.C.SqlPort)
