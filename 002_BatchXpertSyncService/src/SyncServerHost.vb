@@ -33,7 +33,11 @@ Public Class SyncServerHost
             ' Add application endpoint to enable service discoverability
             Dim TcpBinding As New ServiceModel.NetTcpBinding
             TcpBinding.Security.Mode = ServiceModel.SecurityMode.None
-            _Host.AddServiceEndpoint(GetType(ISyncServer), TcpBinding, SyncServerName)
+            Dim TcpEndpoint = _Host.AddServiceEndpoint(GetType(ISyncServer), TcpBinding, SyncServerName)
+            ' The scope that a search by host name (SyncServerDiscoverer.FindByHost) asks for.
+            Dim TcpDiscovery As New ServiceModel.Discovery.EndpointDiscoveryBehavior
+            TcpDiscovery.Scopes.Add(New Uri("net.tcp://" & NodeAddress.HostName))
+            TcpEndpoint.Behaviors.Add(TcpDiscovery)
             Log.Debug("TCPEndpoint Created")
 
             Try
