@@ -210,9 +210,10 @@ namespace SeldaRio.Tests
         }
 
         [Fact]
-        public void NotifyingBackgroundWorkerTask_EndCancel_returns_after_a_failed_run()
+        public void NotifyingBackgroundWorkerTask_EndCancel_returns_with_no_run_and_after_a_failed_run()
         {
             var task = new FailingTask();
+            Assert.True(System.Threading.Tasks.Task.Run(() => task.Cancel()).Wait(TimeSpan.FromSeconds(30)), "Cancel with no work running still waits");
             Assert.Throws<InvalidOperationException>(() => task.DoWork(new System.ComponentModel.DoWorkEventArgs(null)));
             Assert.True(System.Threading.Tasks.Task.Run(() => task.EndCancel()).Wait(TimeSpan.FromSeconds(30)), "EndCancel still waits");
             Assert.False(task.Canceling);

@@ -70,9 +70,8 @@ namespace SeldaRio.Threading
 
         public void BeginCancel()
         {
-            // Resetting before raising the flag means a later EndCancel blocks until DoWork
-            // signals the handle again.
-            _CancelHandle.Reset();
+            // Only raises the flag: the handle is reset by DoWork while work runs, so a later
+            // EndCancel blocks until that work returns and returns at once when none runs.
             _Canceling = true;
         }
 
@@ -97,10 +96,10 @@ namespace SeldaRio.Threading
         #region "IBackgroundRunable"
         public void DoWork(System.ComponentModel.DoWorkEventArgs e)
         {
-            // Clears any earlier cancel request so a new run starts fresh, then signals again on
-            // exit to release waiters.
+            // Clears any earlier cancel request so a new run starts fresh and holds EndCancel while
+            // it runs, then signals again on exit to release waiters.
             _Canceling = false;
-            _CancelHandle.Set();
+            _CancelHandle.Reset();
             try
             {
                 OnDoWork(e);
