@@ -126,6 +126,8 @@ Public Class ReportTests
             Assert.Contains("Batch trace", content)
             Assert.Contains("Fake Program", content)
         Next
+        ' The HTML of a report not rendered yet is rendered first.
+        Assert.Contains("Fake Program", New RtfBatchTraceReport(batch).GetHtmlRenderer().GetHtml())
     End Sub
 
     ''' <summary>

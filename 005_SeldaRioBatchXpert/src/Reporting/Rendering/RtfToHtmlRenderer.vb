@@ -13,6 +13,8 @@ Namespace SeldaRio.BatchXpert.Reporting.Rendering
         ''' becomes five non-breaking spaces.
         ''' </summary>
         Public Function GetHtml() As String Implements IhtmlRenderer.GetHtml
+            ' Like the other renderers, it renders a report that is not rendered yet first.
+            If Not _report.IsRendered Then _report.RenderWithDialog()
             ' Convert the RTF string to a HTML string
             Dim converter As New Itenso.Rtf2Html.Rtf2Html
             converter.settings.EmbedImage = True
