@@ -182,6 +182,20 @@ namespace SeldaRio.BatchXpert.DataBase.Tests
         }
 
         [Fact]
+        public void AreaCountIsCheckedAgainstTheAreaCountLimit()
+        {
+            Insert("UPDATE BC_LIMITS SET [LIMIT] = 1 WHERE NO = 11");
+            _config.Load();
+            var data = _config.DataSet;
+
+            data.LimitValidationDisabled = true;
+            data.BC_AREAS.AddBC_AREASRow(2, "Cellar", null, null);
+            Assert.Contains(BatchConfigConsistencyChecker.DeepCheck(data), e => e is SystemConfigLimitViolationError);
+            data.LimitValidationDisabled = false;
+            Assert.Throws<BatchConfigLimitException>(() => data.BC_AREAS.AddBC_AREASRow(3, "Store", null, null));
+        }
+
+        [Fact]
         public void DataSet_ChangedSetpointRaisesRecipeVersion()
         {
             _config.Load();

@@ -332,7 +332,7 @@ namespace SeldaRio.BatchXpert.DataBase {
 
             if (e.Action == System.Data.DataRowAction.Add)
             {
-                var limit = this.BC_LIMITS.FindByNO(10);
+                var limit = this.BC_LIMITS.FindByNO(11);
                 if (limit == null)
                     return;
 

@@ -277,7 +277,7 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
                         }
                     case 11:
                         {
-                            return "the maximum allowed count of PLCs is reached. Check your License, and/or your Configuration'";
+                            return "the maximum allowed count of Batch Areas is reached. Check your License, and/or your Configuration'";
                         }
 
                     default:
@@ -375,13 +375,13 @@ namespace SeldaRio.BatchXpert.DataBase.BatchConfiguration.ConsistencyCheck
                     returnValue.Add(new SystemConfigLimitViolationError(LimitCheckId));
                 LimitCheckId = 10;
                 Limit = ConfigDataset.BC_LIMITS.FindByNO(LimitCheckId);
-                rows = ConfigDataset.BC_AREAS.Select();
+                rows = ConfigDataset.BC_PLCS.Select();
                 if (rows.Length > Limit.LIMIT)
                     returnValue.Add(new SystemConfigLimitViolationError(LimitCheckId));
 
                 LimitCheckId = 11;
                 Limit = ConfigDataset.BC_LIMITS.FindByNO(LimitCheckId);
-                rows = ConfigDataset.BC_PLCS.Select();
+                rows = ConfigDataset.BC_AREAS.Select();
                 if (rows.Length > Limit.LIMIT)
                     returnValue.Add(new SystemConfigLimitViolationError(LimitCheckId));
 
