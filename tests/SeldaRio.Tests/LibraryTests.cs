@@ -200,6 +200,16 @@ namespace SeldaRio.Tests
             Assert.Equal("Batch 4711 done", TokenReplacer.ReplaceToken("Batch (No) done", token => token == "No" ? "4711" : "?", "(", ")"));
         }
 
+        [Fact]
+        public void ParameterStringBuilder_value_with_an_apostrophe_round_trips()
+        {
+            var written = new ParameterStringBuilder();
+            written.Parameters.Add("Name", "O'Brien");
+            written.Parameters.Add("Plant", "North");
+            var read = new ParameterStringBuilder { ParameterString = written.ToString() };
+            Assert.Equal(written.Parameters, read.Parameters);
+        }
+
         private class FailingTask : SeldaRio.Threading.NotifyingBackgroundWorkerTask
         {
             public override void OnDoWork(System.ComponentModel.DoWorkEventArgs e)

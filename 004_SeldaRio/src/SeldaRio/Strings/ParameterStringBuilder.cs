@@ -82,14 +82,18 @@ namespace SeldaRio.Strings
             char[] Chars = parameterString.ToCharArray();
 
             bool InQuotes = false;
+            char Quote = '"';
             for (int i = 0; i < Chars.Length; i++)
             {
                 char c = Chars[i];
 
-                // Double and single quotes both toggle one shared flag, so a ' inside "..." ends
-                // the quoted state.
-                if ((c + "" == "\"") | (c + "" == "'"))
+                // Double and single quotes both open a quoted part, which only the same quote
+                // character ends, so a ' inside "..." stays text.
+                if (((c + "" == "\"") | (c + "" == "'")) && (!InQuotes || c == Quote))
+                {
                     InQuotes = !InQuotes;
+                    Quote = c;
+                }
 
                 // Delimiters inside quotes stay part of the parameter, so a="x;y";b=1 yields two
                 // parameters.
@@ -116,13 +120,17 @@ namespace SeldaRio.Strings
             if (!string.IsNullOrWhiteSpace(parameter))
             {
                 bool InQuotes = false;
+                char Quote = '"';
 
                 char[] Chars = parameter.ToCharArray();
                 bool foundDelimiter = false;
                 for (int a = 0; a <= Chars.Length - 1; a++)
                 {
-                    if ((Chars[a] + "" == "\"") | (Chars[a] + "" == "'"))
+                    if (((Chars[a] + "" == "\"") | (Chars[a] + "" == "'")) && (!InQuotes || Chars[a] == Quote))
+                    {
                         InQuotes = !InQuotes;
+                        Quote = Chars[a];
+                    }
 
                     // Only the first unquoted key/value delimiter splits the pair, so "a=b=c" adds
                     // key "a" with value "b=c".
@@ -187,9 +195,9 @@ namespace SeldaRio.Strings
                     sb.Append(ParameterDelimieter);
                 }
 
-                // Quoting only when a delimiter is present keeps the output parseable by Parse; a
-                // value holding a quote character is written as-is.
-                if (Parameter.Key.Contains(ParameterDelimieter + "") | Parameter.Key.Contains(KeyValueDelimieter + ""))
+                // Quoting only when a delimiter or an apostrophe is present keeps the output
+                // parseable by Parse; an apostrophe alone would open a quoted part there.
+                if (Parameter.Key.Contains(ParameterDelimieter + "") | Parameter.Key.Contains(KeyValueDelimieter + "") | Parameter.Key.Contains("'"))
                 {
                     sb.Append(AddDoubleQuotes(Parameter.Key));
                 }
@@ -200,7 +208,7 @@ namespace SeldaRio.Strings
 
                 sb.Append(KeyValueDelimieter);
 
-                if (Parameter.Value.Contains(ParameterDelimieter + "") | Parameter.Value.Contains(KeyValueDelimieter + ""))
+                if (Parameter.Value.Contains(ParameterDelimieter + "") | Parameter.Value.Contains(KeyValueDelimieter + "") | Parameter.Value.Contains("'"))
                 {
                     sb.Append(AddDoubleQuotes(Parameter.Value));
                 }
