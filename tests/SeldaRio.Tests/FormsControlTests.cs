@@ -45,6 +45,20 @@ namespace SeldaRio.Tests
         }
 
         [Fact]
+        public void TreeGridNodeCollection_RemoveAt_takes_the_rows_of_the_whole_branch()
+        {
+            using (var view = new TreeGridView())
+            {
+                view.Nodes.Add("parent").Nodes.Add("child").Nodes.Add("grandchild");
+                view.Nodes.Add("other");
+
+                view.Nodes.RemoveAt(0);
+
+                Assert.Single(view.SubItems.Rows.Cast<DataGridViewRow>());
+            }
+        }
+
+        [Fact]
         public void MessageLogView_LogMessageRange_from_a_worker_thread_keeps_the_order()
         {
             using (var view = new MessageLogView())

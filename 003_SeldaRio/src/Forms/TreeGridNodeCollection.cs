@@ -156,12 +156,12 @@ namespace SeldaRio.Forms
             }
         }
         /// <summary>
-        /// Unlike Remove, the node's children keep their rows.
+        /// Like Remove, takes the rows of the node and of all its descendants out of the grid.
         /// </summary>
         public void RemoveAt(int index)
         {
             TreeGridNode treeGridNode = this[index];
-            treeGridNode.TreeGridView = null;
+            this.DetachRows(treeGridNode);
             this._TreeNodeCollection.Remove(treeGridNode);
         }
 
