@@ -147,6 +147,23 @@ Public Class ReportTests
         Assert.Contains("A Unknown name 'NoSuchValue' at position 1 B C  D", content)
     End Sub
 
+    ''' <summary>
+    ''' A token that stops the rendering (here a foreach whose text is read differently after a
+    ''' character escape) leaves its error in the report's Exceptions.
+    ''' </summary>
+    <Fact>
+    Public Sub TokenThatStopsTheRenderingIsRecorded()
+        Dim batch = DatabaseMockupProvider.GetBatchReportMockup()
+        Dim template = RtfBatchSummaryReportTemplateProvider.SetTemplatePathToBatch(New RtfFileTemplate(GetType(RtfBatchSummaryReport), "Stopped"), batch)
+        template.Rtf = New RtfDocument("{\rtf1\ansi{\fonttbl{\f0 Arial;}}" & vbCrLf & "\pard M\'e4rz<% 1 %> <% foreach u in Batch.Units %>x<% endforeach %>\par}")
+        template.Save()
+        Dim report As New RtfBatchSummaryReport(batch, template)
+
+        report.Render()
+
+        Assert.NotEmpty(report.Exceptions)
+    End Sub
+
     <Fact>
     Public Sub UpperCaseRtfExtensionIsSavedAsRtf()
         Dim report As New RtfBatchTraceReport(DatabaseMockupProvider.GetBatchReportMockup())

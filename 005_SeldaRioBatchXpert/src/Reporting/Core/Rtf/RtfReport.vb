@@ -89,8 +89,8 @@ Public MustInherit Class RtfReport
     ''' <summary>
     ''' Resolves one token at a time and always searches again from the start of the updated Rtf, so
     ''' a resolved value that itself contains a complete token is processed in a later pass. Any
-    ''' exception ends the loop: the Rtf as far as it got is returned and the message is written
-    ''' into Parser.
+    ''' exception ends the loop: the Rtf as far as it got is returned, the exception is added to
+    ''' Exceptions unless the token already put it there, and the message is written into Parser.
     ''' </summary>
     Private Function ProcessRtf(ByVal Rtf As String, ByVal Parser As System.Windows.Forms.RichTextBox) As String
         Try
@@ -165,6 +165,7 @@ Public MustInherit Class RtfReport
                 t = FindNextToken(Rtf)
             Loop
         Catch ex As Exception
+            If Not Exceptions.Contains(ex) Then Exceptions.Add(ex)
             Parser.Text = ex.Message
         End Try
         Return Rtf
