@@ -200,6 +200,16 @@ namespace SeldaRio.Tests
             Assert.Equal("Batch 4711 done", TokenReplacer.ReplaceToken("Batch (No) done", token => token == "No" ? "4711" : "?", "(", ")"));
         }
 
+        [Fact]
+        public void ParameterStringBuilder_value_with_an_apostrophe_round_trips()
+        {
+            var written = new ParameterStringBuilder();
+            written.Parameters.Add("Name", "O'Brien");
+            written.Parameters.Add("Plant", "North");
+            var read = new ParameterStringBuilder { ParameterString = written.ToString() };
+            Assert.Equal(written.Parameters, read.Parameters);
+        }
+
         private class FailingTask : SeldaRio.Threading.NotifyingBackgroundWorkerTask
         {
             public override void OnDoWork(System.ComponentModel.DoWorkEventArgs e)
@@ -210,9 +220,10 @@ namespace SeldaRio.Tests
         }
 
         [Fact]
-        public void NotifyingBackgroundWorkerTask_EndCancel_returns_after_a_failed_run()
+        public void NotifyingBackgroundWorkerTask_EndCancel_returns_with_no_run_and_after_a_failed_run()
         {
             var task = new FailingTask();
+            Assert.True(System.Threading.Tasks.Task.Run(() => task.Cancel()).Wait(TimeSpan.FromSeconds(30)), "Cancel with no work running still waits");
             Assert.Throws<InvalidOperationException>(() => task.DoWork(new System.ComponentModel.DoWorkEventArgs(null)));
             Assert.True(System.Threading.Tasks.Task.Run(() => task.EndCancel()).Wait(TimeSpan.FromSeconds(30)), "EndCancel still waits");
             Assert.False(task.Canceling);
