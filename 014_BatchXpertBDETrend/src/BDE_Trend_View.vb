@@ -111,6 +111,7 @@ Public Class BDE_Trend_View
     ''' </summary>
     Private Sub LoadTrendConfigs()
         TrendGroups.Clear()
+        RemovedGroups.Clear()
 
         For Each FIle In BDETrendGroupFile.GetTrendGroupFileNames()
             TrendGroups.Add(BDETrendGroupFile.LoadNew(FIle.FullName))
@@ -150,6 +151,7 @@ Public Class BDE_Trend_View
             Dim FI As New IO.FileInfo(G.FileName)
             If FI.Exists Then FI.Delete()
         Next
+        RemovedGroups.Clear()
 
     End Sub
 

@@ -143,6 +143,26 @@ Public Class TrendTests
     End Sub
 
     <Fact>
+    Public Sub SaveKeepsTheFileOfAGroupRemovedBeforeALoadOrAnEarlierSave()
+        ShowGroup("Back")
+        Click("RibbonButtonRemoveGroup")
+        Click("RibbonButtonLoad")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Back")))
+
+        Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
+        Click("RibbonButtonRemoveGroup")
+        Click("RibbonButtonSave")
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = "Back"
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Back")))
+    End Sub
+
+    <Fact>
     Public Sub RecordedValuesAreChartedByTimeOrBatchAndFiltered()
         ShowGroup("Chart")
         Click("RibbonButtonLoadData")
