@@ -139,8 +139,8 @@ Public Class BDE_Trend_View
     End Sub
 
     ''' <summary>
-    ''' Groups are written first and the files of removed groups deleted after. Nothing reaches disk
-    ''' before this runs.
+    ''' Groups are written first and the files of removed groups deleted after, save a file that a
+    ''' shown group of the same name has just written. Nothing reaches disk before this runs.
     ''' </summary>
     Private Sub SaveTrendConfigs()
         For Each G In TrendGroups
@@ -149,7 +149,7 @@ Public Class BDE_Trend_View
 
         For Each G In RemovedGroups
             Dim FI As New IO.FileInfo(G.FileName)
-            If FI.Exists Then FI.Delete()
+            If FI.Exists AndAlso Not TrendGroups.Exists(Function(Shown) String.Equals(IO.Path.GetFullPath(Shown.FileName), FI.FullName, StringComparison.OrdinalIgnoreCase)) Then FI.Delete()
         Next
         RemovedGroups.Clear()
 

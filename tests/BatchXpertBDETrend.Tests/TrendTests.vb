@@ -143,7 +143,7 @@ Public Class TrendTests
     End Sub
 
     <Fact>
-    Public Sub SaveKeepsTheFileOfAGroupRemovedBeforeALoadOrAnEarlierSave()
+    Public Sub SaveKeepsTheFileOfAGroupShownAgainAfterItsRemoval()
         ShowGroup("Back")
         Click("RibbonButtonRemoveGroup")
         Click("RibbonButtonLoad")
@@ -153,6 +153,17 @@ Public Class TrendTests
         Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
         Click("RibbonButtonRemoveGroup")
         Click("RibbonButtonSave")
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = "Back"
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Back")))
+
+        ' removed and added again under its name before one Save
+        Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
+        Click("RibbonButtonRemoveGroup")
         OnDialog(Sub(dialog)
                      Descendants(Of TextBox)(dialog).Single().Text = "Back"
                      dialog.AcceptButton.PerformClick()
