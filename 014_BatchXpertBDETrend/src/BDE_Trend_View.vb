@@ -316,9 +316,9 @@ Public Class BDE_Trend_View
             If SelectedTrendGroup Is Nothing Then
                 Exit Sub
             End If
-            ' The group goes into RemovedGroups so that the next Save deletes its file; until then
+            ' A group with a file goes into RemovedGroups so that the next Save deletes it; until then
             ' the file stays on disk and Load brings the group back.
-            RemovedGroups.Add(SelectedTrendGroup)
+            If SelectedTrendGroup.FileName IsNot Nothing Then RemovedGroups.Add(SelectedTrendGroup)
             TrendGroups.Remove(SelectedTrendGroup)
             RefreshConfigView()
         Catch ex As Exception

@@ -174,6 +174,22 @@ Public Class TrendTests
     End Sub
 
     <Fact>
+    Public Sub SaveAfterRemovingAGroupNeverSavedRaisesNoError()
+        _View.Show()
+        Application.DoEvents()
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = "Draft"
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+        Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Draft")
+        Click("RibbonButtonRemoveGroup")
+        ' what the Save button runs, called here so that an error is thrown and not shown in a dialog
+        _View.GetType().GetMethod("SaveTrendConfigs", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(_View, Nothing)
+        Assert.False(File.Exists(GroupFile("Draft")))
+    End Sub
+
+    <Fact>
     Public Sub RecordedValuesAreChartedByTimeOrBatchAndFiltered()
         ShowGroup("Chart")
         Click("RibbonButtonLoadData")
