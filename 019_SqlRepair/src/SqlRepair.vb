@@ -57,8 +57,9 @@ Public Class SqlRepair
 
             Dim Query As String
 
-            ' The two scripts differ only in repair level. REPAIR_ALLOW_DATA_LOSS is used only
-            ' when the caller asks for it, and REPAIR_REBUILD otherwise.
+            ' The two scripts differ in repair level and mode. REPAIR_ALLOW_DATA_LOSS is used only
+            ' when the caller asks for it, in emergency mode. REPAIR_REBUILD, used otherwise, is refused
+            ' in emergency mode, so that script brings the database online (recovers it) instead.
             If AllowDataloss Then
                 Query = <String>
                     --Reset Status
@@ -86,8 +87,8 @@ Public Class SqlRepair
                     --Reset Status
                     EXEC sp_resetstatus '{1}'
 
-                    --Go to Emergency Recovery Mode
-                    ALTER DATABASE [{0}] SET EMERGENCY
+                    --Recover the Database (Emergency Mode accepts no repair but REPAIR_ALLOW_DATA_LOSS)
+                    ALTER DATABASE [{0}] SET ONLINE
 
                     --Check if there are Recoverable errors
                     DBCC CheckDB ('{1}')

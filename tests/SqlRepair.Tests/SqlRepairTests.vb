@@ -20,6 +20,6 @@ Public Class SqlRepairTests
     <Fact>
     Public Sub RepairWithoutDataLossEndsWithMinusTwoAndLeavesTheDatabaseSuspect()
         Assert.Equal(-2, _Sql.RunSqlRepair("-database=Lost"))
-        Assert.Equal(1, _Sql.Scalar("SELECT COUNT(*) FROM sys.databases WHERE name = 'Lost' AND state IN (4, 5)"))
+        Assert.Equal("SUSPECT", _Sql.Scalar("SELECT state_desc FROM sys.databases WHERE name = 'Lost'"))
     End Sub
 End Class
