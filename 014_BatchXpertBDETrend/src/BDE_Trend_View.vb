@@ -111,6 +111,7 @@ Public Class BDE_Trend_View
     ''' </summary>
     Private Sub LoadTrendConfigs()
         TrendGroups.Clear()
+        RemovedGroups.Clear()
 
         For Each FIle In BDETrendGroupFile.GetTrendGroupFileNames()
             TrendGroups.Add(BDETrendGroupFile.LoadNew(FIle.FullName))
@@ -138,8 +139,8 @@ Public Class BDE_Trend_View
     End Sub
 
     ''' <summary>
-    ''' Groups are written first and the files of removed groups deleted after. Nothing reaches disk
-    ''' before this runs.
+    ''' Groups are written first and the files of removed groups deleted after, save a file that a
+    ''' shown group of the same name has just written. Nothing reaches disk before this runs.
     ''' </summary>
     Private Sub SaveTrendConfigs()
         For Each G In TrendGroups
@@ -148,8 +149,9 @@ Public Class BDE_Trend_View
 
         For Each G In RemovedGroups
             Dim FI As New IO.FileInfo(G.FileName)
-            If FI.Exists Then FI.Delete()
+            If FI.Exists AndAlso Not TrendGroups.Exists(Function(Shown) String.Equals(IO.Path.GetFullPath(Shown.FileName), FI.FullName, StringComparison.OrdinalIgnoreCase)) Then FI.Delete()
         Next
+        RemovedGroups.Clear()
 
     End Sub
 
@@ -314,9 +316,9 @@ Public Class BDE_Trend_View
             If SelectedTrendGroup Is Nothing Then
                 Exit Sub
             End If
-            ' The group goes into RemovedGroups so that the next Save deletes its file; until then
+            ' A group with a file goes into RemovedGroups so that the next Save deletes it; until then
             ' the file stays on disk and Load brings the group back.
-            RemovedGroups.Add(SelectedTrendGroup)
+            If SelectedTrendGroup.FileName IsNot Nothing Then RemovedGroups.Add(SelectedTrendGroup)
             TrendGroups.Remove(SelectedTrendGroup)
             RefreshConfigView()
         Catch ex As Exception

@@ -143,6 +143,53 @@ Public Class TrendTests
     End Sub
 
     <Fact>
+    Public Sub SaveKeepsTheFileOfAGroupShownAgainAfterItsRemoval()
+        ShowGroup("Back")
+        Click("RibbonButtonRemoveGroup")
+        Click("RibbonButtonLoad")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Back")))
+
+        Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
+        Click("RibbonButtonRemoveGroup")
+        Click("RibbonButtonSave")
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = "Back"
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Back")))
+
+        ' removed and added again under its name before one Save
+        Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
+        Click("RibbonButtonRemoveGroup")
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = "Back"
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+        Click("RibbonButtonSave")
+        Assert.True(File.Exists(GroupFile("Back")))
+    End Sub
+
+    <Fact>
+    Public Sub SaveAfterRemovingAGroupNeverSavedRaisesNoError()
+        _View.Show()
+        Application.DoEvents()
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = "Draft"
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+        Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Draft")
+        Click("RibbonButtonRemoveGroup")
+        ' what the Save button runs, called here so that an error is thrown and not shown in a dialog
+        _View.GetType().GetMethod("SaveTrendConfigs", BindingFlags.Instance Or BindingFlags.NonPublic).Invoke(_View, Nothing)
+        Assert.False(File.Exists(GroupFile("Draft")))
+    End Sub
+
+    <Fact>
     Public Sub RecordedValuesAreChartedByTimeOrBatchAndFiltered()
         ShowGroup("Chart")
         Click("RibbonButtonLoadData")
