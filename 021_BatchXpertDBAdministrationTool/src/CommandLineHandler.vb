@@ -31,7 +31,7 @@ Public Class CommandLineHandler
   Public Shared Property UpdateCmdArg As BooleanCmdArguement = New BooleanCmdArguement("update", False) With {.Aliases = {"u"}, .Description = "Perform an Restore Operation on all BatchXpert databases"}
   Public Shared Property FilenameCmdArg As FileNameCmdArgument = New FileNameCmdArgument("filename") With {.Aliases = {"f", "file"}, .Description = "Save the backup to the specified file or read the restore backup from this file." + _
                                                                                                                                                                "This argument must point to an '.bak' file if an 'backup' or 'restore' is selected, and to an '.bxbak' file if 'backupall' or 'restoreall' is selected"}
-  Public Shared Property SQLCmdArg As SqlConnectionStringCmdArgument = New SqlConnectionStringCmdArgument("sql", BDE.DefaultSQLConnectionString) With {.Aliases = {"s"}, .Description = "Specifies the connection string to be used for 'backup', 'restore' or 'update' operations"}
+  Public Shared Property SQLCmdArg As SqlConnectionStringCmdArgument = New SqlConnectionStringCmdArgument("sql", BDE.DefaultSQLConnectionString.Replace("Provider=SQLOLEDB.1;", "")) With {.Aliases = {"s"}, .Description = "Specifies the connection string to be used for 'backup', 'restore' or 'update' operations"}
   Public Shared Property BDECmdArg As BooleanCmdArguement = New BooleanCmdArguement("bde")
   Public Shared Property BCCmdArg As BooleanCmdArguement = New BooleanCmdArguement("batchconfig") With {.Aliases = {"bc"}}
   Public Shared Property DateCmdArg As BooleanCmdArguement = New BooleanCmdArguement("date") With {.Aliases = {"d"}, .Description = "automatically appends the current date and time to the backup filename"}
@@ -91,7 +91,8 @@ Public Class CommandLineHandler
       If BDECmdArg.wasPresent Then sqlstring = GeneralBatchXpertSettings.Instance.BdeConnection
       If BCCmdArg.wasPresent Then sqlstring = GeneralBatchXpertSettings.Instance.BatchConfigConnection
       If String.IsNullOrWhiteSpace(sqlstring) Then sqlstring = GeneralBatchXpertSettings.Instance.BdeConnection
-      sqlstring = CheckAndAddApplicationName(sqlstring)
+      ' SqlClient's builder does not accept the OLE DB Provider keyword, so it goes first.
+      sqlstring = CheckAndAddApplicationName(sqlstring.Replace("Provider=SQLOLEDB.1;", ""))
 
       If Action = EnumAction.None Then Throw New ArgumentNullException("At least one operation must be specified")
       ' With -silent no new console is opened, but the header and progress are still written to

@@ -23,6 +23,17 @@ Public Class InstalledDatabasesTests
 
         Assert.Equal(0, _Sql.RunTool("-restore", "-f=" & backup, "-sql=" & bde))
         Assert.Equal(1, CInt(_Sql.Scalar("BDE", "SELECT COUNT(*) FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")))
+
+        ' Again with -bde, whose connection in the settings carries the OLE DB provider keyword.
+        _Sql.Scalar("BDE", "DELETE FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")
+        Dim config As String = _Sql.WriteBatchXpertConfig(AppDomain.CurrentDomain.BaseDirectory)
+        Try
+            File.WriteAllText(config, File.ReadAllText(config).Replace("<value>", "<value>Provider=SQLOLEDB.1;"))
+            Assert.Equal(0, _Sql.RunTool("-restore", "-f=" & backup, "-bde"))
+        Finally
+            File.Delete(config)
+        End Try
+        Assert.Equal(1, CInt(_Sql.Scalar("BDE", "SELECT COUNT(*) FROM BDE_MANUAL_OP WHERE TELEGR_NO = 7")))
     End Sub
 
     <Fact>
