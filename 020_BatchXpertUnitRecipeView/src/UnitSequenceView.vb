@@ -113,6 +113,8 @@ Public Class UnitSequenceView
 
             If UnitNo >= 0 Then
 
+                ' The unit of an earlier Init stops, so it no longer reports to this view.
+                ReleaseUnit()
                 _UnitData = New BxUnit(BxPlcConnection, UnitNo)
                 ' The handler is attached before any refresh starts, so the first state change
                 ' reaches the view.
@@ -149,6 +151,16 @@ Public Class UnitSequenceView
         End Try
 
     End Function
+
+    ''' <summary>
+    ''' Stops the cyclic refresh of the unit shown so far and detaches its handler; also when the view is disposed.
+    ''' </summary>
+    Private Sub ReleaseUnit() Handles Me.Disposed
+        If _UnitData IsNot Nothing Then
+            RemoveHandler _UnitData.UnitStateChanged, AddressOf OnUnit_UnitStateChanged
+            _UnitData.EndCyclicUnitStatusRefresh()
+        End If
+    End Sub
 
     Private Sub ErrorHandler(ByVal ex As Exception)
         Log.Error(ex)

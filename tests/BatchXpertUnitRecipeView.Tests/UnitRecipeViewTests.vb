@@ -110,6 +110,15 @@ Public Class UnitRecipeViewTests
         ' Step 0: the unit is idle, the view closes ten seconds later.
         SetStep(0)
         Assert.True(ui.Join(TimeSpan.FromSeconds(25)), "the view did not close")
+
+        ' The closed view's unit no longer reads the PLC: a step change reaches no disposed view, for three cycles.
+        Dim log As New StringWriter()
+        Dim listener As New TextWriterTraceListener(log)
+        Trace.Listeners.Add(listener)
+        SetStep(1)
+        Dim failed As Boolean = SpinWait.SpinUntil(Function() log.ToString().Contains("Refreshing unit 2"), 3000)
+        Trace.Listeners.Remove(listener)
+        Assert.False(failed, log.ToString())
     End Sub
 
     Public Sub Dispose() Implements IDisposable.Dispose

@@ -86,10 +86,22 @@ namespace SeldaRio.BatchXpert.PLC.Unit
             }
         }
 
+        /// <summary>Stops the cyclic refresh; a cycle that is running ends as it is.</summary>
+        public void EndCyclicUnitStatusRefresh()
+        {
+            Timer timer = _Timer;
+            _Timer = null;
+            if (timer != null)
+            {
+                timer.Dispose();
+            }
+        }
+
         private void OnTimer(object state)
         {
             // A cycle that is still running (slow PLC, a handler waiting for its window) makes the next one pass.
-            if (!Monitor.TryEnter(_Timer))
+            Timer timer = _Timer;
+            if (timer == null || !Monitor.TryEnter(timer))
             {
                 return;
             }
@@ -120,7 +132,7 @@ namespace SeldaRio.BatchXpert.PLC.Unit
             }
             finally
             {
-                Monitor.Exit(_Timer);
+                Monitor.Exit(timer);
             }
         }
 
