@@ -81,8 +81,12 @@ Public Class AppStartupHandler
     Private Function HandleCommandline() As Boolean
         Try
             ' Carries user settings over from a prior install of the application before any
-            ' setting is read or changed.
-            My.Settings.Upgrade()
+            ' setting is read or changed, once: later starts keep what was saved since.
+            If My.Settings.UpgradeRequired Then
+                My.Settings.Upgrade()
+                My.Settings.UpgradeRequired = False
+                My.Settings.Save()
+            End If
 
             Dim p As New CommandLine.CommandLineParser
             p.Arguments.Add(BackupCmd)
