@@ -142,7 +142,8 @@ Public Class Main
 	End Sub
 
 	Private Function CheckAndAddApplicationName(ByVal ConnectionString As String) As String
-		Dim cb As New System.Data.SqlClient.SqlConnectionStringBuilder(ConnectionString)
+		' SqlClient does not accept the OLE DB Provider keyword, so it goes first.
+		Dim cb As New System.Data.SqlClient.SqlConnectionStringBuilder(ConnectionString.Replace("Provider=SQLOLEDB.1;", ""))
 		' The provider's default name counts as unset and is replaced by the assembly name without
 		' its last extension, so an assembly name "A.B" becomes "A".
 		If String.IsNullOrEmpty(cb.ApplicationName) Or cb.ApplicationName = ".Net SqlClient Data Provider" Then
