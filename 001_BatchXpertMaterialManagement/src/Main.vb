@@ -42,8 +42,11 @@ Public Class Main
     Sub New()
         Try
             ' Upgrade copies user settings stored for an earlier application version, so it runs
-            ' before any setting is read.
-            My.Settings.Upgrade()
+            ' before any other setting is read, once: the flag is saved with the others at close.
+            If My.Settings.UpgradeRequired Then
+                My.Settings.Upgrade()
+                My.Settings.UpgradeRequired = False
+            End If
             InitializeComponent()
             Theme.ColorTable = New RibbonProfesionalRendererColorTableWindows8()
             If My.Settings.Maximized Then WindowState = FormWindowState.Maximized

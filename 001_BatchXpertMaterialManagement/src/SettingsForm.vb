@@ -18,10 +18,12 @@ Public Class SettingsForm
 
     ''' <summary>
     ''' The form has no control box, so this button and OK are the only ways out. Every edit already
-    ''' sits in My.Settings, and Reset replaces it with the defaults.
+    ''' sits in My.Settings, and Reset replaces it with the defaults, which the next start does not
+    ''' upgrade again.
     ''' </summary>
     Private Sub ButtonDefault_Click(sender As Object, e As EventArgs) Handles buttonDefault.Click
         My.Settings.Reset()
+        My.Settings.UpgradeRequired = False
         Me.Close()
     End Sub
 

@@ -10,8 +10,11 @@ Public Class Main
 
         Try
             ' Upgrade must run before InitializeComponent, because the ribbon fonts are bound to
-            ' and read from My.MySettings.Default there.
-            My.Settings.Upgrade()
+            ' and read from My.MySettings.Default there. It runs once: the flag is saved at close.
+            If My.Settings.UpgradeRequired Then
+                My.Settings.Upgrade()
+                My.Settings.UpgradeRequired = False
+            End If
             Globals.SetUpGlobals()
             ' This call is required by the Windows Form Designer.
             InitializeComponent()

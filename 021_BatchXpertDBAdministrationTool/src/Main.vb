@@ -24,8 +24,11 @@ Public Class Main
 
 		CommandLineHandler.ExcecuteCommandline()
 
-		'UpgradeSetting
-		My.Settings.Upgrade()
+		'UpgradeSetting, once: the flag is saved with the others on exit
+		If My.Settings.UpgradeRequired Then
+			My.Settings.Upgrade()
+			My.Settings.UpgradeRequired = False
+		End If
 
 		'This call is required by the designer.
 		InitializeComponent()

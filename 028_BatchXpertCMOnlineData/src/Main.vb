@@ -21,8 +21,12 @@ Public Class Main
     Public Sub New()
         CommandLineHandler.ExecuteCommandline()
         ' Upgrade must run before InitializeComponent, because the designer binds the tree, ribbon
-        ' and list fonts to My.MySettings.Default and reads them there.
-        My.Settings.Upgrade()
+        ' and list fonts to My.MySettings.Default and reads them there. It runs once: the flag is
+        ' saved at close.
+        If My.Settings.UpgradeRequired Then
+            My.Settings.Upgrade()
+            My.Settings.UpgradeRequired = False
+        End If
         InitializeComponent()
         Theme.ColorTable = New RibbonProfesionalRendererColorTableWindows8
         ' The designer leaves HostedControl as Nothing, so the progress bar is attached here after

@@ -14,7 +14,9 @@ Public Class SettingsForm
     End Sub
 
     Private Sub ButtonDefault_Click(sender As Object, e As EventArgs) Handles buttonDefault.Click
+        ' The defaults are not to be replaced by an earlier version's settings at the next start.
         My.Settings.Reset()
+        My.Settings.UpgradeRequired = False
         Me.Close()
     End Sub
 

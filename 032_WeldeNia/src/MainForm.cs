@@ -44,8 +44,10 @@ namespace WeldeNia
 		public MainForm()
 		{
             // Settings must be upgraded before InitializeComponent, because the designer binds the
-            // tree, panel, ribbon and form fonts to Settings.Default.
-            Properties.Settings.Default.Upgrade();
+            // tree, panel, ribbon and form fonts to Settings.Default. It runs only until InitApplication
+            // clears the flag, which is saved at close.
+            if (Properties.Settings.Default.UpgradeRequired)
+                Properties.Settings.Default.Upgrade();
             BxApplicationBase.Init();
             
             InitializeComponent();
@@ -106,7 +108,11 @@ namespace WeldeNia
 
                 this.ribbonMain.OrbText = this.LtOrbText.Text;
                 // Einstellungen muessen vor ApplySettingsToForm() ausgelesen werden...
-                Settings.Default.Upgrade();
+                if (Settings.Default.UpgradeRequired)
+                {
+                    Settings.Default.Upgrade();
+                    Settings.Default.UpgradeRequired = false;
+                }
                 ApplySettingsToForm();
                 // Startup begins in the logged-out state. This also sets the window title and the
                 // rights-dependent buttons.

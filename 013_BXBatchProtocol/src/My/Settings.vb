@@ -18,6 +18,18 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>True until the settings of an earlier version have been carried over.</summary>
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("True")>
+        Public Property UpgradeRequired() As Boolean
+            Get
+                Return CType(Me("UpgradeRequired"), Boolean)
+            End Get
+            Set(ByVal value As Boolean)
+                Me("UpgradeRequired") = value
+            End Set
+        End Property
+
         ''' <summary>
         ''' Mono writes a setting that was not set in this run as an empty value, which a String setting reads back as
         ''' "" (Enum.Parse of BatchTreeOrderBy then fails at the next start); so each one is given its value first.

@@ -15,6 +15,18 @@ Namespace My
             End Get
         End Property
 
+        ''' <summary>True until the settings of an earlier version have been carried over.</summary>
+        <Global.System.Configuration.UserScopedSettingAttribute(),
+         Global.System.Configuration.DefaultSettingValueAttribute("True")>
+        Public Property UpgradeRequired() As Boolean
+            Get
+                Return CType(Me("UpgradeRequired"), Boolean)
+            End Get
+            Set(ByVal value As Boolean)
+                Me("UpgradeRequired") = value
+            End Set
+        End Property
+
         <Global.System.Configuration.UserScopedSettingAttribute(),
          Global.System.Configuration.DefaultSettingValueAttribute("False")>
         Public Property Maximized() As Boolean

@@ -10,6 +10,14 @@ namespace WeldeNia.Properties
 
         public static Settings Default { get { return defaultInstance; } }
 
+        /// <summary>True until the settings of an earlier version have been carried over.</summary>
+        [UserScopedSetting, DefaultSettingValue("True")]
+        public bool UpgradeRequired
+        {
+            get { return (bool)this["UpgradeRequired"]; }
+            set { this["UpgradeRequired"] = value; }
+        }
+
         [UserScopedSetting, DefaultSettingValue("False")]
         public bool Maximized
         {
