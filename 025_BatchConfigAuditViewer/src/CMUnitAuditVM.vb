@@ -28,8 +28,8 @@ Public Class CMUnitAuditVM
         Dim Command As New SqlCommand("Select * from BC_UNITS_TableRecoveryRow(@Date,@PLC,@ModNo)")
         Command.CommandTimeout = 5 * Command.CommandTimeout
         Command.Parameters.Add("@Date", SqlDbType.DateTime).Value = GetDateToConsider(AuditHeader)
-        Command.Parameters.Add("@ModNo", SqlDbType.Int).Value = AuditHeader.PrimaryKey
-        Command.Parameters.Add("@PLC", SqlDbType.Int).Value = AuditHeader.PrimaryKey2
+        Command.Parameters.Add("@ModNo", SqlDbType.Int).Value = AuditHeader.PrimaryKey2
+        Command.Parameters.Add("@PLC", SqlDbType.Int).Value = AuditHeader.PrimaryKey
         Dim DT = ExecuteHistoricalQuery(Command)
         If DT.Rows.Count > 0 Then Unit = DT.Rows(0)
 
@@ -47,7 +47,7 @@ Public Class CMUnitAuditVM
 
     Protected Overrides Sub LoadHistoricData()
         GetHistoricAuditData(AuditHeader)
-        Dim UnitPart = If(Unit Is Nothing, String.Format("PLC{0}.UNITS.{1}", AuditHeader.PrimaryKey2, AuditHeader.PrimaryKey), String.Format("{0}: {1}", Unit.Item("CODE"), Unit.Item(GetLangFiledName)))
+        Dim UnitPart = If(Unit Is Nothing, String.Format("PLC{0}.UNITS.{1}", AuditHeader.PrimaryKey, AuditHeader.PrimaryKey2), String.Format("{0}: {1}", Unit.Item("CODE"), Unit.Item(GetLangFiledName)))
         If Not ControlModule Is Nothing Then
             Name = String.Format("{0} -> {1}: {2}", UnitPart, ControlModule.Item("CODE"), ControlModule.Item(GetLangFiledName))
         Else

@@ -98,6 +98,20 @@ Public Class AuditViewerTests
     End Sub
 
     <Fact>
+    Public Sub UnitModuleChangeNamesTheUnitOfItsPlc()
+        EnsureInstalled()
+        ' unit 2 of PLC 1, so that PLC and unit number differ
+        _Db.Execute("INSERT INTO BC_UNITS (BC_PLC_NO, NO, CODE, TEXT_0, TEXT_1, TEXT_2, COMMENT, TYPE, BC_CLASS_NO) VALUES (1, 2, 'T2', 'Tank 2', 'Tank 2', 'Tank 2', '', 0, 1)")
+        _Db.Execute("INSERT INTO BC_UNIT_CM (UNIT_PLC_NO, UNIT_NO, MOD_PLC_NO, MOD_NO, MOD_TYPE) VALUES (1, 2, 1, 5, 'ACT')")
+        Dim vm = AuditViewModelFactory.GetAuditTreeNode(Audit.Instance.AuditHeaders.First(Function(h) h.TableName = "[dbo].[BC_UNIT_CM]"))
+        Dim deadline = Now.AddSeconds(30)
+        While Not vm.Name.Contains("->") AndAlso Now < deadline
+            Thread.Sleep(50)
+        End While
+        Assert.Equal("T2: Tank 2 -> PLC1.ACT.5", vm.Name)
+    End Sub
+
+    <Fact>
     Public Sub UninstallRemovesTheAuditing()
         EnsureInstalled()
         InstallAuditing.UnInstallAuditing(Audit.DefaultSql)
