@@ -6,6 +6,7 @@ Partial Class AuditBatchTreeView
     <System.Diagnostics.DebuggerNonUserCode()> _
     Protected Overrides Sub Dispose(ByVal disposing As Boolean)
         Try
+            RemoveHandler AuditViewModelBase.AllTreeNodesLoaded, MarkOnAllLoaded
             If disposing AndAlso components IsNot Nothing Then
                 components.Dispose()
             End If

@@ -14,6 +14,7 @@ Public Class AuditBatchTreeView
     Private Log As Logger = New Logger(Me.GetType.Name)
     Private _AuditViewModels As IEnumerable(Of AuditViewModelBase)
     Private _AuditTreeviewImageList As ImageList
+    Private MarkOnAllLoaded As EventHandler
 
     Public Sub New()
         ' Dieser Aufruf ist durch den Designer erforderlich.
@@ -54,7 +55,10 @@ Public Class AuditBatchTreeView
             Next
             BatchConfigTreeView.EndUpdate()
         End If
-        AddHandler AuditViewModelBase.AllTreeNodesLoaded, Sub(a, b)
+        ' The handler of an earlier apply is removed first, so each load marks the branches once;
+        ' Dispose removes the last one.
+        RemoveHandler AuditViewModelBase.AllTreeNodesLoaded, MarkOnAllLoaded
+        MarkOnAllLoaded = Sub(a, b)
                                                               ' Invoke runs the marking on the UI thread, since
                                                               ' the tree may only be changed there.
                                                               Me.Invoke(Sub()
@@ -65,6 +69,7 @@ Public Class AuditBatchTreeView
                                                                             BatchConfigTreeView.EndUpdate()
                                                                         End Sub)
                                                           End Sub
+        AddHandler AuditViewModelBase.AllTreeNodesLoaded, MarkOnAllLoaded
     End Sub
 
     ''' <summary>

@@ -112,6 +112,42 @@ Public Class AuditViewerTests
     End Sub
 
     <Fact>
+    Public Sub BatchTreeMarksItsBranchesOnceAfterEachRefresh()
+        EnsureInstalled()
+        _Db.Execute("INSERT INTO BC_UNIT_CM (UNIT_PLC_NO, UNIT_NO, MOD_PLC_NO, MOD_NO, MOD_TYPE) VALUES (1, 1, 1, 6, 'ACT')")
+        Dim header = Audit.Instance.AuditHeaders.First(Function(h) h.TableName = "[dbo].[BC_UNIT_CM]" AndAlso h.PrimaryKey4 = "6")
+        Using form As New Form(), view As New AuditBatchTreeView() With {.AuditTreeviewImageList = New ImageList()}
+            form.Controls.Add(view)
+            form.Show()
+            For round = 1 To 2
+                ' as on Refresh: the audit is applied while its historic data still loads (held on the connection's lock)
+                view.RefreshTreeViewWithoutAuditData()
+                Dim done = False
+                Dim marked As EventHandler = Sub(s, e) view.BeginInvoke(Sub() done = True)
+                Monitor.Enter(Audit.HistoricalDataSql)
+                Try
+                    Dim vm = AuditViewModelFactory.GetAuditTreeNode(header)
+                    While Not vm.IsAnyTreeNodeLoading
+                        Thread.Sleep(20)
+                    End While
+                    view.AuditViewModels = {vm}
+                    AddHandler AuditViewModelBase.AllTreeNodesLoaded, marked
+                Finally
+                    Monitor.Exit(Audit.HistoricalDataSql)
+                End Try
+                Dim deadline = Now.AddSeconds(30)
+                While Not done AndAlso Now < deadline
+                    Application.DoEvents()
+                    Thread.Sleep(20)
+                End While
+                RemoveHandler AuditViewModelBase.AllTreeNodesLoaded, marked
+            Next
+            ' the unit's branch carries one "(date - count Audits)"
+            Assert.Matches("^[^(]+\([^()]+\)$", Member(Of TreeView)(view, "BatchConfigTreeView").Nodes(0).Text)
+        End Using
+    End Sub
+
+    <Fact>
     Public Sub UninstallRemovesTheAuditing()
         EnsureInstalled()
         InstallAuditing.UnInstallAuditing(Audit.DefaultSql)
