@@ -264,6 +264,36 @@ Public Class CommandLineHandler
                 Next
             End If
 
+            If modulesToProcess.ContainsKey("valx") Or allModules Then
+                Dim Modules = "all"
+                If allModules = False Then Modules = modulesToProcess.Item("valx")
+
+                For Each ModX In P.GetValues()
+                    If allModules OrElse Modules = "all" OrElse SeldaRio.Strings.IntegerListStringBuilder.Parse(Modules).Contains(ModX.No) Then _
+                        ret(P).Add(New BxValue(ModX.No, P.No))
+                Next
+            End If
+
+            If modulesToProcess.ContainsKey("modX") Or allModules Then
+                Dim Modules = "all"
+                If allModules = False Then Modules = modulesToProcess.Item("modX")
+
+                For Each ModX In P.GetModuleXs()
+                    If allModules OrElse Modules = "all" OrElse SeldaRio.Strings.IntegerListStringBuilder.Parse(Modules).Contains(ModX.No) Then _
+                        ret(P).Add(New BxModX(ModX.No, P.No))
+                Next
+            End If
+
+            If modulesToProcess.ContainsKey("fc") Or allModules Then
+                Dim Modules = "all"
+                If allModules = False Then Modules = modulesToProcess.Item("fc")
+
+                For Each ModX In P.GetFrequencyConverters()
+                    If allModules OrElse Modules = "all" OrElse SeldaRio.Strings.IntegerListStringBuilder.Parse(Modules).Contains(ModX.No) Then _
+                        ret(P).Add(New BxFC(ModX.No, P.No))
+                Next
+            End If
+
 
         Next
 

@@ -234,6 +234,24 @@ Public Class CMOnlineDataTests
     End Sub
 
     <Fact>
+    Public Sub CommandLineUploadsValuesModulesXAndFrequencyConverters()
+        ' one of each on PLC 2, which does not answer: a type that is read reports the failed upload
+        Dim tables As String() = {"BC_VALUES", "BC_MODULX", "BC_FC"}
+        For Each table As String In tables
+            _Plant.Sql.Query("BatchConfig", "INSERT INTO " & table & " (BC_PLC_NO, NO, CODE) VALUES (2, 1, 'X1')")
+        Next
+        Try
+            For Each type As String In {"valx", "modX", "fc"}
+                Assert.Contains("Could not upload Modules of PLC", _Plant.Run("/Upload", "/PLC=2", "/" & type, "/csv=" & Path.Combine(_Plant.Folder, type & ".csv")).Item2)
+            Next
+        Finally
+            For Each table As String In tables
+                _Plant.Sql.Query("BatchConfig", "DELETE FROM " & table)
+            Next
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub CommandLineWithoutExportEndsWithMinusOne()
         Assert.Equal(255, _Plant.Run("/Upload", "/all").Item1)
     End Sub
