@@ -59,18 +59,18 @@ Public Class AuditBatchTreeView
         ' Dispose removes the last one.
         RemoveHandler AuditViewModelBase.AllTreeNodesLoaded, MarkOnAllLoaded
         MarkOnAllLoaded = Sub(a, b)
-                                                              ' BeginInvoke runs the marking on the UI thread, since
-                                                              ' the tree may only be changed there; it does not wait,
-                                                              ' as the event is raised under the lock that the UI
-                                                              ' thread takes in IsAllHistoricDataLoaded.
-                                                              Me.BeginInvoke(Sub()
-                                                                            BatchConfigTreeView.BeginUpdate()
-                                                                            For Each node As TreeNode In BatchConfigTreeView.Nodes
-                                                                                MarkLastChange(node)
-                                                                            Next
-                                                                            BatchConfigTreeView.EndUpdate()
-                                                                        End Sub)
-                                                          End Sub
+                              ' BeginInvoke runs the marking on the UI thread, since
+                              ' the tree may only be changed there; it does not wait,
+                              ' as the event is raised under the lock that the UI
+                              ' thread takes in IsAllHistoricDataLoaded.
+                              Me.BeginInvoke(Sub()
+                                                 BatchConfigTreeView.BeginUpdate()
+                                                 For Each node As TreeNode In BatchConfigTreeView.Nodes
+                                                     MarkLastChange(node)
+                                                 Next
+                                                 BatchConfigTreeView.EndUpdate()
+                                             End Sub)
+                          End Sub
         AddHandler AuditViewModelBase.AllTreeNodesLoaded, MarkOnAllLoaded
     End Sub
 
