@@ -91,8 +91,7 @@ Public Class CommandLineHandler
       If BDECmdArg.wasPresent Then sqlstring = GeneralBatchXpertSettings.Instance.BdeConnection
       If BCCmdArg.wasPresent Then sqlstring = GeneralBatchXpertSettings.Instance.BatchConfigConnection
       If String.IsNullOrWhiteSpace(sqlstring) Then sqlstring = GeneralBatchXpertSettings.Instance.BdeConnection
-      ' SqlClient's builder does not accept the OLE DB Provider keyword, so it goes first.
-      sqlstring = CheckAndAddApplicationName(sqlstring.Replace("Provider=SQLOLEDB.1;", ""))
+      sqlstring = CheckAndAddApplicationName(sqlstring)
 
       If Action = EnumAction.None Then Throw New ArgumentNullException("At least one operation must be specified")
       ' With -silent no new console is opened, but the header and progress are still written to
@@ -142,7 +141,8 @@ Public Class CommandLineHandler
   ''' the caller set is kept.
   ''' </summary>
   Private Shared Function CheckAndAddApplicationName(ConnectionString As String) As String
-    Dim connectionstringBuilder As New SqlConnectionStringBuilder(ConnectionString)
+    ' SqlClient does not accept the OLE DB Provider keyword, so it goes first, as in Main.
+    Dim connectionstringBuilder As New SqlConnectionStringBuilder(ConnectionString.Replace("Provider=SQLOLEDB.1;", ""))
     If String.IsNullOrEmpty(connectionstringBuilder.ApplicationName) Or connectionstringBuilder.ApplicationName = ".Net SqlClient Data Provider" Then
       connectionstringBuilder.ApplicationName = System.IO.Path.GetFileNameWithoutExtension(My.Application.Info.AssemblyName)
     End If

@@ -87,6 +87,15 @@ Public Class TrendTests
         Return Path.Combine(_Fixture.Folder, "data", "Report Templates", "BDE Trend", name & ".bdetrd")
     End Function
 
+    ''' <summary>adds a new group of the given name through the Add Group button and its name dialog</summary>
+    Private Sub AddGroup(name As String)
+        OnDialog(Sub(dialog)
+                     Descendants(Of TextBox)(dialog).Single().Text = name
+                     dialog.AcceptButton.PerformClick()
+                 End Sub)
+        Click("RibbonButtonAddGroup")
+    End Sub
+
     ''' <summary>a saved group of the temperature of step 1 of recipe 7, shown and selected in the window</summary>
     Private Sub ShowGroup(name As String)
         Dim group As New BDETrendGroupFile With {.Name = name}
@@ -102,11 +111,7 @@ Public Class TrendTests
     Public Sub GroupWithAParameterIsAddedSavedReloadedAndRemoved()
         _View.Show()
         Application.DoEvents()
-        OnDialog(Sub(dialog)
-                     Descendants(Of TextBox)(dialog).Single().Text = "Mash"
-                     dialog.AcceptButton.PerformClick()
-                 End Sub)
-        Click("RibbonButtonAddGroup")
+        AddGroup("Mash")
         Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Mash")
 
         OnDialog(Sub(dialog)
@@ -153,22 +158,14 @@ Public Class TrendTests
         Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
         Click("RibbonButtonRemoveGroup")
         Click("RibbonButtonSave")
-        OnDialog(Sub(dialog)
-                     Descendants(Of TextBox)(dialog).Single().Text = "Back"
-                     dialog.AcceptButton.PerformClick()
-                 End Sub)
-        Click("RibbonButtonAddGroup")
+        AddGroup("Back")
         Click("RibbonButtonSave")
         Assert.True(File.Exists(GroupFile("Back")))
 
         ' removed and added again under its name before one Save
         Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Back")
         Click("RibbonButtonRemoveGroup")
-        OnDialog(Sub(dialog)
-                     Descendants(Of TextBox)(dialog).Single().Text = "Back"
-                     dialog.AcceptButton.PerformClick()
-                 End Sub)
-        Click("RibbonButtonAddGroup")
+        AddGroup("Back")
         Click("RibbonButtonSave")
         Assert.True(File.Exists(GroupFile("Back")))
     End Sub
@@ -177,11 +174,7 @@ Public Class TrendTests
     Public Sub SaveAfterRemovingAGroupNeverSavedRaisesNoError()
         _View.Show()
         Application.DoEvents()
-        OnDialog(Sub(dialog)
-                     Descendants(Of TextBox)(dialog).Single().Text = "Draft"
-                     dialog.AcceptButton.PerformClick()
-                 End Sub)
-        Click("RibbonButtonAddGroup")
+        AddGroup("Draft")
         Tree.SelectedNode = Tree.Nodes.Cast(Of TreeNode)().Single(Function(n) n.Text = "Draft")
         Click("RibbonButtonRemoveGroup")
         ' what the Save button runs, called here so that an error is thrown and not shown in a dialog
