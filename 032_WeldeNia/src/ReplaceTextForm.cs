@@ -169,8 +169,8 @@ namespace WeldeNia
 
                 // The replacement text goes through Regex.Replace, so "$1" or "$$" in it are
                 // substitution tokens, not literal text, and every match in the field is replaced,
-                // not only the first.
-                if (this.radioButtonReplaceMatch.Checked)
+                // not only the first. An empty find text (a search by number) replaces nothing.
+                if (this.radioButtonReplaceMatch.Checked && !string.IsNullOrEmpty(this.tbFindText.Text))
                 {
                     Regex re;
                     if (this.checkBoxIgnoreCase.Checked)

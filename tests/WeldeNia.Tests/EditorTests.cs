@@ -442,6 +442,35 @@ namespace WeldeNia.Tests
         }
 
         [Fact]
+        public void ReplaceAfterSearchByNumberWithoutFindTextKeepsTheTexts()
+        {
+            AddUser(3, "author", "pw", 0x1);
+            MainForm form = StartEditor();
+            try
+            {
+                Login(form, "author", "pw");
+                DataRow phase = form.tvMain.Data.BC_PHASES.FindByID(2);
+                string before = (string)phase["TEXT_0"];
+                Field<RibbonButton>(form, "ribbonButtonReplaceTexts").PerformClick();
+                ReplaceTextForm replace = Application.OpenForms.OfType<ReplaceTextForm>().Single();
+                Field<TabControl>(replace, "tabControlFindBy").SelectedIndex = 1;
+                Field<TextBox>(replace, "textBoxNumber").Text = "2";
+                Field<Button>(replace, "buttonFindByNumber").PerformClick();
+                Field<TabControl>(replace, "tabControlFindBy").SelectedIndex = 0;
+                Field<TextBox>(replace, "tbReplaceText").Text = "X";
+                WhenShown<Form>(box => box.DialogResult = DialogResult.Yes, box => box.GetType().Name.Contains("MessageBox"));
+                Field<Button>(replace, "buttonReplace").PerformClick();
+                replace.Close();
+
+                Assert.Equal(before, (string)phase["TEXT_0"]);
+            }
+            finally
+            {
+                form.Dispose();
+            }
+        }
+
+        [Fact]
         public void RefusedDeleteLeavesTheTreeShowingTheSelectedNodesView()
         {
             AddUser(22, "deleter", "pw", 0xB);
