@@ -573,9 +573,9 @@ namespace GaldaTia
                 prevVal ^= Inverse * ((uint)(Math.Pow(256, Bytecount)) - 1);
                 prevVal &= Mask;
 
-                // Bits was set to Bytecount * 8 in IsValid, so every bit of the value is scanned.
+                // All Bytecount * 8 bits of the value are scanned.
                 // j is the single-bit mask for bit i.
-                for (i = 0, j = 1; i < Bits; i++, j <<= 1)
+                for (i = 0, j = 1; i < Bytecount * 8; i++, j <<= 1)
                 {
                     if ((val & j) != 0 && (prevVal & j) == 0)
                     {
@@ -703,10 +703,9 @@ namespace GaldaTia
                     parseType = true;
                 else if (Type[0] == 'G')
                 {
-                    // For G the configured bit count is replaced by Bytecount * 8, so only byte
-                    // counts 1, 2 and 4 pass.
-                    Bits = Bytecount << 3;
-                    parseType = (Bits == 8 || Bits == 16 || Bits == 32);
+                    // For G only byte counts 1, 2 and 4 pass. Bits keeps the count type's group size
+                    // that HandleOperandInt numbers by.
+                    parseType = (Bytecount == 1 || Bytecount == 2 || Bytecount == 4);
                 }
                 else if (Type[0] == 'D')
                 {

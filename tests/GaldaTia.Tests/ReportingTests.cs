@@ -89,6 +89,18 @@ namespace GaldaTia.Tests
         }
 
         [Fact]
+        public void WordBitsAreNumberedInTheCountTypesGroups()
+        {
+            // COUNTTYPE 1: groups of 8 bits, 10 numbers apart, so bit 8 of Faults is message 1010.
+            File.WriteAllText(gp.ConfigPath + "MsgArray8.xml", File.ReadAllText(gp.ConfigPath + "MsgArray.xml").Replace("<COUNTTYPE>2</COUNTTYPE>", "<COUNTTYPE>1</COUNTTYPE>"));
+            reporting.configFile = "MsgArray8.xml";
+            Watch();
+            plc.GetItemByNameGp("Msg", "Faults").Value = 256;
+
+            Assert.Equal(new[] { "1  F", "1     1010 K" }, WaitForRecords(2));
+        }
+
+        [Fact]
         public void UnsentMessagesAreBufferedAndReadBack()
         {
             Watch();
