@@ -104,9 +104,9 @@ Public Class SyncServerChannelSettings
     Public Property LogFuntionCallsToConsole As Boolean = False
     Public Property ServerCheckIntervall As Integer = 5000
     ''' <summary>
-    ''' Evaluated per instance, so the default points at a named pipe on the local machine.
+    ''' Evaluated per instance, so the default points at the TCP endpoint of this node's host (its host name and sync port).
     ''' </summary>
-    Public Property EndpointAddress As String = "net.pipe://" & Environment.MachineName & "/" & SyncServerHost.SyncServerName
+    Public Property EndpointAddress As String = "net.tcp://" & NodeAddress.HostName & ":" & NodeAddress.SyncPort & "/" & SyncServerHost.SyncServerName
 
 
 End Class

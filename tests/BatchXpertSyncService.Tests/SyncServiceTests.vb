@@ -22,6 +22,14 @@ Public Class SyncServiceTests
     End Sub
 
     <Fact>
+    Public Sub ChannelWithDefaultSettingsConnectsToThisNode()
+        ' Connect() without an address reaches the host of this node (A).
+        Dim channel As New BatchXpert_SyncService.SyncServerChannel
+        Assert.Equal("P-1", channel.Connect().GetProjectID())
+        channel.Disconnect()
+    End Sub
+
+    <Fact>
     Public Sub PeerOfAnotherProjectIsRejected()
         Assert.True(SyncFixture.WaitFor(Function() F.Messages.Any(Function(m) m.Contains("different Project ID") AndAlso m.Contains(F.C.Uri)), 110), "C was not rejected")
         Assert.DoesNotContain(F.Service.Servers, Function(s) s.Settings.EndpointAddress = F.C.Uri)
