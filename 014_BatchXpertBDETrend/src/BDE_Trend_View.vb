@@ -455,15 +455,25 @@ Public Class BDE_Trend_View
     Private Sub RibbonButtonTime_Click(sender As System.Object, e As System.EventArgs) Handles RibbonButtonTime.Click
         ' The mode is set before the reload so the series are built with the new X value type. The
         ' button caption is updated after the reload.
-        XAxisMode = XAxisModeOptions.Time
-        LoadDataForSelectedGroup()
-        RefreshXAxisButton()
+        Try
+            XAxisMode = XAxisModeOptions.Time
+            LoadDataForSelectedGroup()
+        Catch ex As Exception
+            HandleError(ex)
+        Finally
+            RefreshXAxisButton()
+        End Try
     End Sub
 
     Private Sub RibbonButtonBatchNo_Click(sender As System.Object, e As System.EventArgs) Handles RibbonButtonBatchNo.Click
-        XAxisMode = XAxisModeOptions.BatchNo
-        LoadDataForSelectedGroup()
-        RefreshXAxisButton()
+        Try
+            XAxisMode = XAxisModeOptions.BatchNo
+            LoadDataForSelectedGroup()
+        Catch ex As Exception
+            HandleError(ex)
+        Finally
+            RefreshXAxisButton()
+        End Try
     End Sub
 
     Private Sub UICultureChaned(sender As Object, e As SeldaRio.Localization.UICultureChangedEventArgs)

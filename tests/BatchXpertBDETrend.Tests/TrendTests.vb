@@ -203,6 +203,32 @@ Public Class TrendTests
     End Sub
 
     <Fact>
+    Public Sub SwitchingTheXAxisWhileTheDatabaseIsUnreachableShowsTheErrorAndTheNewMode()
+        ShowGroup("Unreachable")
+        ' the settings are read once per process, so the connection is changed there: to a loopback port no one listens on
+        Dim settings = SeldaRio.BatchXpert.Configuration.GeneralBatchXpertSettings.Instance
+        Dim reachable = settings.BatchConfigConnection
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        probe.Stop()
+        Dim shown As Form = Nothing
+        OnDialog(Sub(dialog)
+                     shown = dialog
+                     dialog.Close()
+                 End Sub)
+        Try
+            settings.BatchConfigConnection = New Data.SqlClient.SqlConnectionStringBuilder(reachable) With {.DataSource = "127.0.0.1," & CType(probe.LocalEndpoint, Net.IPEndPoint).Port, .ConnectTimeout = 1}.ConnectionString
+            Click("RibbonButtonBatchNo")
+        Finally
+            settings.BatchConfigConnection = reachable
+        End Try
+        Assert.IsType(Of SeldaRio.Forms.ExceptionDialog)(shown)
+        Assert.True(Member(Of RibbonButton)(_View, "RibbonButtonBatchNo").Checked)
+        Assert.False(Member(Of RibbonButton)(_View, "RibbonButtonTime").Checked)
+        Assert.Equal(Member(Of RibbonButton)(_View, "RibbonButtonBatchNo").Text, Member(Of RibbonButton)(_View, "RibbonButtonXAxis").Text)
+    End Sub
+
+    <Fact>
     Public Sub ExportsHoldTheRecordedValues()
         ShowGroup("Export")
         Dim csv = Path.Combine(_Fixture.Folder, "data", "trend.csv")
