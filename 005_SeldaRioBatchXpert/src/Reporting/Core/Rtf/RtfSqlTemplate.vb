@@ -196,9 +196,14 @@ Public Class RtfSqlTemplate
             Load()
             FileIO.FileSystem.WriteAllText(TempFile.FullName, Rtf.Rtf, False, System.Text.Encoding.ASCII)
             Dim Wd As Process = System.Diagnostics.Process.Start(TempFile.FullName)
-            ' Blocks until the editor closes. The file is then read back and saved whether or not
-            ' it changed.
-            Wd.WaitForExit()
+            ' Blocks until the editor closes. An editor that is already running takes the file in its
+            ' own instance and no process comes back, and a launcher may end at once: while the file
+            ' is still unchanged, a message waits until the user has edited and saved it. The file is
+            ' then read back and saved.
+            If Wd IsNot Nothing Then Wd.WaitForExit()
+            If Wd Is Nothing OrElse FileIO.FileSystem.ReadAllText(TempFile.FullName, System.Text.Encoding.ASCII) = Rtf.Rtf Then
+                MsgBox("Close this message once the template is edited and saved.", MsgBoxStyle.MsgBoxSetForeground)
+            End If
             Rtf = New Forms.Rtf.RtfDocument(FileIO.FileSystem.ReadAllText(TempFile.FullName, System.Text.Encoding.ASCII))
             Save()
         Catch ex As Exception
