@@ -40,10 +40,14 @@ namespace SeldaRio.BatchXpert.Filesystem.BxSQLUpdate
             File.WriteAllText(file, ScriptContent, Encoding.UTF8);
             using (Process editor = Process.Start(file))
             {
-                if (editor == null)
-                    return;
-                editor.WaitForExit();
+                if (editor != null)
+                    editor.WaitForExit();
             }
+            // An editor that is already running takes the file in its own instance and no process comes back, and a
+            // launcher may end at once: while the file is still unchanged, a message waits until the user has edited
+            // and saved it.
+            if (File.ReadAllText(file) == ScriptContent)
+                System.Windows.Forms.MessageBox.Show("Close this message once the script is edited and saved.");
             ScriptContent = File.ReadAllText(file);
         }
     }

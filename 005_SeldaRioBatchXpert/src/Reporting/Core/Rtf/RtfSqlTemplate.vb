@@ -201,7 +201,7 @@ Public Class RtfSqlTemplate
             ' is still unchanged, a message waits until the user has edited and saved it. The file is
             ' then read back and saved.
             If Wd IsNot Nothing Then Wd.WaitForExit()
-            If Wd Is Nothing OrElse FileIO.FileSystem.ReadAllText(TempFile.FullName, System.Text.Encoding.ASCII) = Rtf.Rtf Then
+            If FileIO.FileSystem.ReadAllText(TempFile.FullName, System.Text.Encoding.ASCII) = Rtf.Rtf Then
                 MsgBox("Close this message once the template is edited and saved.", MsgBoxStyle.MsgBoxSetForeground)
             End If
             Rtf = New Forms.Rtf.RtfDocument(FileIO.FileSystem.ReadAllText(TempFile.FullName, System.Text.Encoding.ASCII))
