@@ -85,7 +85,7 @@ Public Class SyncServerChannel
             Me._TimerServerCheck.Stop()
 
             If _Settings.EndpointAddress = "" Then
-                _Settings.EndpointAddress = "net.tcp://" & NodeAddress.HostName & ":" & NodeAddress.SyncPort & "/" & SyncServerHost.SyncServerName
+                _Settings.EndpointAddress = New SyncServerChannelSettings().EndpointAddress
             End If
             Dim endpointUri As New Uri(_Settings.EndpointAddress)
 
